@@ -1,0 +1,568 @@
+Imports Newtonsoft.Json
+Imports System.IO
+Imports System.Net
+Imports System.Text
+Imports Easy.Win.EasyFC
+
+Module ModWeiXin
+    '微信access_token
+    Public m_AppId As String
+    Public m_AgentID As Integer
+    Public m_AppSecret As String
+    Public AccessToken As String
+    Public ExpiresIn As Integer
+    Public AccessToken_Time As Date
+    '微信jsapi_ticket
+    Public jsapi_ticket As String
+    Public jsapi_ticket_Time As Date
+    Public jsapi_ticket_ExpiresIn As Integer
+    Public jsapi_noncestr As String
+    Public jsapi_signature As String
+    Public jsapi_timestamp As Integer
+    '数据库
+    Public m_Connection As Win.EasyDBConnection
+
+    Public Function ConvertDateTimeInt(ByVal time As DateTime) As Int32
+        Dim start As DateTime = TimeZone.CurrentTimeZone.ToLocalTime(New DateTime(1970, 1, 1))
+        Return CInt((time - start).TotalSeconds)
+    End Function
+    Public Function ConvertIntDateTime(ByVal unixtime As Int32) As DateTime
+        Dim start As DateTime = New DateTime(1970, 1, 1)
+        Return start.AddSeconds(unixtime)
+    End Function
+
+    Public Sub GetAccessToken()
+        If (AccessToken = "" OrElse AccessToken_Time.Year > 1 AndAlso _
+            AccessToken_Time.AddSeconds(ExpiresIn - 10) <= Now()) AndAlso Not m_Connection Is Nothing Then
+            If m_AgentID = 0 Then
+                AccessToken = m_Connection.GetSingleValue("Select isnull(FAccessToken,'') from t_weixin where FAppID='" & m_AppId & "'")
+                AccessToken_Time = IsNull(m_Connection.GetSingleValue("Select FAccessToken_Time from t_weixin where FAppID='" & m_AppId & "'"), Nothing, "", False)
+                ExpiresIn = m_Connection.GetSingleValue("Select isnull(FExpiresIn,0) from t_weixin where FAppID='" & m_AppId & "'")
+            Else
+                AccessToken = m_Connection.GetSingleValue("Select isnull(FAccessToken,'') from t_weixin_agent where FAppID='" & m_AppId & "' And FAgentID=" & m_AgentID)
+                AccessToken_Time = IsNull(m_Connection.GetSingleValue("Select FAccessToken_Time from t_weixin_agent where FAppID='" & m_AppId & "' And FAgentID=" & m_AgentID), Nothing, "", False)
+                ExpiresIn = m_Connection.GetSingleValue("Select isnull(FExpiresIn,0) from t_weixin_agent where FAppID='" & m_AppId & "' And FAgentID=" & m_AgentID)
+            End If
+        End If
+
+        If AccessToken = "" OrElse AccessToken_Time.AddSeconds(ExpiresIn - 10) <= Now() Then
+            Dim url As String = "https://qyapi.weixin.qq.com/cgi-bin/gettoken?corpid=" & m_AppId & "&corpsecret=" & m_AppSecret
+            Dim request As HttpWebRequest = WebRequest.Create(url)
+            request.Method = "get"
+            Dim response As HttpWebResponse = request.GetResponse()
+            Dim reader As StreamReader = New StreamReader(response.GetResponseStream(), Encoding.Default)
+            Dim result As String = reader.ReadToEnd()
+            reader.Close() : reader = Nothing
+
+            '反序列化
+            Dim m_Json As Tocken = JsonConvert.DeserializeObject(result, GetType(Tocken))
+            If m_Json.errcode = 0 Then
+                AccessToken = m_Json.access_token
+                AccessToken_Time = Now()
+                ExpiresIn = m_Json.expires_in
+                If Not m_Connection Is Nothing Then
+                    If m_AgentID = 0 Then
+                        m_Connection.Execute("Update t_weixin set FAccessToken='" & AccessToken _
+                                & "',FAccessToken_Time='" & Format(AccessToken_Time, "yyyy-MM-dd HH:mm:ss") _
+                                & "',FExpiresIn=" & ExpiresIn & " Where FAppID='" & m_AppId & "'")
+                    Else
+                        m_Connection.Execute("Update t_weixin_agent set FAccessToken='" & AccessToken _
+                                & "',FAccessToken_Time='" & Format(AccessToken_Time, "yyyy-MM-dd HH:mm:ss") _
+                                & "',FExpiresIn=" & ExpiresIn & " Where FAppID='" & m_AppId & "' And FAgentID=" & m_AgentID)
+                    End If
+                End If
+            End If
+            m_Json = Nothing
+        End If
+    End Sub
+    Public Function GetJsSdkSign(ByVal url As String) As String
+        GetAccessToken()
+        If (jsapi_ticket = "" OrElse jsapi_ticket_Time.Year > 1 AndAlso _
+            jsapi_ticket_Time.AddSeconds(jsapi_ticket_ExpiresIn - 10) <= Now()) AndAlso Not m_Connection Is Nothing Then
+            jsapi_ticket = m_Connection.GetSingleValue("Select isnull(Fjsapi_ticket,'') from t_weixin_agent where FAppID='" & m_AppId & "' And FAgentID=" & m_AgentID)
+            jsapi_ticket_Time = IsNull(m_Connection.GetSingleValue("Select Fjsapi_Time from t_weixin_agent where FAppID='" & m_AppId & "' And FAgentID=" & m_AgentID), Nothing, "", False)
+            jsapi_ticket_ExpiresIn = m_Connection.GetSingleValue("Select isnull(Fjsapi_ExpiresIn,0) from t_weixin_agent where FAppID='" & m_AppId & "' And FAgentID=" & m_AgentID)
+        End If
+
+        If jsapi_ticket = "" OrElse jsapi_ticket_Time.AddSeconds(jsapi_ticket_ExpiresIn - 10) <= Now() Then
+            Dim tUrl As String = "https://qyapi.weixin.qq.com/cgi-bin/get_jsapi_ticket?access_token=" & AccessToken & "&type=jsapi"
+            Dim tRequest As HttpWebRequest = WebRequest.Create(tUrl)
+            tRequest.Method = "get"
+            Dim tResponse As HttpWebResponse = tRequest.GetResponse()
+            Dim tReader As StreamReader = New StreamReader(tResponse.GetResponseStream(), Encoding.Default)
+            Dim tResult As String = tReader.ReadToEnd()
+            tReader.Close() : tReader = Nothing
+
+            '反序列化
+            Dim m_Json As jsapi_ticket = JsonConvert.DeserializeObject(tResult, GetType(jsapi_ticket))
+            If m_Json.errcode = 0 Then
+                jsapi_ticket = m_Json.ticket
+                jsapi_ticket_ExpiresIn = m_Json.expires_in
+                jsapi_ticket_Time = Now()
+                If Not m_Connection Is Nothing Then
+                    m_Connection.Execute("Update t_weixin_agent set Fjsapi_ticket='" & jsapi_ticket _
+                                & "',Fjsapi_Time='" & Format(jsapi_ticket_Time, "yyyy-MM-dd HH:mm:ss") _
+                                & "',Fjsapi_ExpiresIn=" & jsapi_ticket_ExpiresIn & " Where FAppID='" & m_AppId & "' And FAgentID=" & m_AgentID)
+                End If
+            End If
+        End If
+        jsapi_noncestr = System.Guid.NewGuid.ToString.Substring(0, 16) '随机串
+        jsapi_timestamp = Now().Millisecond '时间戳
+        Dim tSignString As String = "jsapi_ticket=" & jsapi_ticket & "&noncestr=" & jsapi_noncestr & "&timestamp=" & jsapi_timestamp & "&url=" & url
+        jsapi_signature = System.Web.Security.FormsAuthentication.HashPasswordForStoringInConfigFile(tSignString, "SHA1") '生成签名
+        Return Nothing
+    End Function
+    Public Function UploadMedia(ByVal FileName As String, ByVal Type As String) As String
+        GetAccessToken()
+        Dim Cli As New System.Net.WebClient
+        Dim MyFile As String = "" '不释放，则为远程网址（正端的媒体文件） 
+        '上传媒体文件
+        If Left(FileName, 7).ToLower = "http://" OrElse Left(FileName, 8).ToLower = "https://" Then
+            '--远程网址
+            If System.Web.HttpContext.Current Is Nothing Then
+                MyFile = Environment.CurrentDirectory & "\" & System.Guid.NewGuid.ToString & ".jpg"
+            Else
+                MyFile = System.Web.HttpContext.Current.Server.MapPath(".") & "\" & System.Guid.NewGuid.ToString & ".jpg"
+            End If
+            Try
+                Cli.DownloadFile(FileName, MyFile)
+            Catch ex As Exception
+                Throw New Exception("上传的远程媒体文件" & FileName & "不存在！")
+            End Try
+            FileName = MyFile
+        Else
+            '--本地文件
+            If Not System.IO.File.Exists(FileName) Then Throw New Exception("上传的本地媒体文件" & FileName & "不存在！")
+        End If
+
+        Dim url As String = "https://qyapi.weixin.qq.com/cgi-bin/media/upload?access_token=" & AccessToken & "&type=" & Type
+        Dim ReturnData() As Byte = Cli.UploadFile(url, FileName)
+        Dim str As String = System.Text.Encoding.Default.GetString(ReturnData)
+        UploadMedia = GetSubString(GetSubString(str, ",", 2), ":", 2)
+        UploadMedia = Mid(UploadMedia, 2, Len(UploadMedia) - 2)
+        Cli.Dispose() : Cli = Nothing
+        If MyFile <> "" Then System.IO.File.Delete(MyFile)
+    End Function
+    ''' <summary>下载保存媒体资源</summary>
+    Public Sub DownloadMedia(ByVal MediaID As String, ByVal SaveFileName As String)
+        GetAccessToken()
+        Dim url As String = "https://qyapi.weixin.qq.com/cgi-bin/media/get?access_token=" & AccessToken & "&media_id=" & MediaID
+        Dim Cli As New System.Net.WebClient
+        Cli.DownloadFile(url, SaveFileName)
+        Cli.Dispose() : Cli = Nothing
+    End Sub
+    ''' <summary>下载保存媒体资源</summary>
+    Public Function DownloadMedia(ByVal MediaID As String) As Byte()
+        GetAccessToken()
+        Dim url As String = "https://qyapi.weixin.qq.com/cgi-bin/media/get?access_token=" & AccessToken & "&media_id=" & MediaID
+        Dim Cli As New System.Net.WebClient
+        DownloadMedia = Cli.DownloadData(url)
+        Cli.Dispose() : Cli = Nothing
+    End Function
+
+    ''' <summary>生成需要发送的消息</summary>
+    Public DirectSend As Boolean = False
+    Public SenderAgent As String
+    Public Cur_MessageID As String
+    Public Cur_MediaID As String
+    Public Function BuildSendMsg(ByVal SendMsg As String, ByVal UserID As String, ByVal Para As String) As SendBaseMessage
+        BuildSendMsg = Nothing
+
+        Dim n As Integer = SendMsg.IndexOf(":")
+        Select Case SendMsg.Substring(0, n)
+            Case "message"
+                Dim MsgRow As DataRow = m_Connection.GetSingleRow("Select FMsgID,FMediaID,FMsgContent,FUploadDate from t_weixin_messages where FMsgID='" & SQLEncode(SendMsg.Substring(n + 1)) & "'")
+                If Not MsgRow Is Nothing Then
+                    If IsDBNull(MsgRow("FUploadDate")) Then
+                        If MsgRow("FMediaID") = "" Then
+                            Cur_MessageID = MsgRow("FMsgID")
+                            Cur_MediaID = ""
+                        Else
+                            Cur_MessageID = ""
+                            Cur_MediaID = MsgRow("FMediaID")
+                        End If
+                    Else
+                        If MsgRow("FMediaID") <> "" AndAlso DateDiff(DateInterval.Second, CDate(MsgRow("FUploadDate")), Now()) < 3 * 24 * 60 * 60 Then
+                            Cur_MessageID = ""
+                            Cur_MediaID = MsgRow("FMediaID")
+                        Else
+                            Cur_MessageID = MsgRow("FMsgID")
+                            Cur_MediaID = ""
+                        End If
+                    End If
+                    Try
+                        BuildSendMsg = BuildSendMsg(MsgRow("FMsgContent"), UserID, Para)
+                    Catch ex As Exception
+                        BuildSendMsg = BuildSendMsg("text:text:" & ex.Message, "", "")
+                    End Try
+                    Cur_MessageID = ""
+                    Cur_MediaID = ""
+                End If
+            Case "text"
+                BuildSendMsg = New SendTextMessage
+                SendMsg = SendMsg.Substring(n + 1)
+                n = SendMsg.IndexOf(":")
+                Select Case SendMsg.Substring(0, n)
+                    Case "text"
+                        DirectCast(BuildSendMsg, SendTextMessage).text.content = SetContent(SendMsg.Substring(n + 1), UserID, Para)
+                    Case "fc"
+                        Dim FuncName As String = SendMsg.Substring(n + 1)
+                        If FuncName.IndexOf(".") = -1 Then
+                            FuncName = "dbo." & FuncName
+                        End If
+                        Dim m_Return As String = ""
+                        Try
+                            m_Return = m_Connection.GetSingleValue("Select " & FuncName & "('" & SQLEncode(UserID) & "','" & SQLEncode(Para) & "')")
+                        Catch ex As Exception
+                            m_Return = ex.Message
+                        End Try
+                        DirectCast(BuildSendMsg, SendTextMessage).text.content = m_Return
+                    Case "sp"
+                        Dim ProcName As String = SendMsg.Substring(n + 1)
+                        Try
+                            Dim sCmd As SqlClient.SqlCommand = m_Connection.NewCommand(ProcName)
+                            sCmd.Connection = m_Connection.Connection
+                            sCmd.CommandType = CommandType.StoredProcedure
+                            SqlClient.SqlCommandBuilder.DeriveParameters(sCmd)
+                            Dim n1 As Integer = 0
+                            For n2 As Integer = 0 To sCmd.Parameters.Count - 1
+                                If sCmd.Parameters(n2).Direction = ParameterDirection.Input Or sCmd.Parameters(n2).Direction = ParameterDirection.InputOutput Then
+                                    If n1 = 0 Then
+                                        sCmd.Parameters(n2).Value = UserID
+                                    Else
+                                        sCmd.Parameters(n2).Value = Para
+                                    End If
+                                    n1 = n1 + 1
+                                End If
+                            Next
+                            Dim m_DataTable As New DataTable
+                            Dim m_Adapter As SqlClient.SqlDataAdapter = m_Connection.NewDataAdapter(sCmd)
+                            sCmd.CommandTimeout = 600
+                            m_Adapter.Fill(m_DataTable)
+                            If m_DataTable.Rows.Count > 0 Then
+                                DirectCast(BuildSendMsg, SendTextMessage).text.content = m_DataTable.Rows(0)(0)
+                            End If
+                            sCmd.Dispose() : sCmd = Nothing
+                            m_Adapter.Dispose() : m_Adapter = Nothing
+                            m_DataTable.Dispose() : m_DataTable = Nothing
+                        Catch ex As Exception
+                            DirectCast(BuildSendMsg, SendTextMessage).text.content = ex.Message
+                        End Try
+                End Select
+            Case "image"
+                Dim m_MediaID As String
+                If Cur_MediaID = "" Then
+                    m_MediaID = UploadMedia(SendMsg.Substring(n + 1), "image")
+                    If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & m_MediaID & "',FUploadDate=getdate() where FMsgID='" & Cur_MessageID & "'")
+                Else
+                    m_MediaID = Cur_MediaID
+                End If
+                If m_MediaID <> "" Then
+                    BuildSendMsg = New SendImageMessage
+                    DirectCast(BuildSendMsg, SendImageMessage).image.media_id = m_MediaID
+                End If
+            Case "news"
+                SendMsg = SendMsg.Substring(n + 1)
+                Dim _nCount As Integer = GetSubStringN(SendMsg, vbTab & " " & vbTab)
+                Dim _newsList(_nCount - 1) As News
+                For n1 As Integer = 1 To _nCount
+                    Dim m_Row As String = GetSubString(SendMsg, vbTab & " " & vbTab, n1)
+                    Dim r As String() = Split(m_Row, vbTab)
+                    Dim m_News As New News
+                    With m_News
+                        .title = SetContent(r(0), UserID, Para)
+                        .description = SetContent(r(1), UserID, Para)
+                        .picurl = SetContent(r(2), UserID, Para)
+                        .url = SetContent(r(3), UserID, Para)
+                    End With
+                    _newsList(n1 - 1) = m_News
+                Next
+                BuildSendMsg = New SendNewsMessage
+                DirectCast(BuildSendMsg, SendNewsMessage).news.articles = _newsList
+            Case "voice"
+                Dim m_FileName As String = SendMsg.Substring(n + 1)
+                If m_FileName <> "" AndAlso System.IO.File.Exists(m_FileName) Then
+                    Dim m_MediaID As String
+                    If Cur_MediaID = "" Then
+                        m_MediaID = UploadMedia(m_FileName, "voice")
+                        If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & m_MediaID & "',FUploadDate=getdate() where FMsgID='" & Cur_MessageID & "'")
+                    Else
+                        m_MediaID = Cur_MediaID
+                    End If
+                    If m_MediaID <> "" Then
+                        BuildSendMsg = New SendVoiceMessage
+                        DirectCast(BuildSendMsg, SendVoiceMessage).voice.media_id = m_MediaID
+                    End If
+                End If
+            Case "video"
+                SendMsg = SendMsg.Substring(n + 1)
+                Dim m_FileName As String = GetSubString(SendMsg, vbTab, 3)
+                If m_FileName <> "" AndAlso System.IO.File.Exists(m_FileName) Then
+                    Dim m_MediaID As String
+                    If Cur_MediaID = "" Then
+                        m_MediaID = UploadMedia(m_FileName, "video")
+                        If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & m_MediaID & "',FUploadDate=getdate() where FMsgID='" & Cur_MessageID & "'")
+                    Else
+                        m_MediaID = Cur_MediaID
+                    End If
+                    If m_MediaID <> "" Then
+                        BuildSendMsg = New SendVideoMessage
+                        With DirectCast(BuildSendMsg, SendVideoMessage).video
+                            .media_id = m_MediaID
+                            .title = SetContent(GetSubString(SendMsg, vbTab, 1), UserID, Para)
+                            .description = SetContent(GetSubString(SendMsg, vbTab, 2), UserID, Para)
+                        End With
+                    End If
+                End If
+            Case "file"
+                Dim m_FileName As String = SendMsg.Substring(n + 1)
+                If m_FileName <> "" AndAlso System.IO.File.Exists(m_FileName) Then
+                    Dim m_MediaID As String = ""
+                    If Cur_MediaID = "" Then
+                        m_MediaID = UploadMedia(m_FileName, "file")
+                        If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & m_MediaID & "',FUploadDate=getdate() where FMsgID='" & Cur_MessageID & "'")
+                    Else
+                        m_MediaID = Cur_MediaID
+                    End If
+                    If m_MediaID <> "" Then
+                        BuildSendMsg = New SendFileMessage
+                        DirectCast(BuildSendMsg, SendFileMessage).file.media_id = m_MediaID
+                    End If
+                End If
+            Case "mpnews"
+                BuildSendMsg = New SendMpNewsMessage
+                SendMsg = SendMsg.Substring(n + 1)
+                Dim _nCount As Integer = GetSubStringN(SendMsg, vbTab & " " & vbTab)
+                Dim _mpnewsList(_nCount - 1) As mpNews
+                For n1 As Integer = 1 To _nCount
+                    Dim m_Row As String = GetSubString(SendMsg, vbTab & " " & vbTab, n1)
+                    Dim r As String() = Split(m_Row, vbTab)
+                    Dim m_mpNews As New mpNews
+                    With m_mpNews
+                        .title = SetContent(r(0), UserID, Para)
+                        Dim m_MediaID As String = ""
+                        If Cur_MediaID = "" Then
+                            m_MediaID = UploadMedia(r(1), "image")
+                            If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & m_MediaID & "',FUploadDate=getdate() where FMsgID='" & Cur_MessageID & "'")
+                        Else
+                            m_MediaID = Cur_MediaID
+                        End If
+                        .thumb_media_id = m_MediaID
+                        .show_cover_pic = r(2)
+                        .digest = r(3)
+                        .author = r(4)
+                        .content_source_url = SetContent(r(5), UserID, Para)
+                        .content = r(6)
+                    End With
+                    _mpnewsList(n1 - 1) = m_mpNews
+                Next
+                With DirectCast(BuildSendMsg, SendMpNewsMessage).mpnews
+                    .articles = _mpnewsList
+                End With
+        End Select
+    End Function
+
+    ''' <summary>生成需要发送的消息集合</summary>
+    Public Function BuildRespMsg(ByVal RespMsg As String, ByVal UserID As String, ByVal Para As String) As ResponseBaseMessage
+        BuildRespMsg = Nothing
+
+        Dim n As Integer = RespMsg.IndexOf(":")
+        Select Case RespMsg.Substring(0, n)
+            Case "message"
+                Dim MsgRow As DataRow = m_Connection.GetSingleRow("Select FMsgID,FMediaID,FMsgContent,FUploadDate from t_weixin_messages where FMsgID='" & SQLEncode(RespMsg.Substring(n + 1)) & "'")
+                If Not MsgRow Is Nothing Then
+                    If IsDBNull(MsgRow("FUploadDate")) Then
+                        If MsgRow("FMediaID") = "" Then
+                            Cur_MessageID = MsgRow("FMsgID")
+                            Cur_MediaID = ""
+                        Else
+                            Cur_MessageID = ""
+                            Cur_MediaID = MsgRow("FMediaID")
+                        End If
+                    Else
+                        If MsgRow("FMediaID") <> "" AndAlso DateDiff(DateInterval.Second, CDate(MsgRow("FUploadDate")), Now()) < 3 * 24 * 60 * 60 Then
+                            Cur_MessageID = ""
+                            Cur_MediaID = MsgRow("FMediaID")
+                        Else
+                            Cur_MessageID = MsgRow("FMsgID")
+                            Cur_MediaID = ""
+                        End If
+                    End If
+                    Try
+                        BuildRespMsg = BuildRespMsg(MsgRow("FMsgContent"), UserID, Para)
+                    Catch ex As Exception
+                        BuildRespMsg = BuildRespMsg("text:text:" & ex.Message, "", "")
+                    End Try
+                    Cur_MessageID = ""
+                    Cur_MediaID = ""
+                End If
+            Case "text"
+                BuildRespMsg = New ResponseTextMessage
+                RespMsg = RespMsg.Substring(n + 1)
+                n = RespMsg.IndexOf(":")
+                Select Case RespMsg.Substring(0, n)
+                    Case "text"
+                        DirectCast(BuildRespMsg, ResponseTextMessage).Content = SetContent(RespMsg.Substring(n + 1), UserID, Para)
+                    Case "fc"
+                        Dim FuncName As String = RespMsg.Substring(n + 1)
+                        If FuncName.IndexOf(".") = -1 Then
+                            FuncName = "dbo." & FuncName
+                        End If
+                        Dim m_Return As String = ""
+                        Try
+                            m_Return = m_Connection.GetSingleValue("Select " & FuncName & "('" & SQLEncode(UserID) & "','" & SQLEncode(Para) & "')")
+                        Catch ex As Exception
+                            m_Return = ex.Message
+                        End Try
+                        DirectCast(BuildRespMsg, ResponseTextMessage).Content = m_Return
+                    Case "sp"
+                        Dim ProcName As String = RespMsg.Substring(n + 1)
+                        Try
+                            Dim sCmd As SqlClient.SqlCommand = m_Connection.NewCommand(ProcName)
+                            sCmd.Connection = m_Connection.Connection
+                            sCmd.CommandType = CommandType.StoredProcedure
+                            SqlClient.SqlCommandBuilder.DeriveParameters(sCmd)
+                            Dim n1 As Integer = 0
+                            For n2 As Integer = 0 To sCmd.Parameters.Count - 1
+                                If sCmd.Parameters(n2).Direction = ParameterDirection.Input Or sCmd.Parameters(n2).Direction = ParameterDirection.InputOutput Then
+                                    If n1 = 0 Then
+                                        sCmd.Parameters(n2).Value = UserID
+                                    Else
+                                        sCmd.Parameters(n2).Value = Para
+                                    End If
+                                    n1 = n1 + 1
+                                End If
+                            Next
+                            Dim m_DataTable As New DataTable
+                            Dim m_Adapter As SqlClient.SqlDataAdapter = m_Connection.NewDataAdapter(sCmd)
+                            sCmd.CommandTimeout = 600
+                            m_Adapter.Fill(m_DataTable)
+                            If m_DataTable.Rows.Count > 0 Then
+                                DirectCast(BuildRespMsg, ResponseTextMessage).Content = m_DataTable.Rows(0)(0)
+                            End If
+                            sCmd.Dispose() : sCmd = Nothing
+                            m_Adapter.Dispose() : m_Adapter = Nothing
+                            m_DataTable.Dispose() : m_DataTable = Nothing
+                        Catch ex As Exception
+                            DirectCast(BuildRespMsg, ResponseTextMessage).Content = ex.Message
+                        End Try
+                End Select
+            Case "image"
+                Dim m_MediaID As String
+                If Cur_MediaID = "" Then
+                    m_MediaID = UploadMedia(RespMsg.Substring(n + 1), "image")
+                    If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & m_MediaID & "',FUploadDate=getdate() where FMsgID='" & Cur_MessageID & "'")
+                Else
+                    m_MediaID = Cur_MediaID
+                End If
+                If m_MediaID <> "" Then
+                    BuildRespMsg = New ResponseImageMessage
+                    DirectCast(BuildRespMsg, ResponseImageMessage).MediaId = m_MediaID
+                End If
+            Case "news"
+                RespMsg = RespMsg.Substring(n + 1)
+                Dim _nCount As Integer = GetSubStringN(RespMsg, vbTab & " " & vbTab)
+                Dim _newsList(_nCount - 1) As News
+                For n1 As Integer = 0 To _nCount - 1
+                    Dim m_Row As String = GetSubString(RespMsg, vbTab & " " & vbTab, n1 + 1)
+                    Dim r As String() = Split(m_Row, vbTab)
+                    _newsList(n1) = New News
+                    _newsList(n1).title = SetContent(r(0), UserID, Para)
+                    _newsList(n1).description = SetContent(r(1), UserID, Para)
+                    _newsList(n1).picurl = SetContent(r(2), UserID, Para)
+                    _newsList(n1).url = SetContent(r(3), UserID, Para)
+                Next
+                BuildRespMsg = New ResponseNewsMessage
+                DirectCast(BuildRespMsg, ResponseNewsMessage).articles = _newsList
+            Case "voice"
+                Dim m_FileName As String = RespMsg.Substring(n + 1)
+                If m_FileName <> "" AndAlso System.IO.File.Exists(m_FileName) Then
+                    Dim m_MediaID As String
+                    If Cur_MediaID = "" Then
+                        m_MediaID = UploadMedia(m_FileName, "voice")
+                        If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & m_MediaID & "',FUploadDate=getdate() where FMsgID='" & Cur_MessageID & "'")
+                    Else
+                        m_MediaID = Cur_MediaID
+                    End If
+                    If m_MediaID <> "" Then
+                        BuildRespMsg = New ResponseVoiceMessage
+                        DirectCast(BuildRespMsg, ResponseVoiceMessage).MediaId = m_MediaID
+                    End If
+                End If
+            Case "video"
+                RespMsg = RespMsg.Substring(n + 1)
+                Dim m_FileName As String = GetSubString(RespMsg, vbTab, 3)
+                If m_FileName <> "" AndAlso System.IO.File.Exists(m_FileName) Then
+                    Dim m_MediaID As String
+                    If Cur_MediaID = "" Then
+                        m_MediaID = UploadMedia(m_FileName, "video")
+                        If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & m_MediaID & "',FUploadDate=getdate() where FMsgID='" & Cur_MessageID & "'")
+                    Else
+                        m_MediaID = Cur_MediaID
+                    End If
+                    If m_MediaID <> "" Then
+                        BuildRespMsg = New ResponseVideoMessage
+                        With DirectCast(BuildRespMsg, ResponseVideoMessage)
+                            .MediaId = m_MediaID
+                            .Title = SetContent(GetSubString(RespMsg, vbTab, 1), UserID, Para)
+                            .Description = SetContent(GetSubString(RespMsg, vbTab, 2), UserID, Para)
+                            m_FileName = GetSubString(RespMsg, vbTab, 4)
+                            If m_FileName <> "" AndAlso System.IO.File.Exists(m_FileName) Then
+                                .ThumbMediaId = UploadMedia(m_FileName, "thumb")
+                            End If
+                        End With
+                    End If
+                End If
+            Case "mpnews"
+                BuildRespMsg = New ResponseMpNewsMessage
+                RespMsg = RespMsg.Substring(n + 1)
+                Dim _nCount As Integer = GetSubStringN(RespMsg, vbTab & " " & vbTab)
+                Dim _mpnewsList(_nCount - 1) As mpNews
+                For n1 As Integer = 1 To _nCount
+                    Dim m_Row As String = GetSubString(RespMsg, vbTab & " " & vbTab, n1)
+                    Dim r As String() = Split(m_Row, vbTab)
+                    Dim m_mpNews As New mpNews
+                    With m_mpNews
+                        .title = SetContent(r(0), UserID, Para)
+                        Dim m_MediaID As String = ""
+                        If Cur_MediaID = "" Then
+                            m_MediaID = UploadMedia(r(1), "image")
+                            If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & m_MediaID & "',FUploadDate=getdate() where FMsgID='" & Cur_MessageID & "'")
+                        Else
+                            m_MediaID = Cur_MediaID
+                        End If
+                        .thumb_media_id = m_MediaID
+                        .show_cover_pic = r(2)
+                        .digest = r(3)
+                        .author = r(4)
+                        .content_source_url = SetContent(r(5), UserID, Para)
+                        .content = r(6)
+                    End With
+                    _mpnewsList(n1 - 1) = m_mpNews
+                Next
+                With DirectCast(BuildRespMsg, ResponseMpNewsMessage).mpnews
+                    .articles = _mpnewsList
+                End With
+        End Select
+    End Function
+
+    Private Function SetContent(ByVal Content As String, ByVal UserID As String, ByVal Para As String) As String
+        Dim n As Integer = Content.IndexOf("[")
+        Do While n >= 0
+            Dim n1 As Integer = Content.IndexOf("]", n + 1)
+            Dim m_Value As String = ""
+            If n1 > n Then
+                Dim m_Name As String = Content.Substring(n + 1, n1 - n - 1)
+                Select Case LCase(m_Name)
+                    Case "userid"
+                        m_Value = UserID
+                    Case "para"
+                        m_Value = Para
+                End Select
+                Content = Content.Substring(0, n) & m_Value & Content.Substring(n1 + 1)
+            End If
+            n = Content.IndexOf("[", n + Len(m_Value))
+        Loop
+        Return Content
+    End Function
+End Module
