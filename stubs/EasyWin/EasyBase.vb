@@ -1,0 +1,305 @@
+' Stand-in for the maker's framework Easy.Win (not available): Easy.Win.EasyBase -- the basic-data manager
+' (item classes of t_ItemClass, each kept in the table FSQLTableName), item editing, selection dialogs and the
+' department tree, with the events it raises (delete, import, field change, save, help, about).
+Namespace Easy.Win.EasyBase
+
+    Public Class EasyBase
+        Public Connection As Easy.Win.EasyDBConnection
+        Public UserID As Integer
+        Public StatusBarStatePanel As Object
+        Private m_Event As New EventHandler
+        Public ReadOnly Property EventHandler As EventHandler
+            Get
+                Return m_Event
+            End Get
+        End Property
+
+        Private Function TableOf(ByVal ItemClassID As String) As String
+            Return CStr(Easy.Win.EasyFC.IsNull(Connection.GetSingleValue("Select FSQLTableName from t_ItemClass Where FItemClassID=" & Q(ItemClassID)), ""))
+        End Function
+
+        ' The SELECT of an item class's table (alias t).
+        Public Function GetBasicSQL(ByVal ItemClassID As String, Optional ByVal WithDisabled As Boolean = True) As String
+            Return "Select t.* from " & TableOf(ItemClassID) & " t" & If(WithDisabled, "", " Where IsNull(t.FDisabled,0)=0")
+        End Function
+
+        ' The basic-data manager: item classes on the tool bar's list, the chosen class's items in the grid.
+        Public Sub Show(Optional ByVal Owner As Form = Nothing)
+            Dim f As New FrameworkForm("基础资料管理")
+            f.Name = "frmBaseMgr"
+            Dim Classes As DataTable = Connection.GetDataTable("Select FItemClassID,FName,FSQLTableName from t_ItemClass order by FItemClassID")
+            Dim cbo As New ToolStripComboBox("cboItemClass")
+            cbo.DropDownStyle = ComboBoxStyle.DropDownList
+            For Each r As DataRow In Classes.Rows
+                cbo.Items.Add(r("FItemClassID") & " " & r("FName"))
+            Next
+            f.ToolBar.Items.Add(cbo)
+            Dim ClassID As Func(Of String) = Function() If(cbo.SelectedIndex < 0, "", CStr(Classes.Rows(cbo.SelectedIndex)("FItemClassID")))
+            Dim Reload As Action = Sub()
+                                       If ClassID() <> "" Then f.ShowTable(Connection.GetDataTable(GetBasicSQL(ClassID())))
+                                   End Sub
+            AddHandler cbo.SelectedIndexChanged, Sub() Reload()
+            f.AddButton("cmdEdit", "修改", Sub()
+                                               If f.Grid.CurrentRow IsNot Nothing Then
+                                                   BasicItemEdit(ClassID(), f.Grid.CurrentRow.Cells("FID").Value, Nothing, True)
+                                                   Reload()
+                                               End If
+                                           End Sub)
+            f.AddButton("cmdDelete", "删除", Sub()
+                                                 If f.Grid.CurrentRow IsNot Nothing Then
+                                                     DeleteItem(ClassID(), CInt(f.Grid.CurrentRow.Cells("FID").Value))
+                                                     Reload()
+                                                 End If
+                                             End Sub)
+            f.AddButton("cmdHelp", "帮助", Sub()
+                                               Dim e As New EventHandler.CommandClickEventArgs("cmdHelp")
+                                               m_Event.RaiseOnHelpClick(Me, e)
+                                           End Sub)
+            f.AddButton("cmdAbout", "关于", Sub()
+                                                Dim e As New EventHandler.CommandClickEventArgs("cmdAbout")
+                                                m_Event.RaiseOnAboutClick(Me, e)
+                                            End Sub)
+            If cbo.Items.Count > 0 Then cbo.SelectedIndex = 0
+            f.ShowDialog(Owner)
+            f.Dispose()
+        End Sub
+
+        ' Deletes an item inside a transaction; BasicAfterDelete may cancel it.
+        Public Function DeleteItem(ByVal ItemClassID As String, ByVal ItemID As Integer) As Boolean
+            Connection.BeginTrans()
+            Try
+                Connection.Execute("Delete from " & TableOf(ItemClassID) & " Where FID=" & ItemID)
+                Dim e As New EventHandler.BasicDeleteEventArgs(ItemClassID, ItemID, False)
+                m_Event.RaiseBasicAfterDelete(Me, e)
+                If e.Cancel Then
+                    If Connection.TransBegined Then Connection.RollbackTrans()
+                    Return False
+                End If
+                Connection.CommitTrans()
+                Return True
+            Catch ex As Exception
+                If Connection.TransBegined Then Connection.RollbackTrans()
+                MsgBox("删除失败：" & ex.Message, MsgBoxStyle.Exclamation)
+                Return False
+            End Try
+        End Function
+
+        ' Adds items from rows of Items (columns named as the class table's fields); each new item is announced.
+        Public Sub ImportItems(ByVal ItemClassID As String, ByVal Items As DataTable)
+            Dim Table As String = TableOf(ItemClassID)
+            For Each r As DataRow In Items.Rows
+                Dim Cols As New List(Of String), Vals As New List(Of String)
+                For Each c As DataColumn In Items.Columns
+                    Cols.Add(c.ColumnName)
+                    Vals.Add(Q(r(c)))
+                Next
+                Connection.Execute("Insert Into " & Table & "(" & String.Join(",", Cols.ToArray()) & ") Values(" & String.Join(",", Vals.ToArray()) & ")")
+                Dim ID As Integer = CInt(Connection.GetSingleValue("Select max(FID) from " & Table))
+                m_Event.RaiseOnImportBasicDataItemComplete(Me, New EventHandler.OnImportBasicDataItemCompleteEventArgs(ItemClassID, ID))
+            Next
+        End Sub
+
+        ' The item card: one text field for each column; a changed field raises BasicItemPropChanged, 确定 saves.
+        Public Sub BasicItemEdit(ByVal ItemClassID As String, ByVal ItemID As Object, Optional ByVal Grid As Object = Nothing, Optional ByVal Modal As Boolean = True)
+            Dim Table As String = TableOf(ItemClassID)
+            Dim Row As DataRow = Connection.GetSingleRow("Select * from " & Table & " Where FID=" & CInt(Val(ItemID)))
+            If Row Is Nothing Then Exit Sub
+            Dim f As New FieldsForm("资料卡片")
+            f.Name = "frmBasicItemEdit"
+            Dim Editor As New DataEditor(f)
+            For Each c As DataColumn In Row.Table.Columns
+                Dim t As TextBox = f.AddField(c.ColumnName, c.ColumnName, CStr(Easy.Win.EasyFC.IsNull(Row(c), "")))
+                If c.ColumnName.ToUpper() = "FID" Then t.ReadOnly = True
+                Dim Old As String = t.Text
+                AddHandler t.Validated, Sub()
+                                            If t.Text <> Old Then
+                                                m_Event.RaiseBasicItemPropChanged(Me, New EventHandler.BasicItemPropChangedEventArgs(ItemClassID, c.ColumnName, t.Text, Editor))
+                                                Old = t.Text
+                                            End If
+                                        End Sub
+            Next
+            AddHandler f.Accept, Sub(s As Object, e As System.ComponentModel.CancelEventArgs)
+                                     Dim Sets As New List(Of String)
+                                     For Each c As DataColumn In Row.Table.Columns
+                                         If c.ColumnName.ToUpper() <> "FID" Then
+                                             Dim v As String = f.Field(c.ColumnName).Text
+                                             Sets.Add(c.ColumnName & "=" & If(v = "", "NULL", Q(v)))
+                                         End If
+                                     Next
+                                     Try
+                                         Connection.Execute("Update " & Table & " Set " & String.Join(",", Sets.ToArray()) & " Where FID=" & CInt(Val(ItemID)))
+                                         m_Event.RaiseBasicAfterSave(Me, New EventHandler.BasicSaveEventArgs(ItemClassID, CInt(Val(ItemID)), EventHandler.EditModeEnum.Modify))
+                                     Catch ex As Exception
+                                         e.Cancel = True
+                                         f.lblMessage.Text = ex.Message
+                                     End Try
+                                 End Sub
+            f.ShowDialog()
+            f.Dispose()
+        End Sub
+
+        ' A selection window over Table's rows meeting Where; returns the chosen rows (Nothing when cancelled).
+        Public Function BaseSelect(ByVal Table As String, ByVal Where As String, Optional ByVal CheckedWhere As String = "", Optional ByVal Multi As Boolean = True) As DataTable
+            Dim t As DataTable = Connection.GetDataTable("Select * from " & Table & If(Where <> "", " Where " & Where, ""))
+            Dim f As New FrameworkForm("选择")
+            f.Name = "frmBaseSelect"
+            t.Columns.Add("FSelected", GetType(Boolean)).SetOrdinal(0)
+            Dim Checked As New List(Of Object)
+            If CheckedWhere <> "" Then
+                For Each r As DataRow In Connection.GetDataTable("Select FID from " & Table & " Where " & CheckedWhere).Rows
+                    Checked.Add(r(0))
+                Next
+            End If
+            For Each r As DataRow In t.Rows
+                r("FSelected") = Checked.Contains(r("FID"))
+            Next
+            f.ShowTable(t)
+            f.Grid.ReadOnly = False
+            f.AddButton("cmdOK", "确定", Sub()
+                                             f.Grid.EndEdit()
+                                             f.DialogResult = DialogResult.OK
+                                         End Sub)
+            If f.ShowDialog() <> DialogResult.OK Then Return Nothing
+            Dim Result As DataTable = t.Clone()
+            For Each r As DataRow In t.Rows
+                If CBool(r("FSelected")) Then Result.ImportRow(r)
+            Next
+            Result.Columns.Remove("FSelected")
+            f.Dispose()
+            Return Result
+        End Function
+
+        ' A single-choice window; returns the chosen row's FID, or 0.
+        Public Function BaseSelectSingle(ByVal Table As String, ByVal Where As String, Optional ByVal OrderBy As String = "", Optional ByVal DefaultID As Integer = 0, Optional ByVal Owner As Object = Nothing, Optional ByVal b As Boolean = True, Optional ByVal Columns As String = "") As Integer
+            Dim f As New FrameworkForm("选择")
+            f.Name = "frmBaseSelectSingle"
+            f.ShowTable(Connection.GetDataTable("Select * from " & Table & If(Where <> "", " Where " & Where, "") & If(OrderBy <> "", " Order by " & OrderBy, "")))
+            f.AddButton("cmdOK", "确定", Sub() f.DialogResult = DialogResult.OK)
+            Dim ID As Integer = 0
+            If f.ShowDialog() = DialogResult.OK AndAlso f.Grid.CurrentRow IsNot Nothing Then ID = CInt(f.Grid.CurrentRow.Cells("FID").Value)
+            f.Dispose()
+            Return ID
+        End Function
+    End Class
+
+    ' The item card's fields, as the events see them.
+    Public Class DataEditor
+        Private m_Form As FieldsForm
+        Friend Sub New(ByVal Form As FieldsForm)
+            m_Form = Form
+        End Sub
+        Public Property ItemValue(ByVal FieldName As String) As Object
+            Get
+                Return m_Form.Field(FieldName).Text
+            End Get
+            Set(ByVal Value As Object)
+                m_Form.Field(FieldName).Text = CStr(Value)
+            End Set
+        End Property
+    End Class
+
+    ' The department tree of the payroll screens: nodes with a group key (FNodeKey).
+    Public Class BasicNodeTreeView
+        Inherits TreeView
+        Public Event AfterLoadRoot(ByVal sender As Object, ByVal e As System.EventArgs)
+        ' The FNodeKey of the selected department node (its Name), "" for a node that is no department.
+        Public ReadOnly Property SelectedGroupNodeKey As String
+            Get
+                If SelectedNode Is Nothing OrElse SelectedNode.Parent Is Nothing Then Return ""
+                Return SelectedNode.Name
+            End Get
+        End Property
+    End Class
+
+    Public Class EventHandler
+        Public Enum EditModeEnum
+            Add = 0
+            Modify = 1
+        End Enum
+        Public Class CommandClickEventArgs
+            Inherits System.EventArgs
+            Public CommandName As String
+            Public UnDoDefault As Boolean
+            Public Sub New(ByVal CommandName As String)
+                Me.CommandName = CommandName
+            End Sub
+        End Class
+        Public Class BasicDeleteEventArgs
+            Inherits System.EventArgs
+            Public ReadOnly ItemClassID As String
+            Public ReadOnly ItemID As Integer
+            Public ReadOnly LogicDelete As Boolean
+            Public Cancel As Boolean
+            Public Sub New(ByVal ItemClassID As String, ByVal ItemID As Integer, ByVal LogicDelete As Boolean)
+                Me.ItemClassID = ItemClassID
+                Me.ItemID = ItemID
+                Me.LogicDelete = LogicDelete
+            End Sub
+        End Class
+        Public Class AssistantUnDeleteEventArgs
+            Inherits System.EventArgs
+            Public ItemClassID As String
+            Public ItemID As Integer
+        End Class
+        Public Class BasicSaveEventArgs
+            Inherits System.EventArgs
+            Public ReadOnly ItemClassID As String
+            Public ReadOnly ItemID As Integer
+            Public ReadOnly EditMode As EditModeEnum
+            Public Sub New(ByVal ItemClassID As String, ByVal ItemID As Integer, ByVal EditMode As EditModeEnum)
+                Me.ItemClassID = ItemClassID
+                Me.ItemID = ItemID
+                Me.EditMode = EditMode
+            End Sub
+        End Class
+        Public Class OnImportBasicDataItemCompleteEventArgs
+            Inherits System.EventArgs
+            Public ReadOnly ItemClassID As String
+            Public ReadOnly ItemID As Integer
+            Public Sub New(ByVal ItemClassID As String, ByVal ItemID As Integer)
+                Me.ItemClassID = ItemClassID
+                Me.ItemID = ItemID
+            End Sub
+        End Class
+        Public Class BasicItemPropChangedEventArgs
+            Inherits System.EventArgs
+            Public ReadOnly ItemClassID As String
+            Public ReadOnly FieldName As String
+            Public ReadOnly NewValue As Object
+            Public ReadOnly DataEditor As DataEditor
+            Public Sub New(ByVal ItemClassID As String, ByVal FieldName As String, ByVal NewValue As Object, ByVal DataEditor As DataEditor)
+                Me.ItemClassID = ItemClassID
+                Me.FieldName = FieldName
+                Me.NewValue = NewValue
+                Me.DataEditor = DataEditor
+            End Sub
+        End Class
+
+        Public Event OnHelpClick(ByVal sender As Object, ByVal e As CommandClickEventArgs)
+        Public Event OnAboutClick(ByVal sender As Object, ByVal e As CommandClickEventArgs)
+        Public Event BasicAfterDelete(ByVal sender As Object, ByVal e As BasicDeleteEventArgs)
+        Public Event AssistantAfterUnDelete(ByVal sender As Object, ByVal e As AssistantUnDeleteEventArgs)
+        Public Event BasicAfterSave(ByVal sender As Object, ByVal e As BasicSaveEventArgs)
+        Public Event OnImportBasicDataItemComplete(ByVal sender As Object, ByVal e As OnImportBasicDataItemCompleteEventArgs)
+        Public Event BasicItemPropChanged(ByVal sender As Object, ByVal e As BasicItemPropChangedEventArgs)
+
+        Friend Sub RaiseOnHelpClick(ByVal sender As Object, ByVal e As CommandClickEventArgs)
+            RaiseEvent OnHelpClick(sender, e)
+        End Sub
+        Friend Sub RaiseOnAboutClick(ByVal sender As Object, ByVal e As CommandClickEventArgs)
+            RaiseEvent OnAboutClick(sender, e)
+        End Sub
+        Friend Sub RaiseBasicAfterDelete(ByVal sender As Object, ByVal e As BasicDeleteEventArgs)
+            RaiseEvent BasicAfterDelete(sender, e)
+        End Sub
+        Friend Sub RaiseBasicAfterSave(ByVal sender As Object, ByVal e As BasicSaveEventArgs)
+            RaiseEvent BasicAfterSave(sender, e)
+        End Sub
+        Friend Sub RaiseOnImportBasicDataItemComplete(ByVal sender As Object, ByVal e As OnImportBasicDataItemCompleteEventArgs)
+            RaiseEvent OnImportBasicDataItemComplete(sender, e)
+        End Sub
+        Friend Sub RaiseBasicItemPropChanged(ByVal sender As Object, ByVal e As BasicItemPropChangedEventArgs)
+            RaiseEvent BasicItemPropChanged(sender, e)
+        End Sub
+    End Class
+End Namespace

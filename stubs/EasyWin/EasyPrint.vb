@@ -1,0 +1,223 @@
+' Stand-in for the maker's framework Easy.Win (not available): Easy.Win.EasyPrint -- printing a grid or a bill
+' window as a table of text (print preview window with its events, printing, export to a text file), and the
+' choice of a print template (rows of t_PrintTemplate: FTemplateClass, FItemClassID, FName).
+Namespace Easy.Win.EasyPrint
+
+    Public Enum PrintTemplateClassEnum
+        HR_档案变动 = 1
+    End Enum
+
+    Public Enum PrintTemplateTypeEnum
+        表样 = 0
+        套打 = 1
+    End Enum
+
+    Public Class PrintObject
+        Public obj As Object
+    End Class
+
+    ' The preview window's extra commands.
+    Public Class PreviewCommands
+        Friend ToolBar As ToolStrip
+        Friend Click As Action(Of String)
+        Public Sub AddCommand(ByVal Name As String, ByVal Text As String, ByVal Index As Integer, Optional ByVal Image As Image = Nothing)
+            Dim b As New ToolStripButton(Text, Image)
+            b.Name = Name
+            AddHandler b.Click, Sub() Click(Name)
+            ToolBar.Items.Insert(Math.Min(Index, ToolBar.Items.Count), b)
+        End Sub
+    End Class
+
+    Public Class EasyPrint
+        Public Connection As Easy.Win.EasyDBConnection
+        Public UserID As Integer
+        ' Keep SingleRows grid rows together on a page (payslips).
+        Public SingleRowPrint As Boolean
+        Public SingleRows As Integer = 1
+        Private m_Event As New EventHandler
+        Public ReadOnly Property EventHandler As EventHandler
+            Get
+                Return m_Event
+            End Get
+        End Property
+
+        ' The lines of text of a grid (EasyGrid / report grid: header and rows) or a bill window (its fields).
+        Private Shared Function TextOf(ByVal Data As Object) As List(Of String)
+            Dim Lines As New List(Of String)
+            If Data Is Nothing Then Return Lines
+            If TypeOf Data Is DataGridView Then
+                Dim g As DataGridView = CType(Data, DataGridView)
+                Dim h As New List(Of String)
+                For Each c As DataGridViewColumn In g.Columns
+                    If c.Visible Then h.Add(c.HeaderText)
+                Next
+                Lines.Add(String.Join(vbTab, h.ToArray()))
+                For Each r As DataGridViewRow In g.Rows
+                    Dim v As New List(Of String)
+                    For Each c As DataGridViewColumn In g.Columns
+                        If c.Visible Then v.Add(CStr(Easy.Win.EasyFC.IsNull(r.Cells(c.Index).Value, "")))
+                    Next
+                    Lines.Add(String.Join(vbTab, v.ToArray()))
+                Next
+            ElseIf TypeOf Data Is Form Then
+                For Each c As Control In CType(Data, Form).Controls
+                    If TypeOf c Is TextBox Then Lines.Add(c.Name & ": " & c.Text)
+                Next
+            Else
+                Dim h As New List(Of String)
+                For i As Integer = 0 To Data.Cols.Count - 1
+                    h.Add(CStr(Data.Cols(i).Caption))
+                Next
+                Lines.Add(String.Join(vbTab, h.ToArray()))
+                For r As Integer = 0 To Data.Rows.Count - 1
+                    Dim v As New List(Of String)
+                    For i As Integer = 0 To Data.Cols.Count - 1
+                        v.Add(CStr(Easy.Win.EasyFC.IsNull(Data.Item(r, i), "")))
+                    Next
+                    Lines.Add(String.Join(vbTab, v.ToArray()))
+                Next
+            End If
+            Return Lines
+        End Function
+
+        Private Function Document(ByVal Title As String, ByVal Data As Object) As System.Drawing.Printing.PrintDocument
+            Dim d As New System.Drawing.Printing.PrintDocument
+            d.DocumentName = Title
+            Dim Lines As List(Of String) = Nothing
+            Dim Index As Integer
+            AddHandler d.BeginPrint, Sub()
+                                         Lines = TextOf(Data)
+                                         Lines.Insert(0, Title)
+                                         Index = 0
+                                     End Sub
+            AddHandler d.PrintPage, Sub(s As Object, e As System.Drawing.Printing.PrintPageEventArgs)
+                                        Dim f As New Font("宋体", 9)
+                                        Dim y As Single = e.MarginBounds.Top
+                                        While Index < Lines.Count AndAlso y + f.Height < e.MarginBounds.Bottom
+                                            e.Graphics.DrawString(Lines(Index).Replace(vbTab, "    "), f, Brushes.Black, e.MarginBounds.Left, y)
+                                            y += f.Height
+                                            Index += 1
+                                        End While
+                                        e.HasMorePages = Index < Lines.Count
+                                    End Sub
+            Return d
+        End Function
+
+        ' Parses the two call shapes: (printID, data, title, ...) and (templateClass, "", title, "", dataWindow[, preview]).
+        Private Shared Sub Args(ByVal a1 As Object, ByVal a2 As Object, ByVal a3 As Object, ByVal a5 As Object, ByRef PrintID As String, ByRef Data As Object, ByRef Title As String, ByRef TypeID As PrintTemplateTypeEnum)
+            If TypeOf a1 Is PrintTemplateClassEnum Then
+                PrintID = CStr(a3) : Data = a5 : Title = CStr(a3) : TypeID = PrintTemplateTypeEnum.套打
+            Else
+                PrintID = CStr(a1) : Data = a2 : Title = CStr(a3) : TypeID = PrintTemplateTypeEnum.表样
+            End If
+        End Sub
+
+        ' The print preview window; PreviewFormLoad may add commands, whose clicks raise PreviewCommandClick.
+        Public Sub Preview(ByVal a1 As Object, ByVal a2 As Object, ByVal a3 As Object, Optional ByVal a4 As Object = Nothing, Optional ByVal a5 As Object = Nothing, Optional ByVal a6 As Object = Nothing, Optional ByVal a7 As Object = Nothing, Optional ByVal a8 As Object = Nothing, Optional ByVal a9 As Object = Nothing)
+            Dim PrintID As String = "", Data As Object = Nothing, Title As String = "", TypeID As PrintTemplateTypeEnum
+            Args(a1, a2, a3, a5, PrintID, Data, Title, TypeID)
+            Dim f As New Form
+            f.Name = "frmPrintPreview"
+            f.Text = "打印预览 - " & Title
+            f.Size = New Size(800, 600)
+            Dim View As New PrintPreviewControl With {.Dock = DockStyle.Fill}
+            View.Document = Document(Title, Data)
+            Dim Bar As New ToolStrip
+            Dim PrintButton As New ToolStripButton("打印")
+            PrintButton.Name = "cmdPrint"
+            AddHandler PrintButton.Click, Sub() Print(a1, a2, a3, a4)
+            Bar.Items.Add(PrintButton)
+            f.Controls.Add(View)
+            f.Controls.Add(Bar)
+            Dim Objects() As PrintObject = {New PrintObject With {.obj = Data}}
+            Dim Commands As New PreviewCommands With {.ToolBar = Bar}
+            Commands.Click = Sub(Name As String)
+                                 Dim e As New EventHandler.PreviewCommandClickEventArgs(TypeID, PrintID, Name, Objects)
+                                 m_Event.RaisePreviewCommandClick(Me, e)
+                                 If e.ReGenerateDocument Then View.InvalidatePreview()
+                             End Sub
+            m_Event.RaisePreviewFormLoad(Me, New EventHandler.PreviewFormLoadEventArgs(TypeID, PrintID, Commands))
+            f.ShowDialog()
+            f.Dispose()
+        End Sub
+
+        Public Sub Print(ByVal a1 As Object, ByVal a2 As Object, ByVal a3 As Object, Optional ByVal a4 As Object = Nothing, Optional ByVal a5 As Object = Nothing, Optional ByVal a6 As Object = Nothing)
+            Dim PrintID As String = "", Data As Object = Nothing, Title As String = "", TypeID As PrintTemplateTypeEnum
+            Args(a1, a2, a3, a5, PrintID, Data, Title, TypeID)
+            Try
+                Document(Title, Data).Print()
+            Catch ex As Exception
+                MsgBox("打印失败：" & ex.Message, MsgBoxStyle.Exclamation)
+            End Try
+        End Sub
+
+        ' Writes the grid as tab-separated text into the chosen file.
+        Public Sub ExportData(ByVal Name As String, ByVal a As String, ByVal Grid As Object, Optional ByVal b As Boolean = True, Optional ByVal c As Boolean = True, Optional ByVal Title As String = "")
+            Dim f As New FieldsForm("导出数据")
+            f.Name = "frmExport"
+            f.AddField("txtFile", "文件:", System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), Name & ".txt"))
+            AddHandler f.Accept, Sub(s As Object, e As System.ComponentModel.CancelEventArgs)
+                                     Try
+                                         Dim Lines As List(Of String) = TextOf(Grid)
+                                         Lines.Insert(0, Title)
+                                         System.IO.File.WriteAllLines(f.Field("txtFile").Text, Lines.ToArray(), System.Text.Encoding.UTF8)
+                                     Catch ex As Exception
+                                         e.Cancel = True
+                                         f.lblMessage.Text = ex.Message
+                                     End Try
+                                 End Sub
+            f.ShowDialog()
+            f.Dispose()
+        End Sub
+
+        ' Lets the user choose a print template of the class; returns its name, "" when none is chosen.
+        Public Function PrintFormatSel(ByVal TemplateClass As PrintTemplateClassEnum, ByVal ItemClassID As String, ByVal Owner As Object, ByVal Key As String, Optional ByVal a As Boolean = True) As String
+            Dim f As New FrameworkForm("选择打印格式")
+            f.Name = "frmPrintFormatSel"
+            f.ShowTable(Connection.GetDataTable("Select FName from t_PrintTemplate Where FTemplateClass=" & CInt(TemplateClass) & " And FItemClassID=" & Q(ItemClassID)))
+            f.AddButton("cmdOK", "确定", Sub() f.DialogResult = DialogResult.OK)
+            Dim Name As String = ""
+            If f.ShowDialog() = DialogResult.OK AndAlso f.Grid.CurrentRow IsNot Nothing Then Name = CStr(f.Grid.CurrentRow.Cells("FName").Value)
+            f.Dispose()
+            Return Name
+        End Function
+    End Class
+
+    Public Class EventHandler
+        Public Class PreviewFormLoadEventArgs
+            Inherits System.EventArgs
+            Public ReadOnly PrintTypeID As PrintTemplateTypeEnum
+            Public ReadOnly PrintID As String
+            Public ReadOnly Commands As PreviewCommands
+            Public Sub New(ByVal PrintTypeID As PrintTemplateTypeEnum, ByVal PrintID As String, ByVal Commands As PreviewCommands)
+                Me.PrintTypeID = PrintTypeID
+                Me.PrintID = PrintID
+                Me.Commands = Commands
+            End Sub
+        End Class
+        Public Class PreviewCommandClickEventArgs
+            Inherits System.EventArgs
+            Public ReadOnly PrintTypeID As PrintTemplateTypeEnum
+            Public ReadOnly PrintID As String
+            Public ReadOnly CommandName As String
+            Public ReadOnly PrintObject() As PrintObject
+            Public ReGenerateDocument As Boolean
+            Public Sub New(ByVal PrintTypeID As PrintTemplateTypeEnum, ByVal PrintID As String, ByVal CommandName As String, ByVal PrintObject() As PrintObject)
+                Me.PrintTypeID = PrintTypeID
+                Me.PrintID = PrintID
+                Me.CommandName = CommandName
+                Me.PrintObject = PrintObject
+            End Sub
+        End Class
+
+        Public Event PreviewFormLoad(ByVal sender As Object, ByVal e As PreviewFormLoadEventArgs)
+        Public Event PreviewCommandClick(ByVal sender As Object, ByVal e As PreviewCommandClickEventArgs)
+
+        Friend Sub RaisePreviewFormLoad(ByVal sender As Object, ByVal e As PreviewFormLoadEventArgs)
+            RaiseEvent PreviewFormLoad(sender, e)
+        End Sub
+        Friend Sub RaisePreviewCommandClick(ByVal sender As Object, ByVal e As PreviewCommandClickEventArgs)
+            RaiseEvent PreviewCommandClick(sender, e)
+        End Sub
+    End Class
+End Namespace
