@@ -3,11 +3,15 @@
 ' (DataWindow), the bill batch-processing centre, and the bill events (save, check, uncheck, command, help, about).
 Namespace Easy.Win.EasyBill
 
-    Public Enum FormShowConstants
-        Edit = 0
-        Modal = 1
-        NonModal = 2
-    End Enum
+    ' The bill window's show modes, in a module so that files importing both Easy.Win.EasyBill and
+    ' Easy.Win.EasyReport get the report's FormShowConstants.
+    Public Module BasicModule1
+        Public Enum FormShowConstants
+            Edit = 0
+            Modal = 1
+            NonModal = 2
+        End Enum
+    End Module
 
     Public Enum OperateModeEnum
         新增 = 0
