@@ -15,7 +15,7 @@ Namespace Easy.Win.EasyBase
         End Property
 
         Private Function TableOf(ByVal ItemClassID As String) As String
-            Return CStr(Easy.Win.EasyFC.IsNull(Connection.GetSingleValue("Select FSQLTableName from t_ItemClass Where FItemClassID=" & Q(ItemClassID)), ""))
+            Return CStr(Easy.Win.EasyFC.IsNull(Connection.GetSingleValue("Select FSQLTableName from t_ItemClass Where FItemClassID=@p1", ItemClassID), ""))
         End Function
 
         ' The SELECT of an item class's table (alias t).
@@ -88,12 +88,13 @@ Namespace Easy.Win.EasyBase
         Public Sub ImportItems(ByVal ItemClassID As String, ByVal Items As DataTable)
             Dim Table As String = TableOf(ItemClassID)
             For Each r As DataRow In Items.Rows
-                Dim Cols As New List(Of String), Vals As New List(Of String)
+                Dim Cols As New List(Of String), Names As New List(Of String), Vals As New List(Of Object)
                 For Each c As DataColumn In Items.Columns
                     Cols.Add(c.ColumnName)
-                    Vals.Add(Q(r(c)))
+                    Vals.Add(r(c))
+                    Names.Add("@p" & Vals.Count)
                 Next
-                Connection.Execute("Insert Into " & Table & "(" & String.Join(",", Cols.ToArray()) & ") Values(" & String.Join(",", Vals.ToArray()) & ")")
+                Connection.Execute("Insert Into " & Table & "(" & String.Join(",", Cols.ToArray()) & ") Values(" & String.Join(",", Names.ToArray()) & ")", Vals.ToArray())
                 Dim ID As Integer = CInt(Connection.GetSingleValue("Select max(FID) from " & Table))
                 m_Event.RaiseOnImportBasicDataItemComplete(Me, New EventHandler.OnImportBasicDataItemCompleteEventArgs(ItemClassID, ID))
             Next
@@ -119,15 +120,16 @@ Namespace Easy.Win.EasyBase
                                         End Sub
             Next
             AddHandler f.Accept, Sub(s As Object, e As System.ComponentModel.CancelEventArgs)
-                                     Dim Sets As New List(Of String)
+                                     Dim Sets As New List(Of String), Vals As New List(Of Object)
                                      For Each c As DataColumn In Row.Table.Columns
                                          If c.ColumnName.ToUpper() <> "FID" Then
                                              Dim v As String = f.Field(c.ColumnName).Text
-                                             Sets.Add(c.ColumnName & "=" & If(v = "", "NULL", Q(v)))
+                                             Vals.Add(If(v = "", DBNull.Value, CObj(v)))
+                                             Sets.Add(c.ColumnName & "=@p" & Vals.Count)
                                          End If
                                      Next
                                      Try
-                                         Connection.Execute("Update " & Table & " Set " & String.Join(",", Sets.ToArray()) & " Where FID=" & CInt(Val(ItemID)))
+                                         Connection.Execute("Update " & Table & " Set " & String.Join(",", Sets.ToArray()) & " Where FID=" & CInt(Val(ItemID)), Vals.ToArray())
                                          m_Event.RaiseBasicAfterSave(Me, New EventHandler.BasicSaveEventArgs(ItemClassID, CInt(Val(ItemID)), EventHandler.EditModeEnum.Modify))
                                      Catch ex As Exception
                                          e.Cancel = True

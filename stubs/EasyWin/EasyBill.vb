@@ -91,7 +91,7 @@ Namespace Easy.Win.EasyBill
             If Bill.Connection Is Nothing Then Exit Sub
             Dim t As DataRow = Nothing
             Try
-                t = Bill.Connection.GetSingleRow("Select FName,FUpdateTableName from t_m_form Where FFormID=" & Q(TemplateID))
+                t = Bill.Connection.GetSingleRow("Select FName,FUpdateTableName from t_m_form Where FFormID=@p1", TemplateID)
             Catch
             End Try
             If t Is Nothing Then Exit Sub

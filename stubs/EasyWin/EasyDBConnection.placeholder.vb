@@ -22,13 +22,25 @@ Namespace Easy.Win
         Public Function Execute(ByVal SQL As String) As Integer
             Throw New NotImplementedException()
         End Function
+        Public Function Execute(ByVal SQL As String, ByVal ParamArray Values() As Object) As Integer
+            Throw New NotImplementedException()
+        End Function
         Public Function GetSingleValue(ByVal SQL As String) As Object
+            Throw New NotImplementedException()
+        End Function
+        Public Function GetSingleValue(ByVal SQL As String, ByVal ParamArray Values() As Object) As Object
             Throw New NotImplementedException()
         End Function
         Public Function GetSingleRow(ByVal SQL As String) As DataRow
             Throw New NotImplementedException()
         End Function
+        Public Function GetSingleRow(ByVal SQL As String, ByVal ParamArray Values() As Object) As DataRow
+            Throw New NotImplementedException()
+        End Function
         Public Function GetDataTable(ByVal SQL As String) As DataTable
+            Throw New NotImplementedException()
+        End Function
+        Public Function GetDataTable(ByVal SQL As String, ByVal ParamArray Values() As Object) As DataTable
             Throw New NotImplementedException()
         End Function
         Public Function TableExists(ByVal Name As String) As Boolean

@@ -38,22 +38,22 @@ Namespace Easy.Win.OA
 
         ' Submits QueryID/Period for approval: a pending row of t_OA_Examine. True when submitted.
         Public Shared Function OASubmit(ByVal QueryID As String, ByVal Period As String) As Boolean
-            Cnn().Execute("Insert Into t_OA_Examine(FQueryID,FPeriod,FUserID,FDate,FStatus) Values(" & Q(QueryID) & "," & Q(Period) & "," & s_UserID & "," & Q(Now) & ",0)")
+            Cnn().Execute("Insert Into t_OA_Examine(FQueryID,FPeriod,FUserID,FDate,FStatus) Values(@p1,@p2,@p3,@p4,0)", QueryID, Period, s_UserID, Now)
             Return True
         End Function
 
         Public Shared Sub Examine(ByVal QueryID As String, ByVal Period As String)
-            Cnn().Execute("Update t_OA_Examine Set FStatus=1,FExamineUserID=" & s_UserID & " Where FQueryID=" & Q(QueryID) & " And FPeriod=" & Q(Period))
+            Cnn().Execute("Update t_OA_Examine Set FStatus=1,FExamineUserID=@p1 Where FQueryID=@p2 And FPeriod=@p3", s_UserID, QueryID, Period)
         End Sub
 
         Public Shared Sub UnExamine(ByVal QueryID As String, ByVal Period As String)
-            Cnn().Execute("Update t_OA_Examine Set FStatus=0 Where FQueryID=" & Q(QueryID) & " And FPeriod=" & Q(Period))
+            Cnn().Execute("Update t_OA_Examine Set FStatus=0 Where FQueryID=@p1 And FPeriod=@p2", QueryID, Period)
         End Sub
 
         Public Shared Sub ShowExamineDetail(ByVal ID As String)
             Dim f As New FrameworkForm("审批详情")
             f.Name = "frmExamineDetail"
-            f.ShowTable(Cnn().GetDataTable("Select * from t_OA_Examine Where FQueryID" & " + '-' + FPeriod=" & Q(ID)))
+            f.ShowTable(Cnn().GetDataTable("Select * from t_OA_Examine Where FQueryID + '-' + FPeriod=@p1", ID))
             f.ShowDialog()
             f.Dispose()
         End Sub
@@ -156,7 +156,7 @@ Namespace Easy.Win.SMSC
     Public Class SMSC
         ' Queues a short message for the SMS gateway (no gateway here): a row of t_SMS_Send.
         Public Shared Sub SendSMS(ByVal Cnn As Easy.Win.EasyDBConnection, ByVal Mobile As String, ByVal Content As String, ByVal Extra As Object)
-            Cnn.Execute("Insert Into t_SMS_Send(FMobile,FContent,FDate) Values(" & Q(Mobile) & "," & Q(Content) & "," & Q(Now) & ")")
+            Cnn.Execute("Insert Into t_SMS_Send(FMobile,FContent,FDate) Values(@p1,@p2,@p3)", Mobile, Content, Now)
         End Sub
     End Class
 End Namespace

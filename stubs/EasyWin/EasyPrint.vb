@@ -174,7 +174,7 @@ Namespace Easy.Win.EasyPrint
         Public Function PrintFormatSel(ByVal TemplateClass As PrintTemplateClassEnum, ByVal ItemClassID As String, ByVal Owner As Object, ByVal Key As String, Optional ByVal a As Boolean = True) As String
             Dim f As New FrameworkForm("选择打印格式")
             f.Name = "frmPrintFormatSel"
-            f.ShowTable(Connection.GetDataTable("Select FName from t_PrintTemplate Where FTemplateClass=" & CInt(TemplateClass) & " And FItemClassID=" & Q(ItemClassID)))
+            f.ShowTable(Connection.GetDataTable("Select FName from t_PrintTemplate Where FTemplateClass=@p1 And FItemClassID=@p2", CInt(TemplateClass), ItemClassID))
             f.AddButton("cmdOK", "确定", Sub() f.DialogResult = DialogResult.OK)
             Dim Name As String = ""
             If f.ShowDialog() = DialogResult.OK AndAlso f.Grid.CurrentRow IsNot Nothing Then Name = CStr(f.Grid.CurrentRow.Cells("FName").Value)

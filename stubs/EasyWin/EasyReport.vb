@@ -31,7 +31,7 @@ Namespace Easy.Win.EasyReport
         Public Sub ShowReportList(Optional ByVal ClassCode As String = "", Optional ByVal a As Object = Nothing, Optional ByVal Owner As Form = Nothing)
             Dim f As New FrameworkForm("帐簿报表")
             f.Name = "frmReportList"
-            f.ShowTable(Connection.GetDataTable("Select r.FReportID,r.FReportName,g.FCode from t_r_main r inner join t_menu_tvw_group g on r.FParentID=g.FID Where g.FClass='Report' And g.FCode like " & Q(ClassCode & "%") & " order by g.FCode,r.FIndex"))
+            f.ShowTable(Connection.GetDataTable("Select r.FReportID,r.FReportName,g.FCode from t_r_main r inner join t_menu_tvw_group g on r.FParentID=g.FID Where g.FClass='Report' And g.FCode like @p1 order by g.FCode,r.FIndex", ClassCode & "%"))
             Dim Open As Action = Sub()
                                      If f.Grid.CurrentRow IsNot Nothing Then ShowReport(CStr(f.Grid.CurrentRow.Cells("FReportID").Value), FormShowConstants.Modal, f)
                                  End Sub
@@ -53,7 +53,7 @@ Namespace Easy.Win.EasyReport
                 If TypeOf a6 Is String AndAlso CStr(a6) <> "" Then Wheres.Add(CStr(a6))
                 Params = TryCast(a8, Easy.Win.EasyWhere.ParameterCollection)
             End If
-            Dim r As DataRow = Connection.GetSingleRow("Select FReportName,FSourceString from t_r_main Where FReportID=" & Q(ReportID))
+            Dim r As DataRow = Connection.GetSingleRow("Select FReportName,FSourceString from t_r_main Where FReportID=@p1", ReportID)
             If r Is Nothing Then
                 MsgBox("报表" & ReportID & "不存在！", MsgBoxStyle.Exclamation)
                 Exit Sub
@@ -112,7 +112,7 @@ Namespace Easy.Win.EasyReport
             m_Wheres = Wheres
             m_Params = Params
             AddButton("cmdRefresh", "刷新", Sub() RefreshData())
-            For Each c As DataRow In Report.Connection.GetDataTable("Select FCommandName,FText from t_r_command Where FReportID=" & Q(ReportID) & " order by FIndex").Rows
+            For Each c As DataRow In Report.Connection.GetDataTable("Select FCommandName,FText from t_r_command Where FReportID=@p1 order by FIndex", ReportID).Rows
                 Dim Name As String = CStr(c("FCommandName"))
                 AddButton(Name, CStr(c("FText")), Sub() Command(Name))
             Next

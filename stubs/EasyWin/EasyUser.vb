@@ -101,7 +101,7 @@ Namespace Easy.Win.EasyUser
                                      If c Is Nothing Then Exit Sub
                                      Dim r As DataRow
                                      Try
-                                         r = c.GetSingleRow("Select FID,IsNull(FPwd,'') as FPwd,FDisabled from t_User Where FName=" & Q(f.Field("txtUserName").Text.Trim()))
+                                         r = c.GetSingleRow("Select FID,IsNull(FPwd,'') as FPwd,FDisabled from t_User Where FName=@p1", f.Field("txtUserName").Text.Trim())
                                      Catch ex As Exception
                                          f.lblMessage.Text = "读取操作员失败：" & ex.Message
                                          Exit Sub
@@ -231,7 +231,7 @@ Namespace Easy.Win.EasyUser
         ' An administrator holds every right; others the rights listed for them in t_UserRight.
         Private Function HasRight(ByVal Code As String, ByVal ShowMessage As Boolean) As Boolean
             If CheckIsAdministrator(0, False) Then Return True
-            Dim ok As Boolean = Val(m_Connection.GetSingleValue("Select count(*) from t_UserRight Where FUserID=" & m_LoginUserID & " And FRightCode=" & Q(Code))) > 0
+            Dim ok As Boolean = Val(m_Connection.GetSingleValue("Select count(*) from t_UserRight Where FUserID=@p1 And FRightCode=@p2", m_LoginUserID, Code)) > 0
             If Not ok AndAlso ShowMessage Then MsgBox("对不起，您没有此操作权限！", MsgBoxStyle.Exclamation, ProgramName)
             Return ok
         End Function
@@ -265,14 +265,14 @@ Namespace Easy.Win.EasyUser
         ' A value shared by every client: t_r_syspara(FKey,FValue) of the database.
         Public Function ReadPublicValue(ByVal Key As String, Optional ByVal DefaultValue As Object = Nothing) As Object
             Dim v As Object = Nothing
-            If m_Connection IsNot Nothing Then v = m_Connection.GetSingleValue("Select FValue from t_r_syspara Where FKey=" & Q(Key))
+            If m_Connection IsNot Nothing Then v = m_Connection.GetSingleValue("Select FValue from t_r_syspara Where FKey=@p1", Key)
             If v Is Nothing OrElse IsDBNull(v) Then Return DefaultValue
             Return v
         End Function
 
         Public Sub SavePublicValue(ByVal Key As String, ByVal Value As Object)
-            m_Connection.Execute("Delete from t_r_syspara Where FKey=" & Q(Key))
-            m_Connection.Execute("Insert Into t_r_syspara(FKey,FValue) Values(" & Q(Key) & "," & Q(CStr(Value)) & ")")
+            m_Connection.Execute("Delete from t_r_syspara Where FKey=@p1", Key)
+            m_Connection.Execute("Insert Into t_r_syspara(FKey,FValue) Values(@p1,@p2)", Key, CStr(Value))
         End Sub
 #End Region
 
@@ -281,7 +281,7 @@ Namespace Easy.Win.EasyUser
         ' global objects, then each statement "Object.Member arg, ..." is called on them.
         Private Sub RunScript(ByVal ScriptName As String)
             If Not ScriptEnable OrElse m_Connection Is Nothing Then Exit Sub
-            Dim Text As Object = m_Connection.GetSingleValue("Select FScript from t_Script Where FScriptName=" & Q(ScriptName))
+            Dim Text As Object = m_Connection.GetSingleValue("Select FScript from t_Script Where FScriptName=@p1", ScriptName)
             If Text Is Nothing OrElse IsDBNull(Text) OrElse CStr(Text).Trim() = "" Then Exit Sub
             Dim Engine As New VBAEngine
             m_Event.RaiseOnBeforeVBAEngineCompile(Me, New EventHandler.OnBeforeVBAEngineCompileEventArgs(Engine))
@@ -333,7 +333,7 @@ Namespace Easy.Win.EasyUser
         End Sub
 
         Public Sub WriteOperateLog(ByVal Descript As String, ByVal LogType As Integer)
-            m_Connection.Execute("Insert Into t_OperateLog(FUserID,FDate,FDescript,FType) Values(" & m_LoginUserID & "," & Q(Now) & "," & Q(Descript) & "," & LogType & ")")
+            m_Connection.Execute("Insert Into t_OperateLog(FUserID,FDate,FDescript,FType) Values(@p1,@p2,@p3,@p4)", m_LoginUserID, Now, Descript, LogType)
         End Sub
 
         ' Hides the program behind a window that only the signed-in operator's password closes.
@@ -388,7 +388,7 @@ Namespace Easy.Win.EasyUser
             f.AddButton("cmdSave", "保存", Sub()
                                                f.Grid.EndEdit()
                                                For Each r As DataRow In f.Table.Rows
-                                                   If r.RowState = DataRowState.Modified Then m_Connection.Execute("Update t_ItemClass Set FCodeFormat=" & Q(r("FCodeFormat")) & " Where FItemClassID=" & Q(r("FItemClassID")))
+                                                   If r.RowState = DataRowState.Modified Then m_Connection.Execute("Update t_ItemClass Set FCodeFormat=@p1 Where FItemClassID=@p2", r("FCodeFormat"), r("FItemClassID"))
                                                Next
                                                f.Table.AcceptChanges()
                                                f.Status.Text = "已保存。"

@@ -65,7 +65,7 @@ Namespace Easy.Win.EasyWhere
         ' The value of the system variable Name ("@..."), Nothing when it is not set.
         Public Function GetSysVariableValue(ByVal Name As String, Optional ByVal a As Boolean = True, Optional ByVal FieldType As Object = Nothing) As Object
             If Connection Is Nothing Then Return Nothing
-            Dim v As Object = Connection.GetSingleValue("Select FValue from t_r_syspara Where FKey=" & Q(Name))
+            Dim v As Object = Connection.GetSingleValue("Select FValue from t_r_syspara Where FKey=@p1", Name)
             If v Is Nothing OrElse IsDBNull(v) Then Return Nothing
             Return v
         End Function
@@ -104,7 +104,7 @@ Namespace Easy.Win.EasyWhere
                 Params.AddName("@EndDate")
                 Exit Sub
             End If
-            Dim Source As Object = Connection.GetSingleValue("Select FSourceString from t_r_main Where FReportID=" & Q(ReportID))
+            Dim Source As Object = Connection.GetSingleValue("Select FSourceString from t_r_main Where FReportID=@p1", ReportID)
             If Source Is Nothing OrElse IsDBNull(Source) Then Exit Sub
             For Each m As System.Text.RegularExpressions.Match In System.Text.RegularExpressions.Regex.Matches(CStr(Source), "@\w+")
                 Params.AddName(m.Value)
