@@ -27,6 +27,7 @@ Module ModMain
     Public UserID As Integer
     Public EasyFc As New Easy.Win.EasyFC
     Public EasyRSGZ As New EasyRSGZ.EasyRSGZ
+    Public EasyOA As New Easy.Win.OA.EasyOA
     Sub Main()
         EasyUser.ProgramName = "中易通用人事工资管理系统"
         EasyUser.LoginFormText = "人事工资管理系统"
