@@ -64,7 +64,23 @@ Namespace C1.Win.C1Command
             MyBase.New(New ToolStripItem() {})
             _links = New C1CommandLinks(Me)
             Dock = DockStyle.None
+            ApplyDirection()
         End Sub
+
+        ' Set explicitly (also after docking), so a bar docked left or right keeps its own direction.
+        Private Sub ApplyDirection()
+            LayoutStyle = If(_horizontal, ToolStripLayoutStyle.HorizontalStackWithOverflow, ToolStripLayoutStyle.VerticalStackWithOverflow)
+        End Sub
+
+        Public Overrides Property Dock() As DockStyle
+            Get
+                Return MyBase.Dock
+            End Get
+            Set(ByVal value As DockStyle)
+                MyBase.Dock = value
+                ApplyDirection()
+            End Set
+        End Property
 
         Public ReadOnly Property CommandLinks() As C1CommandLinks
             Get
@@ -94,7 +110,7 @@ Namespace C1.Win.C1Command
             End Get
             Set(ByVal value As Boolean)
                 _horizontal = value
-                LayoutStyle = If(value, ToolStripLayoutStyle.HorizontalStackWithOverflow, ToolStripLayoutStyle.VerticalStackWithOverflow)
+                ApplyDirection()
                 LinksChanged()
             End Set
         End Property
