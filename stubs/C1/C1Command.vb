@@ -20,10 +20,10 @@ Namespace C1.Win.C1Command
         TextBelow
     End Enum
 
-    ''' <summary>Drawing style of the bars of a holder: Classic = system look, Office2003 = professional look.</summary>
+    ''' <summary>Drawing style of the bars of a holder: Office2003 = professional look (the default), Classic = system look.</summary>
     Public Enum LookAndFeelEnum
-        Classic
-        Office2003
+        Office2003 = 0
+        Classic = 1
     End Enum
 
     Public Class ClickEventArgs
