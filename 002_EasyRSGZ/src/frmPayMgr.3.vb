@@ -50,7 +50,7 @@ Partial Friend Class frmPayMgr
             .Rows.Count = EasyGrid1.Rows.Count * rowsSingleCount * 2
             For r0 = 0 To EasyGrid1.Rows.Count - 1
                 For i = 0 To EasyGrid1.Cols.Count - 1
-                    If Left(EasyGrid1.Cols(i).FieldName, 3) = "gz_" Then
+                    If Strings.Left(EasyGrid1.Cols(i).FieldName, 3) = "gz_" Then
                         If EasyGrid1.Cols(i).Visible Then
                             If Not sChecks Is Nothing AndAlso nChecked < sChecks.Length Then
                                 ' Only the next unused break name is compared. Breaks therefore
@@ -76,7 +76,7 @@ Partial Friend Class frmPayMgr
                                     .Item(nGZRow + 1, .Cols.Count - 1, , True) = vbTab
 
                                     For ic = 0 To EasyGrid1.Cols.Count - 1
-                                        If Left(EasyGrid1.Cols(ic).FieldName, 3) <> "gz_" Then
+                                        If Strings.Left(EasyGrid1.Cols(ic).FieldName, 3) <> "gz_" Then
                                             Dim CIndex As Integer = .Cols.IndexOf(EasyGrid1.Cols(ic).FieldName, False)
 
                                             If CIndex >= 0 Then
@@ -143,7 +143,7 @@ Partial Friend Class frmPayMgr
     Private Sub PrintEvent_PreviewCommandClick(ByVal sender As Object, ByVal e As Easy.Win.EasyPrint.EventHandler.PreviewCommandClickEventArgs) Handles PrintEvent.PreviewCommandClick
         ' Only table-style templates whose ID uses the zhgzt- prefix, which matches the break
         ' settings key, get this command.
-        If e.PrintTypeID = Easy.Win.EasyPrint.PrintTemplateTypeEnum.表样 AndAlso Left(e.PrintID, 6) = "zhgzt-" Then
+        If e.PrintTypeID = Easy.Win.EasyPrint.PrintTemplateTypeEnum.表样 AndAlso Strings.Left(e.PrintID, 6) = "zhgzt-" Then
             Select Case e.CommandName
                 Case "cmdSetBreakColumn"
                     Dim dlg = New frmGztBreakSet
@@ -160,7 +160,7 @@ Partial Friend Class frmPayMgr
         End If
     End Sub
     Private Sub PrintEvent_PreviewFormLoad(ByVal sender As Object, ByVal e As Easy.Win.EasyPrint.EventHandler.PreviewFormLoadEventArgs) Handles PrintEvent.PreviewFormLoad
-        If e.PrintTypeID = Easy.Win.EasyPrint.PrintTemplateTypeEnum.表样 AndAlso Left(e.PrintID, 6) = "zhgzt-" Then
+        If e.PrintTypeID = Easy.Win.EasyPrint.PrintTemplateTypeEnum.表样 AndAlso Strings.Left(e.PrintID, 6) = "zhgzt-" Then
             e.Commands.AddCommand("cmdSetBreakColumn", "折行列设置", 4, ImageList1.Images("BreakColumnSet"))
         End If
     End Sub
@@ -175,7 +175,7 @@ Partial Friend Class frmPayMgr
         ' the query dialog matches the grid.
         CnnMain.Execute("Delete from t_r_sql_query_field Where FQueryID='gz_data_filter' And FQueryType=2 And FFieldName like 'gz_%'")
         For i As Integer = 0 To EasyGrid1.Cols.Count - 1
-            If Left(EasyGrid1.Cols(i).FieldName, 3) = "gz_" AndAlso EasyGrid1.Cols(i).Visible2 Then
+            If Strings.Left(EasyGrid1.Cols(i).FieldName, 3) = "gz_" AndAlso EasyGrid1.Cols(i).Visible2 Then
                 ' Indexes start at 100 so these rows stay apart from the fixed filter fields.
                 CnnMain.Execute("Insert Into t_r_sql_query_field(FQueryID,FQueryType,FIndex,FTableAlias,FFieldName,FDataType,FCaption,FFilter,FSort,FEditMask,FSrcTable,FSourceString,FSrcField,FFilterField,FDisplayField,FColumnInfo)values('gz_data_filter',2," & (i + 100) & ",'gz_pay','" & EasyGrid1.Cols(i).FieldName & "'," & EasyGrid1.Cols(i).FieldType & ",'" & EasyGrid1.Cols(i).Name & "',1,3,'','','','','','','')")
             End If

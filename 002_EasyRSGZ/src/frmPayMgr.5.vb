@@ -142,13 +142,13 @@ Partial Friend Class frmPayMgr
                 Dim TbCol As DataTable
                 TbCol = CnnMain.GetDataTable("Select FColumnName,FColumnExpression,FDataType from gz_column Where FProjID=" & ProjID & " And left(FColumnExpression,4)='员工资料'")
                 Dim strEmpBase As String
-                strEmpBase = EasyBase.GetBasicSQL(EasyRSGZ.Employee_ItemClassID, True)
+                strEmpBase = EasyBase.GetBasicSQL(ModMain.Employee_ItemClassID, True)
                 Dim drCol As DataRow
                 For Each drCol In TbCol.Rows
                     Dim DestCol, DestColumn As String
                     Dim p As Integer
                     DestCol = Mid(drCol("FColumnExpression"), InStrRev(drCol("FColumnExpression"), "[") + 1, Len(drCol("FColumnExpression")) - InStrRev(drCol("FColumnExpression"), "[") - 1)
-                    DestColumn = CnnMain.GetSingleValue("Select FExpress from t_ItemPropDesc Where FItemClassID='" & EasyRSGZ.Employee_ItemClassID & "' And FSQLColumnName='" & DestCol & "'")
+                    DestColumn = CnnMain.GetSingleValue("Select FExpress from t_ItemPropDesc Where FItemClassID='" & ModMain.Employee_ItemClassID & "' And FSQLColumnName='" & DestCol & "'")
                     Dim FSrcTable As String
                     FSrcTable = ""
                     p = InStr(LCase(DestColumn), "sql:")
@@ -164,7 +164,7 @@ Partial Friend Class frmPayMgr
                     End If
                     Dim TypeName As String = ""
                     If FSrcTable = "" Then
-                        TypeName = CnnMain.GetSingleValue("Select FSrcTable from t_ItemPropDesc Where FItemClassID='" & EasyRSGZ.Employee_ItemClassID & "' And FSQLColumnName='" & DestCol & "' And FSrcTable<>'' And FSrcField='FID'")
+                        TypeName = CnnMain.GetSingleValue("Select FSrcTable from t_ItemPropDesc Where FItemClassID='" & ModMain.Employee_ItemClassID & "' And FSQLColumnName='" & DestCol & "' And FSrcTable<>'' And FSrcField='FID'")
                     End If
                     Dim Str_EmpValue As String
                     If TypeName = "" Then

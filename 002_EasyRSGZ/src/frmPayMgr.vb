@@ -311,7 +311,7 @@ Partial Friend Class frmPayMgr
                     ' as 1,234.50.
                     If row("FDataType") = 2 Then
                         col.Footer1 = "sum"
-                        col.TextAlign = Column.AlignEnum.RightCenter
+                        col.TextAlign = Easy.Win.EasyGrid.Column.AlignEnum.RightCenter
                         col.Format = "#,##0.00"
                     End If
                     col = Nothing

@@ -3,9 +3,9 @@ Option Explicit On
 
 Imports Easy.QyWeiXin
 Imports Easy.Win.DB
-Imports Easy.Win.FC
+Imports Easy.Win
 Imports Easy.Win.EasyBill
-Imports Easy.Win.EasyGrid
+Imports EasyGrid = Easy.Win.EasyGrid
 Imports Easy.Win.OA
 Imports Easy.Win.EasyBase
 Module ModWeiXin
@@ -337,7 +337,7 @@ Module ModWeiXin
         Dim ItemValue As String
         Dim TmpStr As String
         Dim c As Object
-        Dim g As Easy.Win.EasyGrid.EasyGrid
+        Dim g As Easy.Win.EasyGrid
         Dim Row As Integer
         Dim CommaN As Integer
         Dim Comma As Integer
@@ -354,7 +354,7 @@ Module ModWeiXin
                 FieldName = Mid(Text, I + 1, J - I - 1)
                 Quoted = SqlText AndAlso (Len(Left(Text, I - 1)) - Len(Replace(Left(Text, I - 1), "'", ""))) Mod 2 = 1
                 If Left(FieldName, 1) = "@" Then
-                    TmpStr = EasyWhere.GetSysVariableValue(FieldName, True, EasyFC.FieldType.fvString)
+                    TmpStr = EasyWhere.GetSysVariableValue(FieldName, True, EasyFC.FieldType.Text)
                 Else
                     If FieldName <> "" Then
                         c = dw.BaseItemEditor(FieldName)

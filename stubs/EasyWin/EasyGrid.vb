@@ -12,6 +12,7 @@
 Imports System.Text.RegularExpressions
 
 Namespace Easy.Win
+    <System.Reflection.DefaultMember("Item")>
     Public Class EasyGrid
         Inherits System.Windows.Forms.UserControl
 
@@ -488,7 +489,8 @@ Namespace Easy.Win
             Throw New ArgumentException("没有列 " & CStr(Col))
         End Function
 
-        Default Public Property Item(ByVal Row As Object, ByVal Col As Object, Optional ByVal Buffer As BufferNameEnum = BufferNameEnum.Primary, Optional ByVal Flag As Boolean = False) As Object
+        ' The default member (see the class's DefaultMember): grid(row, col) = grid.Item(row, col); Item(, col) is the current row.
+        Public Property Item(Optional ByVal Row As Object = Nothing, Optional ByVal Col As Object = Nothing, Optional ByVal Buffer As BufferNameEnum = BufferNameEnum.Primary, Optional ByVal Flag As Boolean = False) As Object
             Get
                 Dim r As Integer = RowOf(Row)
                 If r < 0 OrElse r >= m_Rows.Count Then Return Nothing

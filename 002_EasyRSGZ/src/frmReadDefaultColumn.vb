@@ -1,0 +1,8 @@
+' 读入默认值: the members its callers set before showing it (its job comes with a later issue).
+Public Class frmReadDefaultColumn
+    Friend ProjID As Integer
+    Friend ProjName As String
+    Friend Grid As Easy.Win.EasyGrid
+    Friend stbState As System.Windows.Forms.ToolStripStatusLabel
+    Friend stbHelp As System.Windows.Forms.ToolStripStatusLabel
+End Class

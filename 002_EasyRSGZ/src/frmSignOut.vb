@@ -1,0 +1,3 @@
+' 签退: the members its callers set before showing it (its job comes with a later issue).
+Public Class frmSignOut
+End Class
