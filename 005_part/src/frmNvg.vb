@@ -31,9 +31,13 @@ Public Class frmNvg
         hWnd = Me.Handle
         ' With bRevert False this returns the window's own menu copy, so removing SC_CLOSE from it
         ' also greys out the title-bar close button.
+        Try ' User32 is a Windows library; where it is missing (Mono) the close box simply stays.
         hMenu = GetSystemMenu(CStr(hWnd.ToInt32), False)
         '   Remove   "Close"   menuItem.
         RemoveMenu(hMenu, SC_CLOSE, MF_REMOVE)
+        Catch ex As EntryPointNotFoundException
+        Catch ex As DllNotFoundException
+        End Try
         Dim s As String
         ' The layer ID is saved in Dispose; an empty result means none was saved, and the designer
         ' default layer stays.

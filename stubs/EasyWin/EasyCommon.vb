@@ -161,10 +161,10 @@ Namespace Easy.Win
 
         Private Sub Layout1()
             lblMessage.Location = New Point(12, NextTop + 2)
-            lblMessage.Size = New Size(350, 36)
-            btnOK.Location = New Point(200, NextTop + 40)
-            btnCancel.Location = New Point(285, NextTop + 40)
-            Me.ClientSize = New Size(380, NextTop + 75)
+            lblMessage.Size = New Size(350, 64)
+            btnOK.Location = New Point(200, NextTop + 68)
+            btnCancel.Location = New Point(285, NextTop + 68)
+            Me.ClientSize = New Size(380, NextTop + 103)
         End Sub
 
         Private Sub btnOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnOK.Click

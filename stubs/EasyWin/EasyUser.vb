@@ -36,8 +36,9 @@ Namespace Easy.Win.EasyUser
         Public BuyOnLine As String = ""
         Public ReadOnly Skin As New Skin
 
-        Private m_Connection As Easy.Win.EasyDBConnection
-        Private m_LoginUserID As Integer
+        ' The signed-in session is the process's: every EasyUser (005's, 002's, 004's) sees the same connection and operator.
+        Private Shared m_Connection As Easy.Win.EasyDBConnection
+        Private Shared m_LoginUserID As Integer
         Private m_Event As New EventHandler
 
         Public ReadOnly Property EventHandler As EventHandler
@@ -141,6 +142,7 @@ Namespace Easy.Win.EasyUser
                 Return c
             Catch ex As Exception
                 Dim e As New EventHandler.ConnectDBErrorEventArgs(Server, ex)
+                LastError = ""
                 m_Event.RaiseConnectDBError(Me, e)
                 If e.Handled Then
                     Try
@@ -150,7 +152,7 @@ Namespace Easy.Win.EasyUser
                         ex = ex2
                     End Try
                 End If
-                Message.Text = "数据库连接失败：" & ex.Message
+                Message.Text = "数据库连接失败：" & ex.Message & If(LastError <> "", vbCrLf & "安装数据库失败：" & LastError, "")
                 Return Nothing
             End Try
         End Function
@@ -513,6 +515,11 @@ Namespace Easy.Win.EasyUser
         ' Puts the grid-settings command in Command's menu: clicking it opens GridSet.
         Public Sub LoadGridSettingMenu(ByVal Command As Object, ByVal Grid As Object, ByVal Key As String, Optional ByVal a As Boolean = True)
             Dim Click As System.Reflection.EventInfo = Command.GetType().GetEvent("Click")
+            ' (Mono's CreateDelegate does not bind Invoke's Object argument to ClickEventArgs, so C1 commands are joined directly.)
+            If TypeOf Command Is C1.Win.C1Command.C1Command Then
+                AddHandler CType(Command, C1.Win.C1Command.C1Command).Click, AddressOf New GridSetCall With {.User = Me, .Grid = Grid, .Key = Key}.Invoke
+                Exit Sub
+            End If
             Click.AddEventHandler(Command, [Delegate].CreateDelegate(Click.EventHandlerType, New GridSetCall With {.User = Me, .Grid = Grid, .Key = Key}, "Invoke"))
         End Sub
 

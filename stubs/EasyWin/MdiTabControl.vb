@@ -98,11 +98,17 @@ Namespace Easy.Win.MdiTabControl
         Friend Sub New(ByVal Form As Form)
             Me.Form = Form
             Me.Text = Form.Text
+            ' The form fills the page. (Docking a maximized child form makes Mono resize it endlessly.)
+            Form.WindowState = FormWindowState.Maximized
             Form.TopLevel = False
             Form.FormBorderStyle = FormBorderStyle.None
-            Form.Dock = DockStyle.Fill
             Controls.Add(Form)
             Form.Show()
+            AddHandler Me.Resize, Sub() Form.Bounds = Me.ClientRectangle
+            ' Mono disables every other open form while a dialog is up, this hosted one too: it follows its host instead.
+            AddHandler Form.EnabledChanged, Sub()
+                                                If Not Form.Enabled AndAlso FindForm() IsNot Nothing AndAlso FindForm().Enabled Then Form.Enabled = True
+                                            End Sub
             AddHandler Form.TextChanged, Sub() Me.Text = Form.Text
             AddHandler Form.FormClosed, Sub() If Parent IsNot Nothing Then CType(Parent, System.Windows.Forms.TabControl).TabPages.Remove(Me)
         End Sub
