@@ -1,0 +1,100 @@
+Imports Xunit
+
+' 月度工资 (EasyRSGZ.PayMgr → frmPayMgr) with the administrator signed in, as frmMain's "MonthPayMgr" runs it: the
+' scheme's rows through the grid's SourceString, a read of piece pay written back by the grid's Update, and a
+' recalculation of the expression column.
+Public Class PayMgrTests
+    Private Shared Sub Seed(ByVal D As Db)
+        For Each Sql As String In {
+            "Insert Into Base_Dept(FCode,FName,FFullName,FNodeKey) Values('01','生产部','公司/生产部','01')",
+            "Insert Into Base_Dept(FCode,FName,FFullName,FNodeKey) Values('02','销售部','公司/销售部','02')",
+            "Insert Into t_Employee(FCode,FName,FParentID) Values('E001','张三',1)",
+            "Insert Into t_Employee(FCode,FName,FParentID) Values('E002','李四',2)",
+            "Insert Into t_Employee(FCode,FName,FParentID) Values('E003','王五',1)",
+            "Insert Into gz_Projects(FProjID,FProjName,FIndex) Values(1,'职员工资',1)",
+            "Insert Into gz_projects_pay(FProjID,FYear,FMonth,FCheck) Values(1,2024,5,0)",
+            "Insert Into gz_column(FProjID,FColumnName,FColumnDesc,FColumnCaption,FDataType,FVisible,FAllowEdit,FProtect,FIndex,FColumnExpression) Values(1,'gz_01','基本工资','',2,1,1,0,1,'')",
+            "Insert Into gz_column(FProjID,FColumnName,FColumnDesc,FColumnCaption,FDataType,FVisible,FAllowEdit,FProtect,FIndex,FColumnExpression) Values(1,'gz_02','计件工资','',2,1,1,0,2,'')",
+            "Insert Into gz_column(FProjID,FColumnName,FColumnDesc,FColumnCaption,FDataType,FVisible,FAllowEdit,FProtect,FIndex,FColumnExpression) Values(1,'gz_03','应发工资','',2,1,0,0,3,'[基本工资]+gz_02')",
+            "Insert Into gz_pay(FYear,FMonth,FProjID,FEmpID,FDeptID,gz_01) Values(2024,5,1,1,1,3000)",
+            "Insert Into gz_pay(FYear,FMonth,FProjID,FEmpID,FDeptID,gz_01) Values(2024,5,1,2,2,4000)",
+            "Insert Into gz_pay(FYear,FMonth,FProjID,FEmpID,FDeptID,gz_01) Values(2024,6,1,3,1,5000)",
+            "Insert Into t_r_syspara(FKey,FValue) Values('1-0-Column','gz_02')",
+            "Insert Into Bill_EmpPieceDayReport_Base(FBillID,FDate,FCheck1) Values(1,'2024-05-10',1)",
+            "Insert Into Bill_EmpPieceDayReport_Base(FBillID,FDate,FCheck1) Values(2,'2024-06-10',1)",
+            "Insert Into Bill_EmpPieceDayReport_Detail(FBillID,FEmpID,FMoney) Values(1,1,100.5)",
+            "Insert Into Bill_EmpPieceDayReport_Detail(FBillID,FEmpID,FMoney) Values(1,1,20)",
+            "Insert Into Bill_EmpPieceDayReport_Detail(FBillID,FEmpID,FMoney) Values(2,2,999)"}
+            D.Cnn.Execute(Sql)
+        Next
+    End Sub
+
+    Private Shared Sub SignIn()
+        Dim U As New Easy.Win.EasyUser.EasyUser With {.DBName = "EasyRsGz", .TryDays = 30}
+        Db.Drive(Sub() Assert.True(U.Login()),
+                 Sub(f As Form)
+                     Db.Find(Of TextBox)(f, "txtServer").Text = "."
+                     Db.Find(Of TextBox)(f, "txtUserName").Text = "Admin"
+                     Db.Find(Of Button)(f, "btnOK").PerformClick()
+                 End Sub)
+    End Sub
+
+    ' Clicks the menu entry Text of the top menu Menu of form f.
+    Private Shared Sub MenuClick(ByVal f As Form, ByVal Menu As String, ByVal Text As String)
+        Dim Bar As MenuStrip = Db.Find(Of MenuStrip)(f, "C1MainMenu1")
+        Dim Top As ToolStripMenuItem = Bar.Items.Cast(Of ToolStripItem)().OfType(Of ToolStripMenuItem)().First(Function(i) i.Text = Menu)
+        Top.ShowDropDown()
+        Dim Item As ToolStripItem = Top.DropDownItems.Cast(Of ToolStripItem)().First(Function(i) i.Text = Text)
+        Top.HideDropDown()
+        Item.PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub MonthPayShowsTheSchemeReadsPiecePayAndRecalculates()
+        Using D As New Db
+            Seed(D)
+            SignIn()
+            Dim RSGZ As New EasyRSGZ.EasyRSGZ
+            RSGZ.Connection = D.Cnn
+            RSGZ.UserID = 1
+            Dim Pay As Form = Nothing
+            Db.Drive(Sub() RSGZ.PayMgr(),
+                     Sub(f As Form)
+                         If f.Name <> "frmMonthPayProjSel" Then Exit Sub
+                         ' The month and scheme choice (its own job is a later issue): 2024-5, scheme 1.
+                         Dim Sel As Easy.Win.EasyGrid = Db.Find(Of Easy.Win.EasyGrid)(f, "EasyGrid1")
+                         Sel.ColumnInfo = "FYear;FMonth"
+                         Dim r = Sel.Rows.Add()
+                         r("FYear") = 2024 : r("FMonth") = 5
+                         Sel.Row = 0
+                         Dim cmb As ComboBox = Db.Find(Of ComboBox)(f, "cmbProj")
+                         cmb.DataSource = D.Cnn.GetDataTable("Select FProjID,FProjName from gz_Projects")
+                         cmb.ValueMember = "FProjID" : cmb.DisplayMember = "FProjName"
+                         Db.Find(Of Button)(f, "btnOK").PerformClick()
+                     End Sub)
+            Pay = Application.OpenForms.Cast(Of Form)().First(Function(f) f.Name = "frmPayMgr")
+            Try
+                Assert.Equal("2024年5月份工资数据管理－职员工资", Pay.Text)
+                Dim Grid As Easy.Win.EasyGrid = Db.Find(Of Easy.Win.EasyGrid)(Pay, "EasyGrid1")
+                Assert.Equal(2, Grid.Rows.Count)
+                Assert.Equal("公司/生产部|E001|张三|3000", Grid(0, "FDeptName") & "|" & Grid(0, "FEmpCode") & "|" & Grid(0, "FEmpName") & "|" & CDec(Grid(0, "gz_01")).ToString("0"))
+                Assert.Equal("李四", Grid(1, "FEmpName"))
+                ' 读入计件工资数据: May's checked piece pay of each employee into gz_02, saved by the grid.
+                Dim Msgs = Db.Drive(Sub() MenuClick(Pay, "数据(&E)", "读入计件工资数据"),
+                                    Sub(f As Form)
+                                        If f.Name = "frmReadSumData" Then Db.Find(Of Button)(f, "btnRead").PerformClick()
+                                    End Sub)
+                Assert.Contains(Msgs, Function(m) m.Contains("成功读入1位员工数据"))
+                Assert.Equal(120.5D, CDec(Grid(0, "gz_02")))
+                Assert.Equal(120.5D, CDec(D.Value("Select gz_02 from gz_pay Where FYear=2024 And FMonth=5 And FEmpID=1")))
+                Assert.True(IsDBNull(D.Value("Select gz_02 from gz_pay Where FYear=2024 And FMonth=5 And FEmpID=2")))
+                ' 重新计算 (confirmed): 应发工资 = 基本工资 + 计件工资 for every row, written to gz_pay.
+                Db.Drive(Sub() MenuClick(Pay, "数据(&E)", "重新计算"), Nothing)
+                Assert.Equal(3120.5D, CDec(D.Value("Select gz_03 from gz_pay Where FYear=2024 And FMonth=5 And FEmpID=1")))
+                Assert.Equal(4000D, CDec(D.Value("Select gz_03 from gz_pay Where FYear=2024 And FMonth=5 And FEmpID=2")))
+            Finally
+                Pay.Close()
+            End Try
+        End Using
+    End Sub
+End Class
