@@ -333,7 +333,6 @@ Namespace Easy.Win
         Public FooterFont As Font
         Public FootStyleInfo As String
         Public StyleInfo As String
-        Public RowNumberWidth As Integer = 40
 
         Public Sub New()
             m_Cols = New ColumnCollection(Me)
@@ -351,12 +350,26 @@ Namespace Easy.Win
             Footer.AllowUserToAddRows = False
             Footer.ReadOnly = True
             Footer.ScrollBars = ScrollBars.None
+            Footer.TabStop = False
+            Footer.DefaultCellStyle.SelectionBackColor = Footer.DefaultCellStyle.BackColor
+            Footer.DefaultCellStyle.SelectionForeColor = Footer.DefaultCellStyle.ForeColor
             Footer.Visible = False
             Controls.Add(View)
             Controls.Add(Footer)
+            RowNumberWidth = 56
         End Sub
 
 #Region "Properties"
+        ' Width of the row-number column (the row headers).
+        Public Property RowNumberWidth() As Integer
+            Get
+                Return View.RowHeadersWidth
+            End Get
+            Set(ByVal Value As Integer)
+                View.RowHeadersWidth = Value
+                Footer.RowHeadersWidth = Value
+            End Set
+        End Property
         Public ReadOnly Property Cols() As ColumnCollection
             Get
                 Return m_Cols
@@ -908,6 +921,7 @@ Namespace Easy.Win
                     Footer.Rows(0).Cells(i).Value = s
                 End If
             Next
+            Footer.ClearSelection()
         End Sub
 
         Private Sub SelectCell(ByVal r As Integer, ByVal c As Integer)
