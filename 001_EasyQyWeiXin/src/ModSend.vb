@@ -16,7 +16,7 @@ Module ModSend
             GetAccessToken()
             Dim rdata As String
             Dim url As String
-            url = "https://qyapi.weixin.qq.com/cgi-bin/message/send?access_token=" & AccessToken
+            url = ApiBase & "/cgi-bin/message/send?access_token=" & AccessToken
             rdata = PostJsonData(url, json_data)
             Dim Result As Result
             Result = JsonConvert.DeserializeObject(rdata, GetType(Result))

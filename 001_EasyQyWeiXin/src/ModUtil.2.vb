@@ -84,7 +84,7 @@ Module ModUtil
         GetAccessToken()
         Dim rdata As String, json_data As String
         Dim url As String
-        url = "https://qyapi.weixin.qq.com/cgi-bin/menu/create?access_token=" & AccessToken & "&agentid=" & AgentID
+        url = ApiBase & "/cgi-bin/menu/create?access_token=" & AccessToken & "&agentid=" & AgentID
 
         json_data = "{""button"":["
         For i = 0 To Menus.Count - 1
@@ -137,7 +137,7 @@ Module ModUtil
     Public Function GetUserInfo(ByVal UserID As String) As UserInfo
         GetAccessToken()
         Dim url As String
-        url = "https://qyapi.weixin.qq.com/cgi-bin/user/get?access_token=" & AccessToken & "&userid=" & UserID
+        url = ApiBase & "/cgi-bin/user/get?access_token=" & AccessToken & "&userid=" & UserID
         Dim rdata As String
         rdata = GetJsonData(url)
         Dim UserInfo As New UserInfo
@@ -157,7 +157,7 @@ Module ModUtil
         Dim json_data As String
         json_data = JsonConvert.SerializeObject(UserInfo)
         Dim url As String
-        url = "https://qyapi.weixin.qq.com/cgi-bin/user/create?access_token=" & AccessToken
+        url = ApiBase & "/cgi-bin/user/create?access_token=" & AccessToken
         Dim rdata As String
         rdata = PostJsonData(url, json_data)
         Dim Result As Result
@@ -172,7 +172,7 @@ Module ModUtil
     Public Function DeleteUser(ByVal UserID As String) As Boolean
         GetAccessToken()
         Dim url As String
-        url = "https://qyapi.weixin.qq.com/cgi-bin/user/delete?access_token=" & AccessToken & "&userid=" & UserID
+        url = ApiBase & "/cgi-bin/user/delete?access_token=" & AccessToken & "&userid=" & UserID
         Dim rdata As String
         rdata = GetJsonData(url)
         Dim Result As Result
@@ -188,7 +188,7 @@ Module ModUtil
         GetAccessToken()
         Dim json_data As String
         Dim url As String
-        url = "https://qyapi.weixin.qq.com/cgi-bin/user/update?access_token=" & AccessToken
+        url = ApiBase & "/cgi-bin/user/update?access_token=" & AccessToken
         json_data = JsonConvert.SerializeObject(UserInfo)
         Dim rdata As String
         rdata = PostJsonData(url, json_data)
@@ -217,7 +217,7 @@ Module ModUtil
         Dim rData As String
         Dim UsersOfGroup As GroupUsers
         For Each drgroup As DataRow In dtgroup.Rows
-            url = "https://qyapi.weixin.qq.com/cgi-bin/user/simplelist?access_token=" & AccessToken & "&department_id=" & drgroup("FGroupID") & "&fetch_child=1&status=0"
+            url = ApiBase & "/cgi-bin/user/simplelist?access_token=" & AccessToken & "&department_id=" & drgroup("FGroupID") & "&fetch_child=1&status=0"
             rData = GetJsonData(url)
             UsersOfGroup = JsonConvert.DeserializeObject(rData, GetType(GroupUsers))
             ' A group whose list call fails is skipped, not raised.
@@ -248,7 +248,7 @@ Module ModUtil
     Public Function GetUserGroup() As GroupInfo()
         GetAccessToken()
         Dim url As String
-        url = "https://qyapi.weixin.qq.com/cgi-bin/department/list?access_token=" & AccessToken
+        url = ApiBase & "/cgi-bin/department/list?access_token=" & AccessToken
         Dim rdata As String
         rdata = GetJsonData(url)
         Dim Groups As Groups
@@ -263,7 +263,7 @@ Module ModUtil
         GetAccessToken()
         Dim json_data As String
         Dim url As String
-        url = "https://qyapi.weixin.qq.com/cgi-bin/department/create?access_token=" & AccessToken
+        url = ApiBase & "/cgi-bin/department/create?access_token=" & AccessToken
         json_data = "{""name"":""" & GroupName & """,""parentid"":""" & ParentID & """,""order"":""" & Order & """}"
         Dim rdata As String
         rdata = PostJsonData(url, json_data)
@@ -280,7 +280,7 @@ Module ModUtil
         GetAccessToken()
         Dim json_data As String
         Dim url As String
-        url = "https://qyapi.weixin.qq.com/cgi-bin/department/update?access_token=" & AccessToken
+        url = ApiBase & "/cgi-bin/department/update?access_token=" & AccessToken
         ' The id goes as a JSON number, while parentid and order are quoted strings.
         json_data = "{""id"":" & GroupID & ",""name"":""" & NewName & """,""parentid"":""" & ParentID & """,""order"":""" & Order & """}"
         Dim rdata As String
@@ -297,7 +297,7 @@ Module ModUtil
     Public Function DeleteUserGroup(ByVal GroupID As Integer) As Boolean
         GetAccessToken()
         Dim url As String
-        url = "https://qyapi.weixin.qq.com/cgi-bin/department/delete?access_token=" & AccessToken & "&id=" & GroupID
+        url = ApiBase & "/cgi-bin/department/delete?access_token=" & AccessToken & "&id=" & GroupID
         Dim rdata As String
         rdata = GetJsonData(url)
         Dim Result As Result
@@ -315,7 +315,7 @@ Module ModUtil
     Public Function GetTags() As TagInfo()
         GetAccessToken()
         Dim url As String
-        url = "https://qyapi.weixin.qq.com/cgi-bin/tag/list?access_token=" & AccessToken
+        url = ApiBase & "/cgi-bin/tag/list?access_token=" & AccessToken
         Dim rdata As String
         rdata = GetJsonData(url)
         Dim Tags As Tags
@@ -342,7 +342,7 @@ Module ModUtil
         GetAccessToken()
         Dim rdata As String
         Dim url As String
-        url = "https://qyapi.weixin.qq.com/cgi-bin/user/getuserinfo?access_token=" & AccessToken & "&code=" & code & "&agentid=0"
+        url = ApiBase & "/cgi-bin/user/getuserinfo?access_token=" & AccessToken & "&code=" & code & "&agentid=0"
         rdata = GetJsonData(url)
         Dim userinfoByCode As userinfoByCode
         userinfoByCode = JsonConvert.DeserializeObject(rdata, GetType(userinfoByCode))
@@ -359,7 +359,7 @@ Module ModUtil
         GetAccessToken()
         Dim rdata As String
         Dim url As String
-        url = "https://qyapi.weixin.qq.com/cgi-bin/user/authsucc?access_token=" & AccessToken & "&userid=" & userid
+        url = ApiBase & "/cgi-bin/user/authsucc?access_token=" & AccessToken & "&userid=" & userid
         rdata = GetJsonData(url)
         Dim Result As Result
         Result = JsonConvert.DeserializeObject(rdata, GetType(Result))

@@ -35,18 +35,18 @@ Module ModWeiXin
         If (AccessToken = "" OrElse AccessToken_Time.Year > 1 AndAlso _
             AccessToken_Time.AddSeconds(ExpiresIn - 10) <= Now()) AndAlso Not m_Connection Is Nothing Then
             If m_AgentID = 0 Then
-                AccessToken = m_Connection.GetSingleValue("Select isnull(FAccessToken,'') from t_weixin where FAppID='" & m_AppId & "'")
-                AccessToken_Time = IsNull(m_Connection.GetSingleValue("Select FAccessToken_Time from t_weixin where FAppID='" & m_AppId & "'"), Nothing, "", False)
-                ExpiresIn = m_Connection.GetSingleValue("Select isnull(FExpiresIn,0) from t_weixin where FAppID='" & m_AppId & "'")
+                AccessToken = m_Connection.GetSingleValue("Select isnull(FAccessToken,'') from t_weixin where FAppID='" & SQLEncode(m_AppId) & "'")
+                AccessToken_Time = IsNull(m_Connection.GetSingleValue("Select FAccessToken_Time from t_weixin where FAppID='" & SQLEncode(m_AppId) & "'"), Nothing, "", False)
+                ExpiresIn = m_Connection.GetSingleValue("Select isnull(FExpiresIn,0) from t_weixin where FAppID='" & SQLEncode(m_AppId) & "'")
             Else
-                AccessToken = m_Connection.GetSingleValue("Select isnull(FAccessToken,'') from t_weixin_agent where FAppID='" & m_AppId & "' And FAgentID=" & m_AgentID)
-                AccessToken_Time = IsNull(m_Connection.GetSingleValue("Select FAccessToken_Time from t_weixin_agent where FAppID='" & m_AppId & "' And FAgentID=" & m_AgentID), Nothing, "", False)
-                ExpiresIn = m_Connection.GetSingleValue("Select isnull(FExpiresIn,0) from t_weixin_agent where FAppID='" & m_AppId & "' And FAgentID=" & m_AgentID)
+                AccessToken = m_Connection.GetSingleValue("Select isnull(FAccessToken,'') from t_weixin_agent where FAppID='" & SQLEncode(m_AppId) & "' And FAgentID=" & m_AgentID)
+                AccessToken_Time = IsNull(m_Connection.GetSingleValue("Select FAccessToken_Time from t_weixin_agent where FAppID='" & SQLEncode(m_AppId) & "' And FAgentID=" & m_AgentID), Nothing, "", False)
+                ExpiresIn = m_Connection.GetSingleValue("Select isnull(FExpiresIn,0) from t_weixin_agent where FAppID='" & SQLEncode(m_AppId) & "' And FAgentID=" & m_AgentID)
             End If
         End If
 
         If AccessToken = "" OrElse AccessToken_Time.AddSeconds(ExpiresIn - 10) <= Now() Then
-            Dim url As String = "https://qyapi.weixin.qq.com/cgi-bin/gettoken?corpid=" & m_AppId & "&corpsecret=" & m_AppSecret
+            Dim url As String = ApiBase & "/cgi-bin/gettoken?corpid=" & m_AppId & "&corpsecret=" & m_AppSecret
             Dim request As HttpWebRequest = WebRequest.Create(url)
             request.Method = "get"
             Dim response As HttpWebResponse = request.GetResponse()
@@ -62,13 +62,13 @@ Module ModWeiXin
                 ExpiresIn = m_Json.expires_in
                 If Not m_Connection Is Nothing Then
                     If m_AgentID = 0 Then
-                        m_Connection.Execute("Update t_weixin set FAccessToken='" & AccessToken _
+                        m_Connection.Execute("Update t_weixin set FAccessToken='" & SQLEncode(AccessToken) _
                                 & "',FAccessToken_Time='" & Format(AccessToken_Time, "yyyy-MM-dd HH:mm:ss") _
-                                & "',FExpiresIn=" & ExpiresIn & " Where FAppID='" & m_AppId & "'")
+                                & "',FExpiresIn=" & ExpiresIn & " Where FAppID='" & SQLEncode(m_AppId) & "'")
                     Else
-                        m_Connection.Execute("Update t_weixin_agent set FAccessToken='" & AccessToken _
+                        m_Connection.Execute("Update t_weixin_agent set FAccessToken='" & SQLEncode(AccessToken) _
                                 & "',FAccessToken_Time='" & Format(AccessToken_Time, "yyyy-MM-dd HH:mm:ss") _
-                                & "',FExpiresIn=" & ExpiresIn & " Where FAppID='" & m_AppId & "' And FAgentID=" & m_AgentID)
+                                & "',FExpiresIn=" & ExpiresIn & " Where FAppID='" & SQLEncode(m_AppId) & "' And FAgentID=" & m_AgentID)
                     End If
                 End If
             End If
@@ -79,13 +79,13 @@ Module ModWeiXin
         GetAccessToken()
         If (jsapi_ticket = "" OrElse jsapi_ticket_Time.Year > 1 AndAlso _
             jsapi_ticket_Time.AddSeconds(jsapi_ticket_ExpiresIn - 10) <= Now()) AndAlso Not m_Connection Is Nothing Then
-            jsapi_ticket = m_Connection.GetSingleValue("Select isnull(Fjsapi_ticket,'') from t_weixin_agent where FAppID='" & m_AppId & "' And FAgentID=" & m_AgentID)
-            jsapi_ticket_Time = IsNull(m_Connection.GetSingleValue("Select Fjsapi_Time from t_weixin_agent where FAppID='" & m_AppId & "' And FAgentID=" & m_AgentID), Nothing, "", False)
-            jsapi_ticket_ExpiresIn = m_Connection.GetSingleValue("Select isnull(Fjsapi_ExpiresIn,0) from t_weixin_agent where FAppID='" & m_AppId & "' And FAgentID=" & m_AgentID)
+            jsapi_ticket = m_Connection.GetSingleValue("Select isnull(Fjsapi_ticket,'') from t_weixin_agent where FAppID='" & SQLEncode(m_AppId) & "' And FAgentID=" & m_AgentID)
+            jsapi_ticket_Time = IsNull(m_Connection.GetSingleValue("Select Fjsapi_Time from t_weixin_agent where FAppID='" & SQLEncode(m_AppId) & "' And FAgentID=" & m_AgentID), Nothing, "", False)
+            jsapi_ticket_ExpiresIn = m_Connection.GetSingleValue("Select isnull(Fjsapi_ExpiresIn,0) from t_weixin_agent where FAppID='" & SQLEncode(m_AppId) & "' And FAgentID=" & m_AgentID)
         End If
 
         If jsapi_ticket = "" OrElse jsapi_ticket_Time.AddSeconds(jsapi_ticket_ExpiresIn - 10) <= Now() Then
-            Dim tUrl As String = "https://qyapi.weixin.qq.com/cgi-bin/get_jsapi_ticket?access_token=" & AccessToken & "&type=jsapi"
+            Dim tUrl As String = ApiBase & "/cgi-bin/get_jsapi_ticket?access_token=" & AccessToken & "&type=jsapi"
             Dim tRequest As HttpWebRequest = WebRequest.Create(tUrl)
             tRequest.Method = "get"
             Dim tResponse As HttpWebResponse = tRequest.GetResponse()
@@ -100,9 +100,9 @@ Module ModWeiXin
                 jsapi_ticket_ExpiresIn = m_Json.expires_in
                 jsapi_ticket_Time = Now()
                 If Not m_Connection Is Nothing Then
-                    m_Connection.Execute("Update t_weixin_agent set Fjsapi_ticket='" & jsapi_ticket _
+                    m_Connection.Execute("Update t_weixin_agent set Fjsapi_ticket='" & SQLEncode(jsapi_ticket) _
                                 & "',Fjsapi_Time='" & Format(jsapi_ticket_Time, "yyyy-MM-dd HH:mm:ss") _
-                                & "',Fjsapi_ExpiresIn=" & jsapi_ticket_ExpiresIn & " Where FAppID='" & m_AppId & "' And FAgentID=" & m_AgentID)
+                                & "',Fjsapi_ExpiresIn=" & jsapi_ticket_ExpiresIn & " Where FAppID='" & SQLEncode(m_AppId) & "' And FAgentID=" & m_AgentID)
                 End If
             End If
         End If
@@ -135,7 +135,7 @@ Module ModWeiXin
             If Not System.IO.File.Exists(FileName) Then Throw New Exception("上传的本地媒体文件" & FileName & "不存在！")
         End If
 
-        Dim url As String = "https://qyapi.weixin.qq.com/cgi-bin/media/upload?access_token=" & AccessToken & "&type=" & Type
+        Dim url As String = ApiBase & "/cgi-bin/media/upload?access_token=" & AccessToken & "&type=" & Type
         Dim ReturnData() As Byte = Cli.UploadFile(url, FileName)
         Dim str As String = System.Text.Encoding.Default.GetString(ReturnData)
         UploadMedia = GetSubString(GetSubString(str, ",", 2), ":", 2)
@@ -146,7 +146,7 @@ Module ModWeiXin
     ''' <summary>下载保存媒体资源</summary>
     Public Sub DownloadMedia(ByVal MediaID As String, ByVal SaveFileName As String)
         GetAccessToken()
-        Dim url As String = "https://qyapi.weixin.qq.com/cgi-bin/media/get?access_token=" & AccessToken & "&media_id=" & MediaID
+        Dim url As String = ApiBase & "/cgi-bin/media/get?access_token=" & AccessToken & "&media_id=" & MediaID
         Dim Cli As New System.Net.WebClient
         Cli.DownloadFile(url, SaveFileName)
         Cli.Dispose() : Cli = Nothing
@@ -154,7 +154,7 @@ Module ModWeiXin
     ''' <summary>下载保存媒体资源</summary>
     Public Function DownloadMedia(ByVal MediaID As String) As Byte()
         GetAccessToken()
-        Dim url As String = "https://qyapi.weixin.qq.com/cgi-bin/media/get?access_token=" & AccessToken & "&media_id=" & MediaID
+        Dim url As String = ApiBase & "/cgi-bin/media/get?access_token=" & AccessToken & "&media_id=" & MediaID
         Dim Cli As New System.Net.WebClient
         DownloadMedia = Cli.DownloadData(url)
         Cli.Dispose() : Cli = Nothing
@@ -253,7 +253,7 @@ Module ModWeiXin
                 Dim m_MediaID As String
                 If Cur_MediaID = "" Then
                     m_MediaID = UploadMedia(SendMsg.Substring(n + 1), "image")
-                    If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & m_MediaID & "',FUploadDate=getdate() where FMsgID='" & Cur_MessageID & "'")
+                    If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(m_MediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
                 Else
                     m_MediaID = Cur_MediaID
                 End If
@@ -285,7 +285,7 @@ Module ModWeiXin
                     Dim m_MediaID As String
                     If Cur_MediaID = "" Then
                         m_MediaID = UploadMedia(m_FileName, "voice")
-                        If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & m_MediaID & "',FUploadDate=getdate() where FMsgID='" & Cur_MessageID & "'")
+                        If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(m_MediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
                     Else
                         m_MediaID = Cur_MediaID
                     End If
@@ -301,7 +301,7 @@ Module ModWeiXin
                     Dim m_MediaID As String
                     If Cur_MediaID = "" Then
                         m_MediaID = UploadMedia(m_FileName, "video")
-                        If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & m_MediaID & "',FUploadDate=getdate() where FMsgID='" & Cur_MessageID & "'")
+                        If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(m_MediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
                     Else
                         m_MediaID = Cur_MediaID
                     End If
@@ -320,7 +320,7 @@ Module ModWeiXin
                     Dim m_MediaID As String = ""
                     If Cur_MediaID = "" Then
                         m_MediaID = UploadMedia(m_FileName, "file")
-                        If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & m_MediaID & "',FUploadDate=getdate() where FMsgID='" & Cur_MessageID & "'")
+                        If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(m_MediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
                     Else
                         m_MediaID = Cur_MediaID
                     End If
@@ -343,7 +343,7 @@ Module ModWeiXin
                         Dim m_MediaID As String = ""
                         If Cur_MediaID = "" Then
                             m_MediaID = UploadMedia(r(1), "image")
-                            If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & m_MediaID & "',FUploadDate=getdate() where FMsgID='" & Cur_MessageID & "'")
+                            If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(m_MediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
                         Else
                             m_MediaID = Cur_MediaID
                         End If
@@ -451,7 +451,7 @@ Module ModWeiXin
                 Dim m_MediaID As String
                 If Cur_MediaID = "" Then
                     m_MediaID = UploadMedia(RespMsg.Substring(n + 1), "image")
-                    If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & m_MediaID & "',FUploadDate=getdate() where FMsgID='" & Cur_MessageID & "'")
+                    If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(m_MediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
                 Else
                     m_MediaID = Cur_MediaID
                 End If
@@ -480,7 +480,7 @@ Module ModWeiXin
                     Dim m_MediaID As String
                     If Cur_MediaID = "" Then
                         m_MediaID = UploadMedia(m_FileName, "voice")
-                        If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & m_MediaID & "',FUploadDate=getdate() where FMsgID='" & Cur_MessageID & "'")
+                        If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(m_MediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
                     Else
                         m_MediaID = Cur_MediaID
                     End If
@@ -496,7 +496,7 @@ Module ModWeiXin
                     Dim m_MediaID As String
                     If Cur_MediaID = "" Then
                         m_MediaID = UploadMedia(m_FileName, "video")
-                        If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & m_MediaID & "',FUploadDate=getdate() where FMsgID='" & Cur_MessageID & "'")
+                        If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(m_MediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
                     Else
                         m_MediaID = Cur_MediaID
                     End If
@@ -527,7 +527,7 @@ Module ModWeiXin
                         Dim m_MediaID As String = ""
                         If Cur_MediaID = "" Then
                             m_MediaID = UploadMedia(r(1), "image")
-                            If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & m_MediaID & "',FUploadDate=getdate() where FMsgID='" & Cur_MessageID & "'")
+                            If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(m_MediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
                         Else
                             m_MediaID = Cur_MediaID
                         End If
@@ -560,6 +560,8 @@ Module ModWeiXin
                         m_Value = Para
                 End Select
                 Content = Content.Substring(0, n) & m_Value & Content.Substring(n1 + 1)
+            Else
+                Exit Do
             End If
             n = Content.IndexOf("[", n + Len(m_Value))
         Loop
