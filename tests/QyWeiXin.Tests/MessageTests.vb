@@ -1,0 +1,77 @@
+Imports System.IO
+Imports System.Threading.Tasks
+Imports Easy.QyWeiXin
+Imports Newtonsoft.Json.Linq
+Imports Xunit
+
+''' <summary>BuildSendMsg templates and SendMessage against the stand-in server.</summary>
+Public Class MessageTests
+
+    Private Shared Function TempFile(ByVal Name As String, ByVal Text As String) As String
+        Dim p As String = Path.Combine(Path.GetTempPath(), Name)
+        File.WriteAllText(p, Text)
+        Return p
+    End Function
+
+    Private Shared Function Send(ByVal u As Util, ByVal m As SendBaseMessage, ByVal Corp As WeiXinServer.Corp) As JObject
+        m.touser = "zhangsan"
+        m.agentid = "5"
+        u.SendMessage(m)
+        Return JObject.Parse(Corp.Messages.Last())
+    End Function
+
+    <Fact>
+    Public Sub Templates_BuildAndSendDirect()
+        Dim Corp = Server.AddCorp("wxMsg", "sMsg")
+        Dim u = NewUtil("wxMsg", "sMsg")
+        Dim j = Send(u, u.BuildSendMsg("text:text:[UserID]您好，[para]月工资已发放[x]。", "zhangsan", "2026-11"), Corp)
+        Assert.Equal("text", CStr(j("msgtype")))
+        Assert.Equal("zhangsan您好，2026-11月工资已发放。", CStr(j("text")("content")))
+
+        j = Send(u, u.BuildSendMsg("news:工资单[para]" & vbTab & "致[userid]" & vbTab & "http://127.0.0.1/a.jpg" & vbTab & "http://127.0.0.1/pay?u=[userid]" &
+                                   vbTab & " " & vbTab & "考勤" & vbTab & "" & vbTab & "" & vbTab & "http://127.0.0.1/kq", "zhangsan", "11月"), Corp)
+        Dim a = j("news")("articles")
+        Assert.Equal(2, a.Count)
+        Assert.Equal("工资单11月", CStr(a(0)("title")))
+        Assert.Equal("致zhangsan", CStr(a(0)("description")))
+        Assert.Equal("http://127.0.0.1/pay?u=zhangsan", CStr(a(0)("url")))
+        Assert.Equal("http://127.0.0.1/kq", CStr(a(1)("url")))
+
+        Dim Img As String = TempFile("wx_img.jpg", "JPEG-DATA")
+        j = Send(u, u.BuildSendMsg("image:" & Img, "zhangsan", ""), Corp)
+        Assert.Equal("JPEG-DATA", Text.Encoding.UTF8.GetString(Corp.Media(CStr(j("image")("media_id")))))
+
+        Dim Doc As String = TempFile("wx_doc.txt", "工资条")
+        j = Send(u, u.BuildSendMsg("file:" & Doc, "zhangsan", ""), Corp)
+        Assert.Equal("工资条", Text.Encoding.UTF8.GetString(Corp.Media(CStr(j("file")("media_id")))))
+
+        j = Send(u, u.BuildSendMsg("mpnews:通知[para]" & vbTab & Img & vbTab & "1" & vbTab & "摘要" & vbTab & "人事部" & vbTab & "http://127.0.0.1/n?u=[userid]" & vbTab & "<p>正文</p>", "zhangsan", "A"), Corp)
+        Dim mp = j("mpnews")("articles")(0)
+        Assert.Equal("通知A", CStr(mp("title")))
+        Assert.Equal("JPEG-DATA", Text.Encoding.UTF8.GetString(Corp.Media(CStr(mp("thumb_media_id")))))
+        Assert.Equal("http://127.0.0.1/n?u=zhangsan", CStr(mp("content_source_url")))
+        Assert.Equal("<p>正文</p>", CStr(mp("content")))
+    End Sub
+
+    <Fact>
+    Public Sub Templates_UnknownTypeLoneBracketNoColon()
+        Server.AddCorp("wxTpl", "sT")
+        Dim u = NewUtil("wxTpl", "sT")
+        Assert.Null(u.BuildSendMsg("sms:hello", "u", ""))
+        Dim t = Task.Run(Function() u.BuildSendMsg("text:text:a [userid] b [x", "u1", ""))
+        Assert.True(t.Wait(5000), "SetContent hangs on a lone [")
+        Assert.Equal("a u1 b [x", DirectCast(t.Result, SendTextMessage).text.content)
+        Assert.Throws(Of ArgumentOutOfRangeException)(Function() u.BuildSendMsg("hello", "u", ""))
+    End Sub
+
+    <Fact>
+    Public Sub SendMessage_ErrcodeThrowsErrmsg()
+        Dim Corp = Server.AddCorp("wxErr", "sE")
+        Dim u = NewUtil("wxErr", "sE")
+        Dim m As New SendImageMessage
+        m.image.media_id = "no-such-media"
+        Dim ex = Assert.Throws(Of Exception)(Sub() Send(u, m, Corp))
+        Assert.Equal("invalid media_id", ex.Message)
+        Assert.Empty(Corp.Messages)
+    End Sub
+End Class
