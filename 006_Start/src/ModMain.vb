@@ -73,7 +73,7 @@ Module ModMain
             ConfigFile = Nothing
 
             Dim UpdateFilePathTemp As String = Application.StartupPath
-            If arg.Length > 2 AndAlso arg(0) = "Server" Then
+            If arg.Length > 4 AndAlso arg(0) = "Server" Then
                 UpdateFilePathTemp = Application.StartupPath + "\UpdateTemp"
                 If Not Directory.Exists(UpdateFilePathTemp) Then
                     Directory.CreateDirectory(UpdateFilePathTemp)
