@@ -108,10 +108,13 @@ Public Class StartTests
     <Fact>
     Public Sub RemoteUpdate_NewerVersion_OK_DownloadsChangedFilesAndLaunches()
         StartIni() : File.WriteAllText(P("Version.ini"), "1.0")
+        File.WriteAllText(P("App.dll"), "unchanged") ' same time as the server's copy: not downloaded
+        File.SetLastWriteTimeUtc(P("App.dll"), New DateTime(2026, 1, 2, 3, 4, 0, DateTimeKind.Utc))
         Dim output As String = Run("ok")
         Assert.Contains("frmUpdate|Label1=    检测到了最新的应用程序版本，点击【确定】升级到最新的版本。|lblServerVersion=最新版本：2.0|lblClientVersion=本地版本：1.0", output)
         Assert.Contains("MSG|升级成功|", output)
-        For Each f As String In {"App.dll", "sub/a.txt", "sub/deep/b.txt"}
+        Assert.Equal("unchanged", File.ReadAllText(P("App.dll")))
+        For Each f As String In {"sub/a.txt", "sub/deep/b.txt"}
             Assert.Equal("server " & f, File.ReadAllText(P(f)))
             Assert.Equal(New DateTime(2026, 1, 2, 3, 4, 0, DateTimeKind.Utc), File.GetLastWriteTimeUtc(P(f)))
         Next
