@@ -1,0 +1,243 @@
+' Stand-in for the maker's framework Easy.Win (not available): Easy.Win.EasyDBConnection, the connection class
+' through which every part reaches SQL Server. SQL Server can't be had here, so this class works on SQLite files
+' (Mono.Data.Sqlite) laid out as a SQL Server "server folder" (see SqlServerStandIn.vb): the server named in the
+' connection string is mapped to a folder by the setting EASY_SQLSERVER_DIR, "initial catalog" picks a database
+' of that folder's master catalog, and the T-SQL the parts send is rewritten to SQLite (SqlServerTSql.vb).
+Imports System.Data.SqlClient
+Imports Mono.Data.Sqlite
+
+Namespace Easy.Win
+    Public Class EasyDBConnection
+        Implements IDisposable
+
+        Private m_ConnectionString As String = ""
+        Private m_Cnn As SqliteConnection
+        Private m_Trans As SqliteTransaction
+        Private m_CommandTimeout As Integer = 30
+        Private m_Server As String = ""         ' the mapped server folder while open
+        Private m_Database As String = ""       ' the database name while open
+        Private m_DataFile As String = ""       ' its data file while open
+        Private m_SqlConnection As SqlConnection
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ByVal ConnectionString As String)
+            m_ConnectionString = ConnectionString
+        End Sub
+
+        ' An ADO.NET SqlClient connection string (data source, initial catalog, user id/password or integrated security).
+        Public Property ConnectionString() As String
+            Get
+                Return m_ConnectionString
+            End Get
+            Set(ByVal Value As String)
+                m_ConnectionString = Value
+            End Set
+        End Property
+
+        ' Seconds a statement may take (0 = no limit, as SqlCommand).
+        Public Property CommandTimeout() As Integer
+            Get
+                Return m_CommandTimeout
+            End Get
+            Set(ByVal Value As Integer)
+                m_CommandTimeout = Value
+            End Set
+        End Property
+
+        Public ReadOnly Property State() As ConnectionState
+            Get
+                If m_Cnn Is Nothing Then Return ConnectionState.Closed
+                Return m_Cnn.State
+            End Get
+        End Property
+
+        ' The database the connection is open on.
+        Public ReadOnly Property Database() As String
+            Get
+                Return m_Database
+            End Get
+        End Property
+
+        ' Opens the database named by ConnectionString; throws as SQL Server does when the server is not
+        ' mapped or the database does not exist.
+        Public Sub Open()
+            If m_Cnn IsNot Nothing Then Close()
+            Dim Info As SqlServerStandIn.ConnectionInfo = SqlServerStandIn.ParseConnectionString(m_ConnectionString)
+            Dim Folder As String = SqlServerStandIn.ServerFolder(Info.Server)
+            Dim File As String = SqlServerStandIn.DataFileOf(Folder, Info.Database)
+            m_Cnn = SqlServerStandIn.OpenFile(File)
+            m_Server = Folder
+            m_Database = Info.Database
+            m_DataFile = File
+            SqlServerStandIn.NoteOpen(File, 1)
+        End Sub
+
+        ' Closes the connection (also when it was never opened); an open transaction is rolled back.
+        Public Sub Close()
+            If m_Trans IsNot Nothing Then
+                Try
+                    m_Trans.Rollback()
+                Catch
+                End Try
+                m_Trans = Nothing
+            End If
+            If m_Cnn IsNot Nothing Then
+                m_Cnn.Close()
+                m_Cnn.Dispose()
+                m_Cnn = Nothing
+                SqlServerStandIn.NoteOpen(m_DataFile, -1)
+            End If
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Close()
+        End Sub
+
+        Private Sub CheckOpen()
+            If m_Cnn Is Nothing Then Throw New InvalidOperationException("ExecuteNonQuery 要求已打开且可用的连接。连接的当前状态为已关闭。")
+        End Sub
+
+        Friend ReadOnly Property SqliteConnection() As SqliteConnection
+            Get
+                Return m_Cnn
+            End Get
+        End Property
+
+        Friend ReadOnly Property ServerFolder() As String
+            Get
+                Return m_Server
+            End Get
+        End Property
+
+        Private Function NewSqliteCommand(ByVal Sql As String, ByVal Values() As Object) As SqliteCommand
+            Dim Cmd As SqliteCommand = m_Cnn.CreateCommand()
+            Cmd.CommandText = Sql
+            ' SQLite's timeout is how long to wait for a locked file; 0 means no limit here, as in SqlCommand.
+            Cmd.CommandTimeout = If(m_CommandTimeout <= 0, Integer.MaxValue \ 1000, m_CommandTimeout)
+            If m_Trans IsNot Nothing Then Cmd.Transaction = m_Trans
+            If Values IsNot Nothing Then
+                For i As Integer = 0 To Values.Length - 1
+                    Cmd.Parameters.Add(New SqliteParameter("@p" & (i + 1), If(Values(i), DBNull.Value)))
+                Next
+            End If
+            Return Cmd
+        End Function
+
+        ' Runs a T-SQL statement (or batch) and returns the number of rows it changed.
+        Public Function Execute(ByVal SQL As String) As Integer
+            Return Execute(SQL, Nothing)
+        End Function
+
+        ' Runs SQL with values bound to @p1, @p2, ... in order.
+        Public Function Execute(ByVal SQL As String, ByVal ParamArray Values() As Object) As Integer
+            CheckOpen()
+            Dim Admin As DataTable = Nothing
+            If SqlServerStandIn.TryAdminStatement(Me, SQL, Admin) Then Return 0
+            Using Cmd As SqliteCommand = NewSqliteCommand(SqlServerTSql.ToSqlite(SQL, m_Database), Values)
+                Return Cmd.ExecuteNonQuery()
+            End Using
+        End Function
+
+        ' The rows of a query (also of xp_fileexist and RESTORE FILELISTONLY).
+        Public Function GetDataTable(ByVal SQL As String) As DataTable
+            Return GetDataTable(SQL, Nothing)
+        End Function
+
+        Public Function GetDataTable(ByVal SQL As String, ByVal ParamArray Values() As Object) As DataTable
+            CheckOpen()
+            Dim Table As DataTable = Nothing
+            If SqlServerStandIn.TryAdminStatement(Me, SQL, Table) Then
+                If Table Is Nothing Then Table = New DataTable
+                Return Table
+            End If
+            Table = New DataTable
+            Using Cmd As SqliteCommand = NewSqliteCommand(SqlServerTSql.ToSqlite(SQL, m_Database), Values)
+                Using Adapter As New SqliteDataAdapter(Cmd)
+                    Adapter.Fill(Table)
+                End Using
+            End Using
+            Return Table
+        End Function
+
+        ' The first row of a query, or Nothing when there is none.
+        Public Function GetSingleRow(ByVal SQL As String) As DataRow
+            Return GetSingleRow(SQL, Nothing)
+        End Function
+
+        Public Function GetSingleRow(ByVal SQL As String, ByVal ParamArray Values() As Object) As DataRow
+            Dim Table As DataTable = GetDataTable(SQL, Values)
+            If Table.Rows.Count = 0 Then Return Nothing
+            Return Table.Rows(0)
+        End Function
+
+        ' The first column of the first row of a query (DBNull for NULL), or Nothing when there is no row.
+        Public Function GetSingleValue(ByVal SQL As String) As Object
+            Return GetSingleValue(SQL, Nothing)
+        End Function
+
+        Public Function GetSingleValue(ByVal SQL As String, ByVal ParamArray Values() As Object) As Object
+            Dim Row As DataRow = GetSingleRow(SQL, Values)
+            If Row Is Nothing OrElse Row.Table.Columns.Count = 0 Then Return Nothing
+            Return Row(0)
+        End Function
+
+        ' Whether the open database has a table (or view) of that name.
+        Public Function TableExists(ByVal TableName As String) As Boolean
+            CheckOpen()
+            Using Cmd As SqliteCommand = NewSqliteCommand("Select count(*) from sqlite_master Where type in ('table','view') And name=@p1 COLLATE NOCASE", New Object() {TableName})
+                Return CLng(Cmd.ExecuteScalar()) > 0
+            End Using
+        End Function
+
+        Public Sub BeginTrans()
+            CheckOpen()
+            If m_Trans Is Nothing Then m_Trans = m_Cnn.BeginTransaction()
+        End Sub
+
+        Public Sub CommitTrans()
+            If m_Trans IsNot Nothing Then
+                m_Trans.Commit()
+                m_Trans = Nothing
+            End If
+        End Sub
+
+        Public Sub RollbackTrans()
+            If m_Trans IsNot Nothing Then
+                m_Trans.Rollback()
+                m_Trans = Nothing
+            End If
+        End Sub
+
+        Public ReadOnly Property TransBegined() As Boolean
+            Get
+                Return m_Trans IsNot Nothing
+            End Get
+        End Property
+
+        ' For callers that work with SqlClient directly (001 runs stored procedures this way): a SqlConnection on
+        ' this ConnectionString. It reaches a real SQL Server only; there is none here, so opening it fails.
+        Public ReadOnly Property Connection() As SqlConnection
+            Get
+                If m_SqlConnection Is Nothing OrElse m_SqlConnection.ConnectionString <> m_ConnectionString Then
+                    m_SqlConnection = New SqlConnection(m_ConnectionString)
+                End If
+                Return m_SqlConnection
+            End Get
+        End Property
+
+        ' A SqlCommand with this command text (a stored procedure's name) and the connection's timeout.
+        Public Function NewCommand(ByVal CommandText As String) As SqlCommand
+            Dim Cmd As New SqlCommand(CommandText)
+            Cmd.CommandTimeout = m_CommandTimeout
+            Return Cmd
+        End Function
+
+        ' A SqlDataAdapter over that command.
+        Public Function NewDataAdapter(ByVal Command As SqlCommand) As SqlDataAdapter
+            Return New SqlDataAdapter(Command)
+        End Function
+
+    End Class
+End Namespace
