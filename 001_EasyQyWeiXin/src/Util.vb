@@ -14,13 +14,15 @@ Public Class Util
 
     ''' <summary>
     ''' Writes the field directly. Unlike the CorpId property, it loads nothing from the database
-    ''' and leaves any current token in place.
+    ''' and keeps the current token only while the corp (and agent) stay the same.
     ''' </summary>
     Public Sub New(ByVal CorpId As String)
+        If ModWeiXin.m_AppId <> CorpId Then ModWeiXin.AccessToken = ""
         ModWeiXin.m_AppId = CorpId
     End Sub
 
     Public Sub New(ByVal CorpId As String, ByVal AgentID As Integer)
+        If ModWeiXin.m_AppId <> CorpId OrElse ModWeiXin.m_AgentID <> AgentID Then ModWeiXin.AccessToken = ""
         ModWeiXin.m_AppId = CorpId
         ModWeiXin.m_AgentID = AgentID
     End Sub
@@ -29,11 +31,13 @@ Public Class Util
     ''' A Boolean second argument selects this overload, and an Integer selects the agent overload.
     ''' </summary>
     Public Sub New(ByVal CorpId As String, ByVal DirectSend As Boolean)
+        If ModWeiXin.m_AppId <> CorpId Then ModWeiXin.AccessToken = ""
         ModWeiXin.m_AppId = CorpId
         ModWeiXin.DirectSend = DirectSend
     End Sub
 
     Public Sub New(ByVal CorpId As String, ByVal AgentID As Integer, ByVal DirectSend As Boolean)
+        If ModWeiXin.m_AppId <> CorpId OrElse ModWeiXin.m_AgentID <> AgentID Then ModWeiXin.AccessToken = ""
         ModWeiXin.m_AppId = CorpId
         ModWeiXin.m_AgentID = AgentID
         ModWeiXin.DirectSend = DirectSend

@@ -18,6 +18,12 @@ Public Class ApiTests
         Assert.Equal("张三", Got.name)
         Assert.Equal("会计", Got.position)
         Assert.Equal({1}, Got.department)
+        ' GetUsers lists the top groups of t_weixin_usergroup with their sub-departments.
+        Dim Sub2 As Integer = u.CreateUserGroup(1, "车间", 1)
+        Dim Sub3 As Integer = u.CreateUserGroup(Sub2, "一班", 1)
+        Assert.True(u.CreateUser(New UserInfo With {.userid = "lisi", .name = "李四", .department = {Sub3}}))
+        Cnn.Execute("Insert into t_weixin_usergroup (FAppID, FGroupID, FParentID) values (@p1, @p2, 0)", "wxUsers", Sub2)
+        Assert.Equal({"lisi"}, u.GetUsers().Select(Function(x) x.userid).ToArray())
         Assert.True(u.DeleteUser("zhangsan"))
         Assert.False(Corp.Users.ContainsKey("zhangsan"))
     End Sub

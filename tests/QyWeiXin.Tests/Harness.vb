@@ -1,11 +1,25 @@
+Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Reflection
 Imports Easy.QyWeiXin
+Imports Easy.Win
 
-''' <summary>The WeiXinServer stand-in on a free loopback port, with 001 pointed at it (QyWeiXinApiBase).</summary>
+''' <summary>
+''' The WeiXinServer stand-in on a free loopback port, with 001 pointed at it (QyWeiXinApiBase), and a test
+''' database (EasyDBConnection over a temporary server folder) holding the tables 001 reads and writes.
+''' </summary>
 Public Module Harness
     Public ReadOnly Server As WeiXinServer.Server = StartServer()
+    Public ReadOnly Cnn As EasyDBConnection = OpenTestDB()
+
+    Private Const Schema As String =
+        "CREATE TABLE t_weixin (FAppID varchar(50) NOT NULL, FType int NOT NULL DEFAULT 1, FAppSecret varchar(200) NOT NULL DEFAULT '', FAccessToken varchar(600) NOT NULL DEFAULT ''," &
+        " FAccessToken_Time datetime NULL, FExpiresIn int NOT NULL DEFAULT 0, FSenderAgent varchar(200) NOT NULL DEFAULT '')" & vbCrLf & "GO" & vbCrLf &
+        "CREATE TABLE t_weixin_agent (FAppID varchar(50) NOT NULL, FAgentID int NOT NULL, FAppSecret varchar(200) NOT NULL DEFAULT '', FAccessToken varchar(600) NOT NULL DEFAULT ''," &
+        " FAccessToken_Time datetime NULL, FExpiresIn int NOT NULL DEFAULT 0, Fjsapi_ticket varchar(600) NOT NULL DEFAULT '', Fjsapi_Time datetime NULL, Fjsapi_ExpiresIn int NOT NULL DEFAULT 0)" & vbCrLf & "GO" & vbCrLf &
+        "CREATE TABLE t_weixin_usergroup (FAppID varchar(50) NOT NULL, FGroupID int NOT NULL, FParentID int NOT NULL DEFAULT 0)" & vbCrLf & "GO" & vbCrLf &
+        "CREATE TABLE t_weixin_messages (FMsgID varchar(50) NOT NULL, FMediaID varchar(200) NOT NULL DEFAULT '', FMsgContent text NULL, FUploadDate datetime NULL)" & vbCrLf
 
     Private Function StartServer() As WeiXinServer.Server
         Dim l As New TcpListener(IPAddress.Loopback, 0)
@@ -18,15 +32,41 @@ Public Module Harness
         Return s
     End Function
 
-    ''' <summary>A Util for the corp with the module's token and connection dropped, as a new process would have it.</summary>
+    Private Function OpenTestDB() As EasyDBConnection
+        Dim Dir As String = Path.Combine(Path.GetTempPath(), "QyWeiXin.Tests." & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(Dir)
+        Environment.SetEnvironmentVariable("EASY_SQLSERVER_DIR", Dir)
+        Dim Script As String = Path.Combine(Dir, "weixin.sql")
+        File.WriteAllText(Script, Schema)
+        Using m As New EasyDBConnection("Data Source=.;Initial Catalog=master;Integrated Security=SSPI")
+            m.Open()
+            m.Execute("RESTORE DATABASE WeiXin FROM DISK='" & Script & "'")
+        End Using
+        Dim c As New EasyDBConnection("Data Source=.;Initial Catalog=WeiXin;Integrated Security=SSPI")
+        c.Open()
+        Return c
+    End Function
+
+    ''' <summary>
+    ''' A Util as a new process has it: the corp's row in t_weixin (made with this secret when missing, and the
+    ''' agent's row in t_weixin_agent for AgentID > 0), the module's token dropped, then Connection set, which
+    ''' loads the secret, token and relay from the rows.
+    ''' </summary>
     Public Function NewUtil(ByVal CorpID As String, ByVal Secret As String, Optional ByVal AgentID As Integer = 0) As Util
+        If CInt(Cnn.GetSingleValue("Select count(*) from t_weixin where FAppID=@p1", CorpID)) = 0 Then
+            Cnn.Execute("Insert into t_weixin (FAppID, FType, FAppSecret) values (@p1, 1, @p2)", CorpID, Secret)
+        End If
+        If AgentID > 0 AndAlso CInt(Cnn.GetSingleValue("Select count(*) from t_weixin_agent where FAppID=@p1 And FAgentID=@p2", CorpID, AgentID)) = 0 Then
+            Cnn.Execute("Insert into t_weixin_agent (FAppID, FAgentID, FAppSecret) values (@p1, @p2, @p3)", CorpID, AgentID, Secret)
+        End If
         Dim u As New Util
         u.Connection = Nothing
+        u.DirectSend = False
         u.CorpId = ""
         u.AgentID = 0
         u.CorpId = CorpID
         u.AgentID = AgentID
-        u.CorpSecret = Secret
+        u.Connection = Cnn
         Return u
     End Function
 

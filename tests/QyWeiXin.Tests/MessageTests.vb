@@ -54,6 +54,46 @@ Public Class MessageTests
     End Sub
 
     <Fact>
+    Public Sub Message_FromTableWithMediaReuse()
+        Dim Corp = Server.AddCorp("wxTab", "sTab")
+        Dim u = NewUtil("wxTab", "sTab")
+        Dim Img As String = TempFile("wx_logo.jpg", "LOGO")
+        For Each r In {({"pay", "text:text:[userid]的[para]工资已发放"}), ({"logo", "image:" & Img}), ({"lost", "image:" & Img & ".missing"})}
+            Cnn.Execute("Insert into t_weixin_messages (FMsgID, FMsgContent) values (@p1, @p2)", r(0), r(1))
+        Next
+        Dim j = Send(u, u.BuildSendMsg("message:pay", "zhangsan", "11月"), Corp)
+        Assert.Equal("zhangsan的11月工资已发放", CStr(j("text")("content")))
+        ' The image is uploaded once; its media id is kept in the row and reused.
+        Dim MediaID As String = CStr(Send(u, u.BuildSendMsg("message:logo", "", ""), Corp)("image")("media_id"))
+        Dim Saved = Cnn.GetSingleRow("Select FMediaID, FUploadDate from t_weixin_messages where FMsgID=@p1", "logo")
+        Assert.Equal(MediaID, CStr(Saved("FMediaID")))
+        Assert.False(IsDBNull(Saved("FUploadDate")))
+        Assert.Equal(MediaID, CStr(Send(u, u.BuildSendMsg("message:logo", "", ""), Corp)("image")("media_id")))
+        Assert.Equal(1, Corp.Media.Count)
+        ' A failing build is sent as a text with the error; an unknown message gives Nothing.
+        Assert.Contains("不存在", DirectCast(u.BuildSendMsg("message:lost", "", ""), SendTextMessage).text.content)
+        Assert.Null(u.BuildSendMsg("message:none", "", ""))
+    End Sub
+
+    <Fact>
+    Public Sub SendMessage_ThroughRelayOfFSenderAgent()
+        Dim Corp = Server.AddCorp("wxRelay", "sRe")
+        NewUtil("wxRelay", "sRe")
+        Cnn.Execute("Update t_weixin set FSenderAgent=@p1 where FAppID=@p2", Server.BaseAddress & "/relay", "wxRelay")
+        Dim u = NewUtil("wxRelay", "sRe")
+        Dim m = u.BuildSendMsg("text:text:经中转", "", "")
+        m.touser = "zhangsan"
+        m.agentid = "5"
+        u.SendMessage(m)
+        Assert.Equal("经中转", CStr(JObject.Parse(Corp.Relayed.Single())("text")("content")))
+        Assert.Empty(Corp.Messages)
+        u.DirectSend = True
+        Dim j = Send(u, u.BuildSendMsg("text:text:直接", "", ""), Corp)
+        Assert.Equal("直接", CStr(j("text")("content")))
+        Assert.Single(Corp.Relayed)
+    End Sub
+
+    <Fact>
     Public Sub Templates_UnknownTypeLoneBracketNoColon()
         Server.AddCorp("wxTpl", "sT")
         Dim u = NewUtil("wxTpl", "sT")
