@@ -52,6 +52,7 @@ Namespace WeiXinServer
     Public Class Server
         Public ReadOnly Port As Integer
         Public TokenExpiresIn As Integer = 7200
+        Public Log As Boolean = False   ' one line per request on the console (WeiXinServer.exe)
         Private ReadOnly Corps As New Dictionary(Of String, Corp)
         Private ReadOnly Tokens As New Dictionary(Of String, KeyValuePair(Of Corp, Date))
         Private Listener As HttpListener
@@ -107,6 +108,7 @@ Namespace WeiXinServer
                         Reply = Handle(ctx.Request.Url.AbsolutePath.ToLower(), ctx.Request.QueryString, ctx.Request.ContentType, Body, ctx.Response)
                     End SyncLock
                     Dim Bytes() As Byte
+                    If Log Then Console.WriteLine(ctx.Request.HttpMethod & " " & ctx.Request.Url.PathAndQuery & If(Body.Length > 0 AndAlso Not If(ctx.Request.ContentType, "").StartsWith("multipart/"), " " & Encoding.UTF8.GetString(Body), "") & " -> " & If(TypeOf Reply Is Byte(), CType(Reply, Byte()).Length & " bytes", JsonConvert.SerializeObject(Reply)))
                     If TypeOf Reply Is Byte() Then
                         Bytes = Reply
                     Else
@@ -401,7 +403,7 @@ Namespace WeiXinServer
         ''' <summary>WeiXinServer.exe [port] [corpid secret [secret...]]: serves until killed.</summary>
         Sub Main(ByVal args() As String)
             Dim Port As Integer = If(args.Length > 0, CInt(args(0)), 18080)
-            Dim s As New Server(Port)
+            Dim s As New Server(Port) With {.Log = True}
             If args.Length > 2 Then s.AddCorp(args(1), args.Skip(2).ToArray())
             s.Start()
             Console.WriteLine("WeiXinServer listening on " & s.BaseAddress & "/")
