@@ -2,7 +2,7 @@
 Public Class FrmChgPWD
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
-        If CnnMaster.GetSingleValue("Select count(*) from EasyDBMgr where FUserName='Admin' and IsNull(FPwd,'')=@p1", Cryptogram(txtOldPWD.Text)) = 0 Then
+        If CnnMaster.GetSingleValue("Select count(*) from EasyDBMgr where FUserName='Admin' and IsNull(FPwd,'')=@p1", Cryptogram(txtOldPWD.Text) & "") = 0 Then
             MsgBox("原密码不正确！", MsgBoxStyle.Exclamation, "提示")
             txtOldPWD.Focus()
             Exit Sub
@@ -12,7 +12,7 @@ Public Class FrmChgPWD
             txtConfirmPWD.Focus()
             Exit Sub
         End If
-        CnnMaster.Execute("Update EasyDBMgr set FPWD=@p1 where FUserName='Admin'", Cryptogram(txtNewPWD.Text))
+        CnnMaster.Execute("Update EasyDBMgr set FPWD=@p1 where FUserName='Admin'", Cryptogram(txtNewPWD.Text) & "")
         MsgBox("密码修改成功！", MsgBoxStyle.Information)
         Me.DialogResult = DialogResult.OK
         Me.Close()
