@@ -51,7 +51,7 @@ Public Class frmAttachDB
 
         Dim objValue As Object
         ''已经存在的数据库名
-        objValue = CnnMaster.GetSingleValue("Select Count(*) From sysdatabases Where name='" + Replace(Me.txtDBName.Text, "'", "''") + "'")
+        objValue = CnnMaster.GetSingleValue("Select Count(*) From sysdatabases Where name='" + Replace(Trim(Me.txtDBName.Text), "'", "''") + "'")
         If objValue > 0 Then ''判断 数据库名是否已存在
             MsgBox("指定的数据库名称已经存在！", MsgBoxStyle.Exclamation)
             Me.txtDBName.Focus()

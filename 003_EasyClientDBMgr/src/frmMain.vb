@@ -95,6 +95,7 @@ Public Class frmMain
     Private Sub btnResore_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnResore.Click
         Dim dlg As New frmDBRestore
         dlg.ShowDialog()
+        If m_DBName = "" Then LoadDB()
         dlg.Dispose()
         dlg = Nothing
     End Sub
@@ -133,7 +134,7 @@ Public Class frmMain
                 LoadDB()
                 ' Setting Text on the drop-down list selects the matching item, which refreshes
                 ' the file paths through SelectedIndexChanged.
-                cmbDBName.Text = fAttach.txtDBName.Text
+                cmbDBName.Text = Trim(fAttach.txtDBName.Text)
             End If
             fAttach.Dispose()
             fAttach = Nothing

@@ -152,6 +152,7 @@ Public Class DBMgrTests
             C.Execute("BACKUP DATABASE [Sales] TO DISK='" & Dir & "\s.bak' WITH INIT")
         End Using
         Dim Restore As UI.UIStep = UI.At(Of frmMain)(Sub(f) f.btnResore.PerformClick())
+        Dim Listed As Boolean
         Dim U As UI = Main(Login(""), Restore,
                            UI.At(Of frmDBRestore)(Sub(f)
                                                         f.txtDBName.Text = "Copy"
@@ -169,6 +170,7 @@ Public Class DBMgrTests
                                                       End Sub),
                            UI.At(Of frmDBRestore)(Sub(f) f.btnOK.PerformClick()),
                            UI.At(Of frmMain)(Sub(f)
+                                                   Listed = f.cmbDBName.Items.Contains("Copy")
                                                    Using C As EasyDBConnection = Connect("Sales")
                                                        C.Execute("Delete from t_Emp")
                                                    End Using
@@ -182,6 +184,7 @@ Public Class DBMgrTests
                            UI.Answer(DialogResult.Yes),
                            CloseMain())
         Assert.Equal({"还原成功！", "你所指定的数据库名称已经存在，是否覆盖？", "还原成功！"}, U.Messages.ToArray())
+        Assert.True(Listed)
         Assert.Equal(Path.Combine(Dir, "new", "Copy.mdf"), Value("master", "Select f.filename from sysaltfiles f inner join sysdatabases d on d.dbid=f.dbid Where d.name='Copy' And f.fileid=1"))
         Assert.Equal(2L, Value("Copy", "Select count(*) from t_Emp"))
         Assert.Equal(2L, Value("Sales", "Select count(*) from t_Emp"))
@@ -233,7 +236,7 @@ Public Class DBMgrTests
                                                            f.txtFile.Text = Dir & "\B.mdf"
                                                            f.btnOK.PerformClick()
                                                        End Sub),
-                           AttachAs("A"), AttachAs("B2"),
+                           AttachAs("A"), AttachAs(" B2 "),
                            UI.At(Of frmMain)(Sub(f)
                                                    Selected = f.cmbDBName.Text
                                                    f.btnClose.PerformClick()
