@@ -18,6 +18,7 @@ Namespace Easy.Win
         Private m_Database As String = ""       ' the database name while open
         Private m_DataFile As String = ""       ' its data file while open
         Private m_SqlConnection As SqlConnection
+        Private m_Functions As Dictionary(Of String, String())   ' the database's functions (CREATE FUNCTION)
 
         Public Sub New()
         End Sub
@@ -72,7 +73,32 @@ Namespace Easy.Win
             m_Database = Info.Database
             m_DataFile = File
             SqlServerStandIn.NoteOpen(File, 1)
+            m_Functions = Nothing
         End Sub
+
+        ' The functions the database keeps in sysfunctions (read once, again after CREATE/DROP FUNCTION).
+        Private Function Functions() As Dictionary(Of String, String())
+            If m_Functions Is Nothing Then
+                m_Functions = New Dictionary(Of String, String())(StringComparer.OrdinalIgnoreCase)
+                If TableExists("sysfunctions") Then
+                    Using Cmd As SqliteCommand = NewSqliteCommand("Select name, params, body from sysfunctions", Nothing)
+                        Using R As SqliteDataReader = Cmd.ExecuteReader()
+                            While R.Read()
+                                m_Functions(R.GetString(0)) = New String() {R.GetString(1), R.GetString(2)}
+                            End While
+                        End Using
+                    End Using
+                End If
+            End If
+            Return m_Functions
+        End Function
+
+        ' The SQLite text of a T-SQL statement on this database.
+        Private Function ToSqlite(ByVal SQL As String) As String
+            Dim Text As String = SqlServerTSql.ToSqlite(SQL, m_Database, Functions())
+            If SQL.IndexOf("FUNCTION", StringComparison.OrdinalIgnoreCase) >= 0 Then m_Functions = Nothing
+            Return Text
+        End Function
 
         ' Closes the connection (also when it was never opened); an open transaction is rolled back.
         Public Sub Close()
@@ -135,7 +161,7 @@ Namespace Easy.Win
             CheckOpen()
             Dim Admin As DataTable = Nothing
             If SqlServerStandIn.TryAdminStatement(Me, SQL, Admin) Then Return 0
-            Using Cmd As SqliteCommand = NewSqliteCommand(SqlServerTSql.ToSqlite(SQL, m_Database), Values)
+            Using Cmd As SqliteCommand = NewSqliteCommand(ToSqlite(SQL), Values)
                 Return Cmd.ExecuteNonQuery()
             End Using
         End Function
@@ -152,13 +178,60 @@ Namespace Easy.Win
                 If Table Is Nothing Then Table = New DataTable
                 Return Table
             End If
-            Table = New DataTable
-            Using Cmd As SqliteCommand = NewSqliteCommand(SqlServerTSql.ToSqlite(SQL, m_Database), Values)
-                Using Adapter As New SqliteDataAdapter(Cmd)
-                    Adapter.Fill(Table)
+            Using Cmd As SqliteCommand = NewSqliteCommand(ToSqlite(SQL), Values)
+                Using Reader As SqliteDataReader = Cmd.ExecuteReader()
+                    Return ReadTable(Reader)
                 End Using
             End Using
+        End Function
+
+        ' The rows of a reader. A column without a declared type (an expression such as sum(isnull(x,0))) takes
+        ' the type of all its values, not of the first row only: whole and decimal numbers together are Decimal.
+        Private Shared Function ReadTable(ByVal Reader As SqliteDataReader) As DataTable
+            Dim Table As New DataTable
+            Dim n As Integer = Reader.FieldCount
+            Dim Rows As New List(Of Object())
+            While Reader.Read()
+                Dim V(n - 1) As Object
+                Reader.GetValues(V)
+                Rows.Add(V)
+            End While
+            For i As Integer = 0 To n - 1
+                Dim T As Type = Nothing
+                For Each V As Object() In Rows
+                    If V(i) Is Nothing OrElse IsDBNull(V(i)) Then Continue For
+                    Dim VT As Type = V(i).GetType()
+                    If T Is Nothing OrElse T Is VT Then
+                        T = VT
+                    ElseIf IsNumber(T) AndAlso IsNumber(VT) Then
+                        T = GetType(Decimal)
+                    Else
+                        T = GetType(Object)
+                    End If
+                Next
+                If T Is Nothing Then
+                    T = Reader.GetFieldType(i)
+                    If T Is Nothing Then T = GetType(Object)
+                End If
+                Dim Name As String = Reader.GetName(i)
+                Dim Unique As String = Name
+                Dim k As Integer = 0
+                While Table.Columns.Contains(Unique)
+                    k += 1
+                    Unique = Name & k
+                End While
+                Table.Columns.Add(Unique, T)
+            Next
+            Table.BeginLoadData()
+            For Each V As Object() In Rows
+                Table.LoadDataRow(V, True)
+            Next
+            Table.EndLoadData()
             Return Table
+        End Function
+
+        Private Shared Function IsNumber(ByVal T As Type) As Boolean
+            Return T Is GetType(Long) OrElse T Is GetType(Integer) OrElse T Is GetType(Short) OrElse T Is GetType(Byte) OrElse T Is GetType(Double) OrElse T Is GetType(Single) OrElse T Is GetType(Decimal)
         End Function
 
         ' The first row of a query, or Nothing when there is none.

@@ -6,6 +6,9 @@
 '   ALTER TABLE .. DROP COLUMN of such a column, COLLATE <x>, CLUSTERED/NONCLUSTERED, ON [PRIMARY], (max)
 '   SET .. / USE .. statements (ignored); text columns of CREATE TABLE compare case-insensitively, as SQL Server's
 '   default collation does. [brackets] are understood by SQLite itself.
+'   CREATE FUNCTION [dbo.]f(@a type, ...) RETURNS type AS [BEGIN] RETURN expr [END]: kept in the table sysfunctions
+'   of the database; a call f(x, ...) is replaced by (expr) with the arguments in place of the parameters.
+'   charindex( is a registered function; '+' next to a string literal becomes '||'.
 Imports System.Text
 Imports Mono.Data.Sqlite
 
@@ -113,10 +116,13 @@ Namespace Easy.Win
             Dim R As New List(Of List(Of Tok))
             Dim Cur As New List(Of Tok)
             Dim Depth As Integer = 0
+            Dim Blocks As Integer = 0
             For Each t As Tok In L
                 If t.IsP("(") Then Depth += 1
                 If t.IsP(")") Then Depth -= 1
-                If t.IsP(";") AndAlso Depth <= 0 Then
+                If t.IsWord("BEGIN") OrElse t.IsWord("CASE") Then Blocks += 1
+                If t.IsWord("END") Then Blocks -= 1
+                If t.IsP(";") AndAlso Depth <= 0 AndAlso Blocks <= 0 Then
                     R.Add(Cur)
                     Cur = New List(Of Tok)
                 Else
@@ -128,14 +134,25 @@ Namespace Easy.Win
         End Function
 
         ' The SQLite text for a T-SQL batch sent on database DBName.
-        Friend Function ToSqlite(ByVal Sql As String, ByVal DBName As String) As String
+        ' Functions: the database's functions (name -> parameters..., body), or Nothing.
+        Friend Function ToSqlite(ByVal Sql As String, ByVal DBName As String, Optional ByVal Functions As Dictionary(Of String, String()) = Nothing) As String
             Dim Out As New StringBuilder
             For Each S As List(Of Tok) In SplitStatements(Tokenize(Sql))
                 Dim First As Integer = NextSig(S, -1)
                 If First >= S.Count Then Continue For
                 If S(First).IsWord("SET") OrElse S(First).IsWord("USE") Then Continue For
+                If (S(First).IsWord("CREATE") OrElse S(First).IsWord("ALTER")) AndAlso SigAt(S, NextSig(S, First)).IsWord("FUNCTION") Then
+                    Out.Append(CreateFunction(S, NextSig(S, First)))
+                    Continue For
+                End If
+                If S(First).IsWord("DROP") AndAlso SigAt(S, NextSig(S, First)).IsWord("FUNCTION") Then
+                    Dim n As Integer = NextSig(S, NextSig(S, First))
+                    If SigAt(S, n).IsWord("dbo") AndAlso SigAt(S, NextSig(S, n)).IsP(".") Then n = NextSig(S, NextSig(S, n))
+                    Out.Append("DELETE FROM sysfunctions WHERE name=" & Q(SigAt(S, n).Name) & ";" & vbLf)
+                    Continue For
+                End If
                 Dim Extra As New List(Of String)
-                RewriteStatement(S, DBName, Extra)
+                RewriteStatement(S, DBName, Extra, Functions)
                 Dim Text As String = Join(S).Trim()
                 If Text <> "" Then Out.Append(Text).Append(";" & vbLf)
                 For Each E As String In Extra
@@ -145,7 +162,92 @@ Namespace Easy.Win
             Return Out.ToString()
         End Function
 
-        Private Sub RewriteStatement(ByVal S As List(Of Tok), ByVal DBName As String, ByVal Extra As List(Of String))
+        Friend Const FunctionTable As String = "CREATE TABLE IF NOT EXISTS sysfunctions(name varchar(128) COLLATE NOCASE PRIMARY KEY, params text, body text)"
+
+        ' CREATE FUNCTION name(@a type, ...) RETURNS type AS [BEGIN] RETURN expr [END] -> a row of sysfunctions.
+        Private Function CreateFunction(ByVal S As List(Of Tok), ByVal FunctionWord As Integer) As String
+            Dim n As Integer = NextSig(S, FunctionWord)
+            If SigAt(S, n).IsWord("dbo") AndAlso SigAt(S, NextSig(S, n)).IsP(".") Then n = NextSig(S, NextSig(S, n))
+            Dim Name As String = SigAt(S, n).Name
+            Dim Params As New List(Of String)
+            Dim i As Integer = NextSig(S, n)
+            Dim Depth As Integer = 0
+            While i < S.Count
+                If S(i).IsP("(") Then Depth += 1
+                If S(i).IsP(")") Then Depth -= 1
+                If Depth = 1 AndAlso S(i).Kind = TokKind.Word AndAlso S(i).Text.StartsWith("@") AndAlso (S(PrevSig(S, i)).IsP("(") OrElse S(PrevSig(S, i)).IsP(",")) Then Params.Add(S(i).Text)
+                If S(i).IsWord("RETURN") Then Exit While
+                i += 1
+            End While
+            If i >= S.Count Then Throw New Exception("CREATE FUNCTION " & Name & ": 只支持 RETURN 表达式形式的标量函数。")
+            Dim Body As New List(Of Tok)
+            For k As Integer = i + 1 To S.Count - 1
+                Body.Add(S(k))
+            Next
+            ' Drop the END of BEGIN..END (and a ';' before it).
+            Dim Last As Integer = PrevSig(Body, Body.Count)
+            If Last >= 0 AndAlso Body(Last).IsWord("END") AndAlso Join(S.GetRange(0, i)).ToUpperInvariant().Contains("BEGIN") Then
+                Body(Last).Text = ""
+                Last = PrevSig(Body, Last)
+                If Last >= 0 AndAlso Body(Last).IsP(";") Then Body(Last).Text = ""
+            End If
+            Return FunctionTable & ";" & vbLf & "INSERT OR REPLACE INTO sysfunctions(name,params,body) VALUES(" & Q(Name) & "," & Q(String.Join(",", Params)) & "," & Q(Join(Body).Trim()) & ");" & vbLf
+        End Function
+
+        ' Replaces calls of the database's functions by their bodies.
+        Private Sub ExpandFunctions(ByVal S As List(Of Tok), ByVal Functions As Dictionary(Of String, String()))
+            Dim Count As Integer = 0
+            Dim i As Integer = 0
+            While i < S.Count
+                Dim F As String() = Nothing
+                Dim Open As Integer = NextSig(S, i)
+                If S(i).Kind = TokKind.Word AndAlso SigAt(S, Open).IsP("(") AndAlso Functions.TryGetValue(S(i).Text, F) AndAlso Not (PrevSig(S, i) >= 0 AndAlso S(PrevSig(S, i)).IsP(".")) Then
+                    Count += 1
+                    If Count > 1000 Then Throw New Exception("函数 " & S(i).Text & " 嵌套过深。")
+                    Dim Depth As Integer = 0
+                    Dim Close As Integer = Open
+                    For Close = Open To S.Count - 1
+                        If S(Close).IsP("(") Then Depth += 1
+                        If S(Close).IsP(")") Then
+                            Depth -= 1
+                            If Depth = 0 Then Exit For
+                        End If
+                    Next
+                    Dim Args As New List(Of List(Of Tok))
+                    If NextSig(S, Open) < Close Then
+                        For Each P As Integer() In Parts(S, Open + 1, Close - 1)
+                            Args.Add(S.GetRange(P(0), P(1) - P(0) + 1))
+                        Next
+                    End If
+                    Dim Params As String() = F(0).Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
+                    Dim Expanded As New List(Of Tok)
+                    Expanded.Add(New Tok(TokKind.Punct, "("))
+                    For Each B As Tok In Tokenize(F(1))
+                        Dim k As Integer = Array.FindIndex(Params, Function(P) String.Equals(P, B.Text, StringComparison.OrdinalIgnoreCase))
+                        If B.Kind = TokKind.Word AndAlso k >= 0 Then
+                            Expanded.Add(New Tok(TokKind.Punct, "("))
+                            If k < Args.Count Then
+                                For Each A As Tok In Args(k)
+                                    Expanded.Add(New Tok(A.Kind, A.Text))
+                                Next
+                            Else
+                                Expanded.Add(New Tok(TokKind.Word, "NULL"))
+                            End If
+                            Expanded.Add(New Tok(TokKind.Punct, ")"))
+                        Else
+                            Expanded.Add(B)
+                        End If
+                    Next
+                    Expanded.Add(New Tok(TokKind.Punct, ")"))
+                    S.RemoveRange(i, Close - i + 1)
+                    S.InsertRange(i, Expanded)
+                    Continue While
+                End If
+                i += 1
+            End While
+        End Sub
+
+        Private Sub RewriteStatement(ByVal S As List(Of Tok), ByVal DBName As String, ByVal Extra As List(Of String), Optional ByVal Functions As Dictionary(Of String, String()) = Nothing)
             Dim i As Integer
             ' N'..' strings, dbo. and master.. prefixes, functions.
             For i = 0 To S.Count - 1
@@ -157,6 +259,10 @@ Namespace Easy.Win
                     t.Text = ""
                     S(k).Text = ""
                 End If
+            Next
+            If Functions IsNot Nothing AndAlso Functions.Count > 0 Then ExpandFunctions(S, Functions)
+            For i = 0 To S.Count - 1
+                If S(i).IsP("+") AndAlso ((PrevSig(S, i) >= 0 AndAlso S(PrevSig(S, i)).Kind = TokKind.Str) OrElse SigAt(S, NextSig(S, i)).Kind = TokKind.Str) Then S(i).Text = "||"
             Next
             For i = 0 To S.Count - 1
                 Dim t As Tok = S(i)
@@ -272,7 +378,7 @@ Namespace Easy.Win
             Return R
         End Function
 
-        Private ReadOnly TextTypes() As String = {"char", "varchar", "nchar", "nvarchar", "text", "ntext", "sysname"}
+        Private ReadOnly TextTypes() As String = {"char", "varchar", "nchar", "nvarchar", "text", "ntext", "sysname", "uniqueidentifier"}
 
         ' Rewrites one column definition S(a..b); returns the identity (seed, increment) when it has one.
         Private Function RewriteColumn(ByVal S As List(Of Tok), ByVal a As Integer, ByVal b As Integer, ByRef Column As String) As Decimal()
@@ -409,6 +515,8 @@ Namespace Easy.Win
             SqliteFunction.RegisterFunction(GetType(FnLen))
             SqliteFunction.RegisterFunction(GetType(FnDateDiff))
             SqliteFunction.RegisterFunction(GetType(FnDateAdd))
+            SqliteFunction.RegisterFunction(GetType(FnCharIndex2))
+            SqliteFunction.RegisterFunction(GetType(FnCharIndex3))
         End Sub
 
         Friend Function ToDate(ByVal v As Object) As Date
@@ -479,6 +587,31 @@ Namespace Easy.Win
                     Case "second", "ss", "s" : Return CLng((b.Ticks \ TimeSpan.TicksPerSecond) - (a.Ticks \ TimeSpan.TicksPerSecond))
                     Case Else : Return CLng((b.Date - a.Date).TotalDays)
                 End Select
+            End Function
+        End Class
+
+        ' charindex(find, text[, start]): the 1-based position of find in text (case-insensitive), 0 when absent.
+        Friend Function CharIndex(ByVal args() As Object) As Object
+            If IsDBNull(args(0)) OrElse IsDBNull(args(1)) OrElse args(0) Is Nothing OrElse args(1) Is Nothing Then Return DBNull.Value
+            Dim Start As Integer = If(args.Length > 2 AndAlso Not IsDBNull(args(2)), Math.Max(1, CInt(args(2))), 1)
+            Dim Text As String = Convert.ToString(args(1), Globalization.CultureInfo.InvariantCulture)
+            If Start > Text.Length Then Return 0L
+            Return CLng(Text.IndexOf(Convert.ToString(args(0), Globalization.CultureInfo.InvariantCulture), Start - 1, StringComparison.OrdinalIgnoreCase) + 1)
+        End Function
+
+        <SqliteFunction(Name:="charindex", Arguments:=2, FuncType:=FunctionType.Scalar)>
+        Friend Class FnCharIndex2
+            Inherits SqliteFunction
+            Public Overrides Function Invoke(ByVal args() As Object) As Object
+                Return CharIndex(args)
+            End Function
+        End Class
+
+        <SqliteFunction(Name:="charindex", Arguments:=3, FuncType:=FunctionType.Scalar)>
+        Friend Class FnCharIndex3
+            Inherits SqliteFunction
+            Public Overrides Function Invoke(ByVal args() As Object) As Object
+                Return CharIndex(args)
             End Function
         End Class
 
