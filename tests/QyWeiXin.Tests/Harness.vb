@@ -44,6 +44,12 @@ Public Module Harness
         End Using
         Dim c As New EasyDBConnection("Data Source=.;Initial Catalog=WeiXin;Integrated Security=SSPI")
         c.Open()
+        Dim Drop As EventHandler = Sub()
+                                       c.Close()
+                                       If Directory.Exists(Dir) Then Directory.Delete(Dir, True)
+                                   End Sub
+        AddHandler AppDomain.CurrentDomain.DomainUnload, Drop
+        AddHandler AppDomain.CurrentDomain.ProcessExit, Drop
         Return c
     End Function
 
