@@ -138,6 +138,7 @@ Public Class MainProgramTests
         Dim f As Form = Window("frmDBBackup")
         SetText(f, "txtFile", Backup)
         Click(f, "btnOK")
+        Assert.True(Gone("frmDBBackup"))
         Assert.True(IO.File.Exists(Backup))
         ClickNavigation(Main, p, "DBInitialize")
         CloseWindow(Window("frmSysInitialize"))

@@ -92,7 +92,16 @@ Public Module Ui
             If m_Error IsNot Nothing Then Throw New Exception("程序出错", m_Error)
             Thread.Sleep(100)
         Loop While Now < Until
-        Throw New TimeoutException("窗口没有出现：" & Name)
+        Throw New TimeoutException("窗口没有出现：" & Name & "（打开的：" & String.Join(",", OpenForms().Select(Function(f) f.Name & If(f.Enabled, "", "-disabled") & If(f.Controls("lblMessage") IsNot Nothing, ":" & f.Controls("lblMessage").Text, "")).ToArray()) & "）")
+    End Function
+
+    ' Waits until no window named Name shows; True when it went.
+    Public Function Gone(ByVal Name As String, Optional ByVal Seconds As Integer = 10) As Boolean
+        Dim Until As Date = Now.AddSeconds(Seconds)
+        While IsOpen(Name) AndAlso Now < Until
+            Thread.Sleep(100)
+        End While
+        Return Not IsOpen(Name)
     End Function
 
     Public Function IsOpen(ByVal Name As String) As Boolean
@@ -159,6 +168,7 @@ Public Module Ui
     ' Closes whatever the program still shows (after a failed test) and waits for it to end.
     Public Sub Shutdown()
         If m_Thread Is Nothing OrElse Not m_Thread.IsAlive Then Exit Sub
+        Dim Main As Form = OpenForms().Find(Function(x) x.Name = "frmMain")
         Dim Until As Date = Now.AddSeconds(20)
         While m_Thread.IsAlive AndAlso Now < Until
             Dim Forms As List(Of Form) = OpenForms().FindAll(Function(x) x.Visible AndAlso x.TopLevel)
@@ -174,6 +184,7 @@ Public Module Ui
             End If
             m_Thread.Join(500)
         End While
+        If Main IsNot Nothing Then Detach(Main)
     End Sub
 
     ' The menu or tool-bar item named Name anywhere in the window's menus and tool bars.
@@ -227,6 +238,17 @@ Public Module Ui
     Public Sub ExitProgram(ByVal Main As Form)
         Click(Main, "cmdExit", False)
         If Not Ended() Then Throw New TimeoutException("程序没有结束")
+        Detach(Main)
+    End Sub
+
+    ' A program run once per process never meets its earlier main window again; the runs of one test process do, as the
+    ' framework objects of ModMain live on: an ended run's windows let go of their framework events.
+    Public Sub Detach(ByVal Main As Form)
+        For Each f As Object In {Main, Member(Main, "frmNvg")}
+            For Each p As PropertyInfo In f.GetType().GetProperties(BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.DeclaredOnly)
+                If p.PropertyType.Name = "EventHandler" AndAlso p.CanWrite Then p.SetValue(f, Nothing, Nothing)
+            Next
+        Next
     End Sub
 
     ' Runs SQL on the installed database.
