@@ -8,6 +8,7 @@ Public Module Ui
     Public ServerDir As String
     Private m_Thread As Thread
     Private m_Error As Exception
+    Private ReadOnly Seen As New List(Of Form)
 
     ' A fresh, empty server folder and no local values (first start); Data\EasyRsGz beside the running program.
     Public Sub FreshMachine()
@@ -58,6 +59,15 @@ Public Module Ui
                                   Catch ex As Exception
                                       m_Error = ex
                                   End Try
+                                  ' The process of a real run ends here; this one goes on, so the run's windows are
+                                  ' disposed on their own thread (not later by the finalizer).
+                                  For Each f As Form In Seen.ToArray()
+                                      Try
+                                          If Not f.IsDisposed Then f.Dispose()
+                                      Catch
+                                      End Try
+                                  Next
+                                  Seen.Clear()
                               End Sub)
         m_Thread.SetApartmentState(ApartmentState.STA)
         m_Thread.IsBackground = True
@@ -87,7 +97,10 @@ Public Module Ui
         Dim Until As Date = Now.AddSeconds(Seconds)
         Do
             For Each f As Form In OpenForms()
-                If f.Name = Name AndAlso f.Visible AndAlso Not f.IsDisposed Then Return f
+                If f.Name = Name AndAlso f.Visible AndAlso Not f.IsDisposed Then
+                    If Not Seen.Contains(f) Then Seen.Add(f)
+                    Return f
+                End If
             Next
             If m_Error IsNot Nothing Then Throw New Exception("程序出错", m_Error)
             Thread.Sleep(100)
