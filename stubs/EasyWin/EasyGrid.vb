@@ -601,8 +601,30 @@ Namespace Easy.Win
             Return GetType(String)
         End Function
 
+        ' The DataTable column of c, made (or re-typed, when its FieldType was set after it was made) as c's type.
         Private Sub EnsureDataColumn(ByVal c As Column)
-            If Not m_Table.Columns.Contains(c.DataName) Then m_Table.Columns.Add(c.DataName, TypeOfCol(c))
+            Dim Type As System.Type = TypeOfCol(c)
+            If Not m_Table.Columns.Contains(c.DataName) Then
+                m_Table.Columns.Add(c.DataName, Type)
+                Exit Sub
+            End If
+            Dim Old As DataColumn = m_Table.Columns(c.DataName)
+            If Old.DataType Is Type OrElse Old.Expression <> "" Then Exit Sub
+            If Not (Old.DataType Is GetType(String) AndAlso c.FieldType <> Column.FieldTypeEnum.String) Then Exit Sub
+            Dim Ordinal As Integer = Old.Ordinal
+            Old.ColumnName = "__old"
+            Dim NewCol As DataColumn = m_Table.Columns.Add(c.DataName, Type)
+            NewCol.SetOrdinal(Ordinal)
+            For Each d As DataRow In m_Table.Rows
+                If d.RowState = DataRowState.Deleted Then Continue For
+                Dim State As DataRowState = d.RowState
+                Try
+                    d(NewCol) = Convert(d(Old), Type)
+                Catch ex As Exception
+                End Try
+                If State = DataRowState.Unchanged Then d.AcceptChanges()
+            Next
+            m_Table.Columns.Remove(Old)
         End Sub
 
         ' The SQL of SourceString with the extra condition and the order in its two @ markers.
