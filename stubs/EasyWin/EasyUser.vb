@@ -24,8 +24,8 @@ Namespace Easy.Win.EasyUser
         Public StandAloneBySN As Boolean
         Public ScriptEnable As Boolean
         Public PowerClass2Text As String = ""
-        ' The edition key of a registered copy. Register() never succeeds, so it stays empty unless a test sets it.
-        Public RegisterAttachKey As String = ""
+        ' The edition key of a registered copy. Register() never succeeds, so it stays empty unless a test sets it. (The copy's registration, so the same for every EasyUser of the process: 005's, 002's.)
+        Public Shared RegisterAttachKey As String = ""
         ' A registered copy's holder; none here.
         Public ClientName As String = ""
         ' The maker's contact data: not known here, so empty.
