@@ -31,6 +31,7 @@ Public Class PayMgrTests
 
     Private Shared Sub SignIn()
         Dim U As New Easy.Win.EasyUser.EasyUser With {.DBName = "EasyRsGz", .TryDays = 30}
+        U.SaveLocalValue("EasyUser-TryStart-", Format(Today, "yyyy-MM-dd"))
         Db.Drive(Sub() Assert.True(U.Login()),
                  Sub(f As Form)
                      Db.Find(Of TextBox)(f, "txtServer").Text = "."
