@@ -155,6 +155,27 @@ Public Class MainProgramTests
     End Sub
 
     <Fact>
+    Public Sub EveryNavigationCommand_ReachesItsCall()
+        Dim Main As Form = StartToMainWindow()
+        Dim p As Easy.Win.MainMenu.NavigationPanel = Panel(Main)
+        Dim Opened As New List(Of String)
+        For Each Layer As String In {"cmdPersonalMgr", "cmdCheckOnWorkMgr", "cmdPayMgr", "cmdSystemMgr"}
+            Click(Main, Layer)
+            For Each Name As String In OnUi(Main, Function() p.Commands.Controls.Cast(Of Control).Select(Function(b) b.Name).ToArray())
+                Dim Before As List(Of Form) = Shown()
+                ClickNavigation(Main, p, Name)
+                Dim w As Form = NewWindow(Before)
+                Assert.True(w IsNot Nothing, Name & " opened no window")
+                Opened.Add(Name & ":" & OnUi(w, Function() w.Text))
+                CloseWindow(w)
+                Assert.True(Gone(w.Name) OrElse w.IsDisposed OrElse Not OnUi(w, Function() w.Visible))
+            Next
+        Next
+        Assert.Equal(15, Opened.Count)
+        ExitProgram(Main)
+    End Sub
+
+    <Fact>
     Public Sub MenuAndToolbarCommands_OpenTheirWindows()
         Dim Main As Form = StartToMainWindow()
         For Each c As String In {"cmdBaseMgr frmBaseMgr", "cmdUserMgr frmUserMgr", "cmdReports frmReportList", "cmdCheckCenter frmBillMgrCenter",
@@ -162,6 +183,12 @@ Public Class MainProgramTests
                                  "cmdNvgOption frmNvgOption", "cmdAbout frmAbout"}
             CloseWindow(Opens(Main, c.Split(" "c)(0), c.Split(" "c)(1)))
         Next
+        ' 在线升级 starts the updater Start.exe beside the program (none beside the test runner: a message says so)
+        Dim Shown1 As List(Of Form) = Shown()
+        Click(Main, "cmdUpdateOnLine", False)
+        Dim m As Form = NewWindow(Shown1)
+        Assert.Equal(EasyUser.ProgramName, OnUi(m, Function() m.Text))
+        CloseWindow(m)
         ' 系统挂起: only the operator's password unlocks
         Dim f As Form = Opens(Main, "cmdLockSystem", "frmLockSystem")
         SetText(f, "txtPassword", "x")

@@ -108,6 +108,22 @@ Public Module Ui
         Throw New TimeoutException("窗口没有出现：" & Name & "（打开的：" & String.Join(",", OpenForms().Select(Function(f) f.Name & If(f.Enabled, "", "-disabled") & If(f.Controls("lblMessage") IsNot Nothing, ":" & f.Controls("lblMessage").Text, "")).ToArray()) & "）")
     End Function
 
+    ' The window that shows next besides Before (a dialog of any kind, message boxes included).
+    Public Function NewWindow(ByVal Before As List(Of Form), Optional ByVal Seconds As Integer = 20) As Form
+        Dim Until As Date = Now.AddSeconds(Seconds)
+        Do
+            For Each f As Form In OpenForms()
+                If f.Visible AndAlso Not f.IsDisposed AndAlso Not Before.Contains(f) Then Return f
+            Next
+            Thread.Sleep(100)
+        Loop While Now < Until
+        Return Nothing
+    End Function
+
+    Public Function Shown() As List(Of Form)
+        Return OpenForms().FindAll(Function(f) f.Visible)
+    End Function
+
     ' Waits until no window named Name shows; True when it went.
     Public Function Gone(ByVal Name As String, Optional ByVal Seconds As Integer = 10) As Boolean
         Dim Until As Date = Now.AddSeconds(Seconds)
