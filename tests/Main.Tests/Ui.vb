@@ -12,6 +12,8 @@ Public Module Ui
 
     ' A fresh, empty server folder and no local values (first start); Data\EasyRsGz beside the running program.
     Public Sub FreshMachine()
+        ' The connection of the previous run (the process of a real run would have ended with it).
+        If EasyUser.Connection IsNot Nothing Then EasyUser.Connection.Close()
         ServerDir = IO.Path.Combine(IO.Path.GetTempPath(), "easyrsgz-srv-" & Guid.NewGuid().ToString("N"))
         IO.Directory.CreateDirectory(ServerDir)
         Environment.SetEnvironmentVariable("EASY_SQLSERVER_DIR", ServerDir)
