@@ -11,7 +11,7 @@ Public Class MainProgramTests
     Public Sub Dispose() Implements IDisposable.Dispose
         Shutdown()
         EasyUser.RegisterAttachKey = ""
-        InstallSource(False)
+        LeaveMachine()
     End Sub
 
     Private Shared Function Nvg(ByVal Main As Form) As Form

@@ -25,6 +25,19 @@ Public Module Ui
         Next
     End Sub
 
+    ' Takes away what the test put beside the runner and the server folder.
+    Public Sub LeaveMachine()
+        If EasyUser.Connection IsNot Nothing Then EasyUser.Connection.Close()
+        For Each f As String In {"EasyRsGz", "EasyRsGz.mdf", "EasyRsGz.ldf"}
+            If IO.File.Exists(IO.Path.Combine(DataDir, f)) Then IO.File.Delete(IO.Path.Combine(DataDir, f))
+        Next
+        If IO.Directory.Exists(DataDir) AndAlso IO.Directory.GetFileSystemEntries(DataDir).Length = 0 Then IO.Directory.Delete(DataDir)
+        Try
+            IO.Directory.Delete(ServerDir, True)
+        Catch ex As IO.IOException
+        End Try
+    End Sub
+
     ' Application.StartupPath\Data, where ModMain's ConnectDBError handler looks for the database to install.
     Public ReadOnly Property DataDir As String
         Get
