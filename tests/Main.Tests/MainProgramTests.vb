@@ -232,6 +232,21 @@ Public Class MainProgramTests
     End Sub
 
     <Fact>
+    Public Sub Help_LeavesOneMainWindow_NavigationCommandsRunOnce()
+        Dim Main As Form = StartToMainWindow()
+        Dim Before As List(Of Form) = Shown()
+        Click(Main, "cmdHelp", False)
+        CloseWindow(NewWindow(Before))
+        Click(Main, "cmdSystemMgr")
+        ClickNavigation(Main, Panel(Main), "DBInitialize")
+        CloseWindow(Window("frmSysInitialize"))
+        Assert.True(Gone("frmSysInitialize"))
+        Threading.Thread.Sleep(1500)
+        Assert.False(IsOpen("frmSysInitialize"))
+        ExitProgram(Main)
+    End Sub
+
+    <Fact>
     Public Sub EditionKeys_HideLayers_AndLimitReports()
         EasyUser.RegisterAttachKey = "人事工资"
         Dim Main As Form = StartToMainWindow()
