@@ -234,7 +234,7 @@ Module ModMain
                         Cnn.Execute("Update t_Employee set " & setstring & " Where FID=" & e.ItemID)
                     End If
                 End If
-                r.Table.Dispose()
+                If Not r Is Nothing Then r.Table.Dispose()
                 r = Nothing
             Case "ProdBasic"
             Case "Goods"

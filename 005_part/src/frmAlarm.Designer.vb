@@ -5,7 +5,7 @@ Partial Class frmAlarm
     'Form 重写 Dispose，以清理组件列表。
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
-        EasyUser.SaveLocalValue("AutoShowAfterStart1", IIf(chkAutoShowAfterStart.Checked, "1", "0"))
+        EasyUser.SaveLocalValue("AutoShowAfterStart", IIf(chkAutoShowAfterStart.Checked, "1", "0"))
         If disposing Then
             If Not (components Is Nothing) Then
                 components.Dispose()

@@ -18,7 +18,7 @@ Public Class frmAlarm
         Me.Tag = "Load"
         ' Reports listed here are the children of the report menu group with code 0101. If that
         ' group is missing, Val turns the lookup into 0.
-        Dim sqlstr As String = "Select FReportID,FReportName,FSourceString from t_r_main Where FParentID=" + CStr(Val(Cnn.GetSingleValue("Select FID from t_menu_tvw_group Where FClass='" + "Report" + "' And FCode='" + "0101'") & " Order by FIndex"))
+        Dim sqlstr As String = "Select FReportID,FReportName,FSourceString from t_r_main Where FParentID=" + CStr(Val(Cnn.GetSingleValue("Select FID from t_menu_tvw_group Where FClass='" + "Report" + "' And FCode='" + "0101'"))) & " Order by FIndex"
         Dim dr As DataRow
         Dim dt As DataTable = Cnn.GetDataTable(sqlstr)
         Dim r As Easy.Win.EasyGrid.RowCollection.Row
