@@ -51,6 +51,15 @@ Namespace Easy.Win.EasyBase
                                                      Reload()
                                                  End If
                                              End Sub)
+            f.AddButton("cmdLogicDelete", "作废", Sub()
+                                                      If f.Grid.CurrentRow IsNot Nothing Then
+                                                          DeleteItem(ClassID(), CInt(f.Grid.CurrentRow.Cells("FID").Value), True)
+                                                          Reload()
+                                                      End If
+                                                  End Sub)
+            f.AddButton("cmdImport", "引入", Sub()
+                                                 If ClassID() <> "" AndAlso ImportFile(ClassID()) Then Reload()
+                                             End Sub)
             f.AddButton("cmdHelp", "帮助", Sub()
                                                Dim e As New EventHandler.CommandClickEventArgs("cmdHelp")
                                                m_Event.RaiseOnHelpClick(Me, e)
@@ -64,12 +73,16 @@ Namespace Easy.Win.EasyBase
             f.Dispose()
         End Sub
 
-        ' Deletes an item inside a transaction; BasicAfterDelete may cancel it.
-        Public Function DeleteItem(ByVal ItemClassID As String, ByVal ItemID As Integer) As Boolean
+        ' Deletes an item inside a transaction (a logical delete only marks it FDisabled=1); BasicAfterDelete may cancel it.
+        Public Function DeleteItem(ByVal ItemClassID As String, ByVal ItemID As Integer, Optional ByVal LogicDelete As Boolean = False) As Boolean
             Connection.BeginTrans()
             Try
-                Connection.Execute("Delete from " & TableOf(ItemClassID) & " Where FID=" & ItemID)
-                Dim e As New EventHandler.BasicDeleteEventArgs(ItemClassID, ItemID, False)
+                If LogicDelete Then
+                    Connection.Execute("Update " & TableOf(ItemClassID) & " Set FDisabled=1 Where FID=" & ItemID)
+                Else
+                    Connection.Execute("Delete from " & TableOf(ItemClassID) & " Where FID=" & ItemID)
+                End If
+                Dim e As New EventHandler.BasicDeleteEventArgs(ItemClassID, ItemID, LogicDelete)
                 m_Event.RaiseBasicAfterDelete(Me, e)
                 If e.Cancel Then
                     If Connection.TransBegined Then Connection.RollbackTrans()
@@ -100,6 +113,38 @@ Namespace Easy.Win.EasyBase
             Next
         End Sub
 
+        ' 引入: a text file (UTF-8; first line the field names, then one item a line, fields separated by tabs) into the class.
+        Public Function ImportFile(ByVal ItemClassID As String) As Boolean
+            Dim f As New FieldsForm("引入基础资料")
+            f.Name = "frmImportBasicData"
+            f.AddField("txtFile", "文件:", "")
+            AddHandler f.Accept, Sub(s As Object, e As System.ComponentModel.CancelEventArgs)
+                                     Try
+                                         Dim Lines() As String = System.IO.File.ReadAllLines(f.Field("txtFile").Text, System.Text.Encoding.UTF8)
+                                         Dim Items As New DataTable
+                                         For Each Name As String In Lines(0).Split(ControlChars.Tab)
+                                             Items.Columns.Add(Name.Trim())
+                                         Next
+                                         For Each Line As String In Lines.Skip(1)
+                                             If Line.Trim() = "" Then Continue For
+                                             Dim r As DataRow = Items.NewRow()
+                                             Dim v() As String = Line.Split(ControlChars.Tab)
+                                             For i As Integer = 0 To Math.Min(v.Length, Items.Columns.Count) - 1
+                                                 If v(i) <> "" Then r(i) = v(i)
+                                             Next
+                                             Items.Rows.Add(r)
+                                         Next
+                                         ImportItems(ItemClassID, Items)
+                                     Catch ex As Exception
+                                         e.Cancel = True
+                                         f.lblMessage.Text = "引入失败：" & ex.Message
+                                     End Try
+                                 End Sub
+            Dim Done As Boolean = (f.ShowDialog() = DialogResult.OK)
+            f.Dispose()
+            Return Done
+        End Function
+
         ' The item card: one text field for each column; a changed field raises BasicItemPropChanged, 确定 saves.
         Public Sub BasicItemEdit(ByVal ItemClassID As String, ByVal ItemID As Object, Optional ByVal Grid As Object = Nothing, Optional ByVal Modal As Boolean = True)
             Dim Table As String = TableOf(ItemClassID)
@@ -108,18 +153,25 @@ Namespace Easy.Win.EasyBase
             Dim f As New FieldsForm("资料卡片")
             f.Name = "frmBasicItemEdit"
             Dim Editor As New DataEditor(f)
+            Dim Checks As New List(Of Action)
             For Each c As DataColumn In Row.Table.Columns
                 Dim t As TextBox = f.AddField(c.ColumnName, c.ColumnName, CStr(Easy.Win.EasyFC.IsNull(Row(c), "")))
                 If c.ColumnName.ToUpper() = "FID" Then t.ReadOnly = True
                 Dim Old As String = t.Text
-                AddHandler t.Validated, Sub()
-                                            If t.Text <> Old Then
-                                                m_Event.RaiseBasicItemPropChanged(Me, New EventHandler.BasicItemPropChangedEventArgs(ItemClassID, c.ColumnName, t.Text, Editor))
-                                                Old = t.Text
-                                            End If
-                                        End Sub
+                Dim Check As Action = Sub()
+                                          If t.Text <> Old Then
+                                              Old = t.Text
+                                              m_Event.RaiseBasicItemPropChanged(Me, New EventHandler.BasicItemPropChangedEventArgs(ItemClassID, c.ColumnName, t.Text, Editor))
+                                          End If
+                                      End Sub
+                Checks.Add(Check)
+                AddHandler t.Validated, Sub() Check()
             Next
             AddHandler f.Accept, Sub(s As Object, e As System.ComponentModel.CancelEventArgs)
+                                     ' a field edited and not left yet counts as changed when 确定 is pressed
+                                     For Each Check As Action In Checks
+                                         Check()
+                                     Next
                                      Dim Sets As New List(Of String), Vals As New List(Of Object)
                                      For Each c As DataColumn In Row.Table.Columns
                                          If c.ColumnName.ToUpper() <> "FID" Then

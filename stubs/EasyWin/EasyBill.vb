@@ -54,6 +54,14 @@ Namespace Easy.Win.EasyBill
         ' Lays out Grid's columns for the report ReportID (the columns of its source, t_r_main.FSourceString).
         Public Sub ContructGrid(ByVal ReportID As String, ByVal Grid As Object, ByVal QueryType As Easy.Win.EasyWhere.QueryTypeEnum, ByVal Level As Integer)
             Grid.Connection = Connection
+            Grid.Cols.Clear()
+            Dim Source As String = CStr(Easy.Win.EasyFC.IsNull(Connection.GetSingleValue("Select FSourceString from t_r_main Where FReportID=@p1", ReportID), ""))
+            If Source = "" Then Exit Sub
+            For Each c As DataColumn In Connection.GetDataTable("Select * from (" & Source & ") a Where 1=0").Columns
+                Dim Col As Object = Grid.Cols.Add()
+                Col.FieldName = c.ColumnName
+                Col.Caption = c.ColumnName
+            Next
         End Sub
 
         ' A bill window for the custom print template TemplateName (its grid and input fields are filled by the caller).

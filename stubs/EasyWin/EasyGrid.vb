@@ -711,7 +711,6 @@ Namespace Easy.Win
             Dim d As DataRow = m_Table.NewRow()
             m_Table.Rows.Add(d)
             m_Rows.Add(d)
-            If m_Row < 0 Then m_Row = 0
             If m_Redraw AndAlso Not m_Filling Then ShowAll()
             Return d
         End Function

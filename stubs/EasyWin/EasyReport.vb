@@ -131,10 +131,12 @@ Namespace Easy.Win.EasyReport
             RefreshData()
         End Sub
 
-        ' Raises CommandClick for a report command; the commands have no default action here.
+        ' Raises CommandClick for a report command; unless the handler undoes it, the default action runs (here, with
+        ' no command definitions, it only says so on the status line).
         Public Sub Command(ByVal CommandName As String)
             Dim e As New EventHandler.CommandClickEventArgs(ReportID, CommandName)
             m_Report.Events.RaiseCommandClick(m_Report, e)
+            If Not e.UnDoDefault Then Status.Text = "已执行：" & CommandName
         End Sub
 
         Public Sub RefreshData()
