@@ -155,7 +155,9 @@ Namespace Easy.Win.EasyBase
             Dim Editor As New DataEditor(f)
             Dim Checks As New List(Of Action)
             For Each c As DataColumn In Row.Table.Columns
-                Dim t As TextBox = f.AddField(c.ColumnName, c.ColumnName, CStr(Easy.Win.EasyFC.IsNull(Row(c), "")))
+                ' (dates and flags shown as the database reads them back when saved)
+                Dim v As Object = Row(c)
+                Dim t As TextBox = f.AddField(c.ColumnName, c.ColumnName, If(TypeOf v Is Date, CDate(v).ToString("yyyy-MM-dd HH:mm:ss"), If(TypeOf v Is Boolean, If(CBool(v), "1", "0"), CStr(Easy.Win.EasyFC.IsNull(v, "")))))
                 If c.ColumnName.ToUpper() = "FID" Then t.ReadOnly = True
                 Dim Old As String = t.Text
                 Dim Check As Action = Sub()

@@ -252,6 +252,7 @@ Namespace Easy.Win
                 End Property
                 Public Property Style() As C1.Win.C1FlexGrid.CellStyle
                     Get
+                        Owner.m_RowStyles.TryGetValue(Data, m_Style)
                         Return m_Style
                     End Get
                     Set(ByVal Value As C1.Win.C1FlexGrid.CellStyle)
