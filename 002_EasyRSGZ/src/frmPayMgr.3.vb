@@ -310,6 +310,7 @@ Partial Friend Class frmPayMgr
                 Dim CheckArgs As New EventHandler.CheckPayDataEventArgs
                 CheckArgs.Year = Year
                 CheckArgs.Month = Month
+                CheckArgs.ProjID = ProjID
                 IEventHandler.RaiseEventOnCheckPayData(sender, CheckArgs)
                 ' A subscriber that cancels undoes the carry-forward and the flag together. No
                 ' message is shown and the buttons keep their unapproved state.

@@ -77,7 +77,7 @@ Partial Friend Class frmPayMgr
                 CnnAccount.Execute("Update gz_projects_pay set FCheck=0 Where FProjID=" & ProjID & " And FYear=" & Year & " And FMonth=" & Month)
 
                 Dim args As New EventHandler.CheckPayDataEventArgs()
-                args.Year = Year : args.Month = Month
+                args.Year = Year : args.Month = Month : args.ProjID = ProjID
                 ' A handler may set Cancel to veto. Then every change made in this transaction is
                 ' rolled back.
                 IEventHandler.RaiseEventOnUnCheckPayData(sender, args)

@@ -99,11 +99,12 @@ Partial Friend Class frmPayMgr
         cmdReadData13.Enabled = EasyGrid1.AllowEditing
         cmdReadData14.Enabled = EasyGrid1.AllowEditing
         cmdReadData15.Enabled = EasyGrid1.AllowEditing
+        cmdReadData16.Enabled = EasyGrid1.AllowEditing
 
         ' Commands in the "User" category follow the same editing rule as the built-in read and
         ' change commands.
         For Each Command As C1.Win.C1Command.C1Command In C1CommandHolder1.Commands
-            If Command.Category = "User" Then
+            If Strings.Left(Command.Category, 4) = "User" Then
                 Command.Enabled = EasyGrid1.AllowEditing
             End If
         Next
@@ -370,6 +371,7 @@ Partial Friend Class frmPayMgr
                         .AllowEditing = True
                     End If
                 Else
+                    Editable = False
                     EasyGrid1.Reset()
                     MsgBox("对不起，您没有" & ProjName & "数据的查看权限！", MsgBoxStyle.Exclamation, ApplicationTitle)
                     Text = Text & "（没有查看权限）"
@@ -423,9 +425,9 @@ Partial Friend Class frmPayMgr
         stbHelp.Text = FilterMsg
     End Sub
     Private Sub EasyGrid1_ItemChanged(ByVal sender As Object, ByVal e As Easy.Win.EasyGrid.ItemChangedEventArgs)
-        ' Changes are written only while the grid's Tag is 1. Under any other Tag the change is
-        ' left unsaved here.
-        If EasyGrid1.Tag <> 1 Then
+        ' Changes are written only while the grid's Tag is empty. A recalculation or a read sets
+        ' it ("ReCalculate", "sys") and saves through Update instead.
+        If CStr(EasyGrid1.Tag) <> "" Then
             Exit Sub
         End If
         Try
