@@ -204,6 +204,30 @@ Namespace Easy.Win.EasyBase
     Public Class BasicNodeTreeView
         Inherits TreeView
         Public Event AfterLoadRoot(ByVal sender As Object, ByVal e As System.EventArgs)
+
+        ' A node the caller added with Name "B0<item class>" and one empty child gets, when it first expands, the
+        ' groups of that class's items (the departments, Base_Dept, of the signed-in database): Text FName,
+        ' Name FNodeKey, each under the department whose key is the longest start of its own.
+        Protected Overrides Sub OnBeforeExpand(ByVal e As TreeViewCancelEventArgs)
+            Dim Node As TreeNode = e.Node
+            If Node IsNot Nothing AndAlso Node.Name.StartsWith("B0") AndAlso Node.Nodes.Count = 1 AndAlso Node.Nodes(0).Text = "" Then
+                Dim Cnn As Easy.Win.EasyDBConnection = New Easy.Win.EasyUser.EasyUser().Connection
+                If Cnn IsNot Nothing Then
+                    Node.Nodes.Clear()
+                    Dim Added As New List(Of TreeNode)
+                    For Each r As DataRow In Cnn.GetDataTable("Select FNodeKey,FName from Base_Dept Where FNodeKey<>'' Order by FNodeKey").Rows
+                        Dim Key As String = CStr(r("FNodeKey"))
+                        Dim Parent As TreeNode = Nothing
+                        For Each a As TreeNode In Added
+                            If Key.StartsWith(a.Name) AndAlso Key <> a.Name AndAlso (Parent Is Nothing OrElse a.Name.Length > Parent.Name.Length) Then Parent = a
+                        Next
+                        Dim n As TreeNode = If(Parent, Node).Nodes.Add(Key, CStr(Easy.Win.EasyFC.IsNull(r("FName"), "")))
+                        Added.Add(n)
+                    Next
+                End If
+            End If
+            MyBase.OnBeforeExpand(e)
+        End Sub
         ' The FNodeKey of the selected department node (its Name), "" for a node that is no department.
         Public ReadOnly Property SelectedGroupNodeKey As String
             Get

@@ -816,7 +816,12 @@ Namespace Easy.Win
                         Dim dc As DataColumn = m_Table.Columns(c.DataName)
                         v = Convert(v, dc.DataType)
                         If dc.DataType Is GetType(Decimal) AndAlso Not IsDBNull(v) Then v = Math.Round(CDec(v), 10)
-                        If Not Object.Equals(d(dc), v) Then d(dc) = v : Mark(d, dc.ColumnName)
+                        If Not Object.Equals(d(dc), v) Then
+                            d(dc) = v : Mark(d, dc.ColumnName)
+                        ElseIf Which Is Nothing AndAlso d.HasVersion(DataRowVersion.Original) AndAlso Not Object.Equals(d(dc, DataRowVersion.Original), v) Then
+                            ' Computed before (after a cell edit) but not yet written: a full recalculation marks it for Update.
+                            Mark(d, dc.ColumnName)
+                        End If
                     Next
                 Catch ex As Exception
                     ' An expression System.Data cannot read leaves the column as it is.

@@ -512,15 +512,10 @@ Namespace Easy.Win.EasyUser
             Next
         End Sub
 
-        ' Puts the grid-settings command in Command's menu: clicking it opens GridSet.
+        ' The saved layouts of Key for Command's drop-down menu (commands of Category "GridSetting:"). Here a key holds
+        ' one layout, which ReadGridSetting already applied, so there is nothing to list; the command's own Click
+        ' opens GridSet.
         Public Sub LoadGridSettingMenu(ByVal Command As Object, ByVal Grid As Object, ByVal Key As String, Optional ByVal a As Boolean = True)
-            Dim Click As System.Reflection.EventInfo = Command.GetType().GetEvent("Click")
-            ' (Mono's CreateDelegate does not bind Invoke's Object argument to ClickEventArgs, so C1 commands are joined directly.)
-            If TypeOf Command Is C1.Win.C1Command.C1Command Then
-                AddHandler CType(Command, C1.Win.C1Command.C1Command).Click, AddressOf New GridSetCall With {.User = Me, .Grid = Grid, .Key = Key}.Invoke
-                Exit Sub
-            End If
-            Click.AddEventHandler(Command, [Delegate].CreateDelegate(Click.EventHandlerType, New GridSetCall With {.User = Me, .Grid = Grid, .Key = Key}, "Invoke"))
         End Sub
 
         ' No language packs are installed: the menu stays empty and texts stay as designed.
@@ -537,13 +532,6 @@ Namespace Easy.Win.EasyUser
         Public Sub SetSkin(ByVal Form As Form)
         End Sub
 #End Region
-    End Class
-
-    Friend Class GridSetCall
-        Public User As EasyUser, Grid As Object, Key As String
-        Public Sub Invoke(ByVal sender As Object, ByVal e As Object)
-            User.GridSet(Grid, Key)
-        End Sub
     End Class
 
     ' The colours and images of a skin.

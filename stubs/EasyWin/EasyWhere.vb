@@ -5,7 +5,8 @@ Namespace Easy.Win.EasyWhere
 
     Public Enum QueryTypeEnum
         自定义查询 = 0
-        表间查询 = 1
+        ' (frmPayMgr keeps the fields of this query type as rows FQueryType=2 of t_r_sql_query_field.)
+        表间查询 = 2
     End Enum
 
     Public Enum ParameterTypeEnum
@@ -47,17 +48,75 @@ Namespace Easy.Win.EasyWhere
             End Get
         End Property
 
-        ' The where-dialog: a condition and an order; True when confirmed.
+        ' The where-dialog over the query's fields (t_r_sql_query_field rows FQueryID=ReportID, FQueryType=QueryType, in
+        ' FIndex order): a comparison and a value for each field with FFilter set, an order (升序/降序) for any field,
+        ' and a free condition. On 确定, WhereString/WhereDepiction are the conditions joined by "And"/"并且",
+        ' OrderByString/OrderByDepiction the order, and the order is saved in the rows' FSort (1 ascending,
+        ' 2 descending, 3 none) for GetOrderBy to read back. True when confirmed.
         Public Function GetWhere(ByVal ReportID As String, ByVal QueryType As QueryTypeEnum, Optional ByVal a As Object = Nothing, Optional ByVal b As Boolean = False, Optional ByVal c As Object = Nothing) As Boolean
+            Dim Fields As DataTable = Connection.GetDataTable("Select FIndex,FTableAlias,FFieldName,FDataType,FCaption,FFilter,FSort from t_r_sql_query_field Where FQueryID=@p1 And FQueryType=@p2 Order by FIndex", ReportID, CInt(QueryType))
             Dim f As New FieldsForm("查询条件")
             f.Name = "frmWhere"
-            f.AddField("txtWhere", "条件:", WhereString)
-            f.AddField("txtOrderBy", "排序:", OrderByString)
-            If f.ShowDialog() <> DialogResult.OK Then Return False
-            WhereString = f.Field("txtWhere").Text.Trim()
-            WhereDepiction = WhereString
-            OrderByString = f.Field("txtOrderBy").Text.Trim()
-            OrderByDepiction = OrderByString
+            Dim Grid As New DataGridView With {.Name = "grdFields", .Location = New Point(12, 12), .Size = New Size(560, 220), .AllowUserToAddRows = False, .AllowUserToDeleteRows = False, .RowHeadersVisible = False}
+            Grid.Columns.Add(New DataGridViewTextBoxColumn With {.Name = "FCaption", .HeaderText = "字段", .ReadOnly = True, .Width = 150})
+            Dim Op As New DataGridViewComboBoxColumn With {.Name = "FCompare", .HeaderText = "比较", .Width = 90}
+            Op.Items.AddRange("", "=", "<>", ">", ">=", "<", "<=", "包含")
+            Grid.Columns.Add(Op)
+            Grid.Columns.Add(New DataGridViewTextBoxColumn With {.Name = "FValue", .HeaderText = "值", .Width = 180})
+            Dim Sort As New DataGridViewComboBoxColumn With {.Name = "FOrder", .HeaderText = "排序", .Width = 90}
+            Sort.Items.AddRange("", "升序", "降序")
+            Grid.Columns.Add(Sort)
+            For Each r As DataRow In Fields.Rows
+                Dim i As Integer = Grid.Rows.Add(Easy.Win.EasyFC.IsNull(r("FCaption"), r("FFieldName")), "", "", If(Val(Easy.Win.EasyFC.IsNull(r("FSort"), 0)) = 1, "升序", If(Val(Easy.Win.EasyFC.IsNull(r("FSort"), 0)) = 2, "降序", "")))
+                If Val(Easy.Win.EasyFC.IsNull(r("FFilter"), 0)) = 0 Then Grid.Rows(i).Cells("FCompare").ReadOnly = True : Grid.Rows(i).Cells("FValue").ReadOnly = True
+            Next
+            f.Controls.Add(Grid)
+            Dim Top As Integer = Grid.Bottom + 8
+            f.AddLabel("lblSpace", "")
+            For Each Ctl As Control In f.Controls
+                If Ctl IsNot Grid Then Ctl.Top += Top
+            Next
+            f.AddField("txtWhere", "其他条件:", "")
+            f.ClientSize = New Size(584, f.Controls("btnOK").Bottom + 12)
+            f.Controls("btnOK").Left = 400 : f.Controls("btnCancel").Left = 490
+            If f.ShowDialog() <> DialogResult.OK Then
+                f.Dispose()
+                Return False
+            End If
+            Grid.EndEdit()
+            Dim Wheres As New List(Of String), WhereDescs As New List(Of String), Orders As New List(Of String), OrderDescs As New List(Of String)
+            For i As Integer = 0 To Fields.Rows.Count - 1
+                Dim r As DataRow = Fields.Rows(i)
+                Dim Field As String = If(CStr(Easy.Win.EasyFC.IsNull(r("FTableAlias"), "")) = "", "", r("FTableAlias") & ".") & r("FFieldName")
+                Dim Caption As String = CStr(Grid.Rows(i).Cells("FCaption").Value)
+                Dim Compare As String = CStr(Easy.Win.EasyFC.IsNull(Grid.Rows(i).Cells("FCompare").Value, ""))
+                Dim Value As String = CStr(Easy.Win.EasyFC.IsNull(Grid.Rows(i).Cells("FValue").Value, ""))
+                If Compare <> "" AndAlso Value <> "" Then
+                    If Compare = "包含" Then
+                        Wheres.Add(Field & " like " & SqlText.Q("%" & Value & "%"))
+                    ElseIf Val(Easy.Win.EasyFC.IsNull(r("FDataType"), 1)) = 1 Then
+                        Wheres.Add(Field & Compare & SqlText.Q(Value))
+                    Else
+                        Wheres.Add(Field & Compare & Val(Value).ToString(System.Globalization.CultureInfo.InvariantCulture))
+                    End If
+                    WhereDescs.Add(Caption & Compare & Value)
+                End If
+                Dim Order As String = CStr(Easy.Win.EasyFC.IsNull(Grid.Rows(i).Cells("FOrder").Value, ""))
+                If Order <> "" Then
+                    Orders.Add(Field & If(Order = "降序", " desc", ""))
+                    OrderDescs.Add(Caption & If(Order = "降序", "(降序)", ""))
+                End If
+                Dim NewSort As Integer = If(Order = "升序", 1, If(Order = "降序", 2, 3))
+                If NewSort <> Val(Easy.Win.EasyFC.IsNull(r("FSort"), 0)) AndAlso Not (NewSort = 3 AndAlso Val(Easy.Win.EasyFC.IsNull(r("FSort"), 0)) = 0) Then
+                    Connection.Execute("Update t_r_sql_query_field Set FSort=@p1 Where FQueryID=@p2 And FQueryType=@p3 And FIndex=@p4", NewSort, ReportID, CInt(QueryType), r("FIndex"))
+                End If
+            Next
+            Dim Free As String = f.Field("txtWhere").Text.Trim()
+            If Free <> "" Then Wheres.Add(Free) : WhereDescs.Add(Free)
+            WhereString = String.Join(" And ", Wheres.ToArray())
+            WhereDepiction = String.Join(" 并且 ", WhereDescs.ToArray())
+            OrderByString = String.Join(",", Orders.ToArray())
+            OrderByDepiction = String.Join(",", OrderDescs.ToArray())
             f.Dispose()
             Return True
         End Function

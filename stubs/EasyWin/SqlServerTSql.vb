@@ -261,6 +261,17 @@ Namespace Easy.Win
                 End If
             Next
             If Functions IsNot Nothing AndAlso Functions.Count > 0 Then ExpandFunctions(S, Functions)
+            ' A date written in the client's short form ('2024/5/1', '05/01/2024 00:00:00', as VB's CStr of a Date gives),
+            ' which SQL Server reads as a datetime, becomes the stored form 'yyyy-MM-dd[ HH:mm:ss]' so it compares as one.
+            For i = 0 To S.Count - 1
+                If S(i).Kind = TokKind.Str AndAlso System.Text.RegularExpressions.Regex.IsMatch(S(i).Text, "^'\d{1,4}/\d{1,2}/\d{1,4}( \d{1,2}:\d{2}(:\d{2})?( ?[AaPp][Mm])?)?'$") Then
+                    Dim d As Date
+                    Dim v As String = S(i).Text.Trim("'"c)
+                    If Date.TryParse(v, Globalization.CultureInfo.CurrentCulture, Globalization.DateTimeStyles.None, d) OrElse Date.TryParse(v, Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, d) Then
+                        S(i).Text = "'" & d.ToString(If(d.TimeOfDay = TimeSpan.Zero, "yyyy-MM-dd", "yyyy-MM-dd HH:mm:ss"), Globalization.CultureInfo.InvariantCulture) & "'"
+                    End If
+                End If
+            Next
             For i = 0 To S.Count - 1
                 If S(i).IsP("+") AndAlso ((PrevSig(S, i) >= 0 AndAlso S(PrevSig(S, i)).Kind = TokKind.Str) OrElse SigAt(S, NextSig(S, i)).Kind = TokKind.Str) Then S(i).Text = "||"
             Next

@@ -4,7 +4,7 @@ Imports Xunit
 ' scheme's rows through the grid's SourceString, a read of piece pay written back by the grid's Update, and a
 ' recalculation of the expression column.
 Public Class PayMgrTests
-    Private Shared Sub Seed(ByVal D As Db)
+    Friend Shared Sub Seed(ByVal D As Db)
         For Each Sql As String In {
             "Insert Into Base_Dept(FCode,FName,FFullName,FNodeKey) Values('01','生产部','公司/生产部','01')",
             "Insert Into Base_Dept(FCode,FName,FFullName,FNodeKey) Values('02','销售部','公司/销售部','02')",
@@ -29,51 +29,62 @@ Public Class PayMgrTests
         Next
     End Sub
 
-    Private Shared Sub SignIn()
+    Friend Shared Sub SignIn(Optional ByVal UserName As String = "Admin")
         Dim U As New Easy.Win.EasyUser.EasyUser With {.DBName = "EasyRsGz", .TryDays = 30}
         U.SaveLocalValue("EasyUser-TryStart-", Format(Today, "yyyy-MM-dd"))
         Db.Drive(Sub() Assert.True(U.Login()),
                  Sub(f As Form)
                      Db.Find(Of TextBox)(f, "txtServer").Text = "."
-                     Db.Find(Of TextBox)(f, "txtUserName").Text = "Admin"
+                     Db.Find(Of TextBox)(f, "txtUserName").Text = UserName
                      Db.Find(Of Button)(f, "btnOK").PerformClick()
                  End Sub)
     End Sub
 
-    ' Clicks the menu entry Text of the top menu Menu of form f.
-    Private Shared Sub MenuClick(ByVal f As Form, ByVal Menu As String, ByVal Text As String)
+    ' The menu entry Text of the top menu Menu of form f.
+    Friend Shared Function MenuItem(ByVal f As Form, ByVal Menu As String, ByVal Text As String) As ToolStripItem
         Dim Bar As MenuStrip = Db.Find(Of MenuStrip)(f, "C1MainMenu1")
         Dim Top As ToolStripMenuItem = Bar.Items.Cast(Of ToolStripItem)().OfType(Of ToolStripMenuItem)().First(Function(i) i.Text = Menu)
         Top.ShowDropDown()
         Dim Item As ToolStripItem = Top.DropDownItems.Cast(Of ToolStripItem)().First(Function(i) i.Text = Text)
         Top.HideDropDown()
-        Item.PerformClick()
+        Return Item
+    End Function
+
+    ' Clicks the menu entry Text of the top menu Menu of form f.
+    Friend Shared Sub MenuClick(ByVal f As Form, ByVal Menu As String, ByVal Text As String)
+        MenuItem(f, Menu, Text).PerformClick()
     End Sub
+
+    ' 月度工资 as frmMain's "MonthPayMgr" opens it (EasyRSGZ.PayMgr), for month Year/Month and scheme ProjID chosen in
+    ' its month and scheme choice (its own job is issue 7's); the frmPayMgr shown, and the messages of its load.
+    Friend Shared Function Open(ByVal D As Db, ByVal Year As Integer, ByVal Month As Integer, ByVal ProjID As Integer, Optional ByVal UserID As Integer = 1, Optional ByVal Messages As List(Of String) = Nothing) As Form
+        Dim RSGZ As New EasyRSGZ.EasyRSGZ
+        RSGZ.Connection = D.Cnn
+        RSGZ.UserID = UserID
+        Dim m = Db.Drive(Sub() RSGZ.PayMgr(),
+                         Sub(f As Form)
+                             If f.Name <> "frmMonthPayProjSel" Then Exit Sub
+                             Dim Sel As Easy.Win.EasyGrid = Db.Find(Of Easy.Win.EasyGrid)(f, "EasyGrid1")
+                             Sel.ColumnInfo = "FYear;FMonth"
+                             Dim r = Sel.Rows.Add()
+                             r("FYear") = Year : r("FMonth") = Month
+                             Sel.Row = 0
+                             Dim cmb As ComboBox = Db.Find(Of ComboBox)(f, "cmbProj")
+                             cmb.DataSource = D.Cnn.GetDataTable("Select FProjID,FProjName from gz_Projects")
+                             cmb.ValueMember = "FProjID" : cmb.DisplayMember = "FProjName"
+                             cmb.SelectedValue = ProjID
+                             Db.Find(Of Button)(f, "btnOK").PerformClick()
+                         End Sub)
+        If Messages IsNot Nothing Then Messages.AddRange(m)
+        Return Application.OpenForms.Cast(Of Form)().First(Function(f) f.Name = "frmPayMgr")
+    End Function
 
     <Fact>
     Public Sub MonthPayShowsTheSchemeReadsPiecePayAndRecalculates()
         Using D As New Db
             Seed(D)
             SignIn()
-            Dim RSGZ As New EasyRSGZ.EasyRSGZ
-            RSGZ.Connection = D.Cnn
-            RSGZ.UserID = 1
-            Dim Pay As Form = Nothing
-            Db.Drive(Sub() RSGZ.PayMgr(),
-                     Sub(f As Form)
-                         If f.Name <> "frmMonthPayProjSel" Then Exit Sub
-                         ' The month and scheme choice (its own job is a later issue): 2024-5, scheme 1.
-                         Dim Sel As Easy.Win.EasyGrid = Db.Find(Of Easy.Win.EasyGrid)(f, "EasyGrid1")
-                         Sel.ColumnInfo = "FYear;FMonth"
-                         Dim r = Sel.Rows.Add()
-                         r("FYear") = 2024 : r("FMonth") = 5
-                         Sel.Row = 0
-                         Dim cmb As ComboBox = Db.Find(Of ComboBox)(f, "cmbProj")
-                         cmb.DataSource = D.Cnn.GetDataTable("Select FProjID,FProjName from gz_Projects")
-                         cmb.ValueMember = "FProjID" : cmb.DisplayMember = "FProjName"
-                         Db.Find(Of Button)(f, "btnOK").PerformClick()
-                     End Sub)
-            Pay = Application.OpenForms.Cast(Of Form)().First(Function(f) f.Name = "frmPayMgr")
+            Dim Pay As Form = Open(D, 2024, 5, 1)
             Try
                 Assert.Equal("2024年5月份工资数据管理－职员工资", Pay.Text)
                 Dim Grid As Easy.Win.EasyGrid = Db.Find(Of Easy.Win.EasyGrid)(Pay, "EasyGrid1")
