@@ -130,7 +130,8 @@ Public Class PayMgrJobsTests
                 "Insert Into Gz_pay_Standard(FProjID,FEmpID,gz_Init,gz_Less,gz_ShouldPay,gz_FactPay) Values(1,1,50,100,1000,900)",
                 "Insert Into gz_projects_pay(FProjID,FYear,FMonth,FCheck) Values(1,2024,4,0)",
                 "Insert Into gz_projects_pay(FProjID,FYear,FMonth,FCheck) Values(1,2024,6,0)",
-                "Insert Into gz_pay(FYear,FMonth,FProjID,FEmpID,gz_Init,gz_Less,gz_ShouldPay,gz_FactPay) Values(2024,6,1,1,50,100,1000,900)"}
+                "Insert Into gz_pay(FYear,FMonth,FProjID,FEmpID,gz_Init,gz_Less,gz_ShouldPay,gz_FactPay) Values(2024,6,1,1,50,100,1000,900)",
+                "Insert Into t_r_syspara(FKey,FValue) Values('1-16-Visible','1')"}
                 D.Cnn.Execute(Sql)
             Next
             PayMgrTests.SignIn()
@@ -145,6 +146,8 @@ Public Class PayMgrJobsTests
             Dim Standard As Func(Of String) = Function() Balance("Gz_pay_Standard Where FProjID=1")
             Dim June As Func(Of String) = Function() Balance("gz_pay Where FMonth=6")
             Dim May As Func(Of Integer) = Function() Math.Abs(CInt(D.Value("Select FCheck from gz_projects_pay Where FYear=2024 And FMonth=5")))
+            ' A read command that a host adds (Category "User:").
+            RSGZ.AddReadDataType(Pay, 20, "读入补贴")
             Try
                 Dim Msgs = Db.Drive(Sub() PayMgrTests.MenuClick(Pay, "审核(&C)", "审核"), Nothing)
                 Assert.Contains(Msgs, Function(m) m.Contains("2024年4月份的工资还没有审核，请先将其审核！"))
@@ -164,13 +167,16 @@ Public Class PayMgrJobsTests
                 Assert.Equal("120|170|1070", June())
                 Dim Grid = GridOf(Pay)
                 Assert.False(Grid.AllowEditing)
-                Assert.False(PayMgrTests.MenuItem(Pay, "数据(&E)", "添加人员").Enabled)
+                For Each Cmd As String In {"添加人员", "读入出差天数", "读入补贴"}
+                    Assert.False(PayMgrTests.MenuItem(Pay, "数据(&E)", Cmd).Enabled, Cmd)
+                Next
                 Msgs = Db.Drive(Sub() PayMgrTests.MenuClick(Pay, "审核(&C)", "弃审"), Nothing)
                 Assert.Contains(Msgs, Function(m) m.Contains("反审核成功！"))
                 Assert.Equal(0, May())
                 Assert.Equal("50|100|1000", Standard())
                 Assert.Equal("50|100|1000", June())
                 Assert.True(Grid.AllowEditing)
+                Assert.True(PayMgrTests.MenuItem(Pay, "数据(&E)", "读入补贴").Enabled)
             Finally
                 RemoveHandler RSGZ.EventHandler.OnCheckPayData, Veto
                 Pay.Close()
