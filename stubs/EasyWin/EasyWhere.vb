@@ -70,14 +70,14 @@ Namespace Easy.Win.EasyWhere
                 Dim i As Integer = Grid.Rows.Add(Easy.Win.EasyFC.IsNull(r("FCaption"), r("FFieldName")), "", "", If(Val(Easy.Win.EasyFC.IsNull(r("FSort"), 0)) = 1, "升序", If(Val(Easy.Win.EasyFC.IsNull(r("FSort"), 0)) = 2, "降序", "")))
                 If Val(Easy.Win.EasyFC.IsNull(r("FFilter"), 0)) = 0 Then Grid.Rows(i).Cells("FCompare").ReadOnly = True : Grid.Rows(i).Cells("FValue").ReadOnly = True
             Next
-            f.Controls.Add(Grid)
-            Dim Top As Integer = Grid.Bottom + 8
-            f.AddLabel("lblSpace", "")
-            For Each Ctl As Control In f.Controls
-                If Ctl IsNot Grid Then Ctl.Top += Top
-            Next
             f.AddField("txtWhere", "其他条件:", "")
-            f.ClientSize = New Size(584, f.Controls("btnOK").Bottom + 12)
+            ' The fields' grid above the form's own field and buttons.
+            Dim Height As Integer = f.ClientSize.Height
+            For Each Ctl As Control In f.Controls
+                Ctl.Top += Grid.Bottom + 8
+            Next
+            f.Controls.Add(Grid)
+            f.ClientSize = New Size(584, Height + Grid.Bottom + 8)
             f.Controls("btnOK").Left = 400 : f.Controls("btnCancel").Left = 490
             If f.ShowDialog() <> DialogResult.OK Then
                 f.Dispose()

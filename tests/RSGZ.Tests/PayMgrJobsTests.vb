@@ -259,7 +259,8 @@ Public Class PayMgrJobsTests
         End Using
     End Sub
 
-    ' A clerk with view and input rights on 职员工资, view only on 工人工资 and none on 临时工资.
+    ' A clerk with view and input rights on 职员工资 (and the visible right of one protected column), view only on
+    ' 工人工资 and none on 临时工资.
     <Fact>
     Public Sub WithoutViewRightTheGridStaysEmptyAndWithoutInputRightItIsReadOnly()
         Using D As New Db
@@ -269,6 +270,8 @@ Public Class PayMgrJobsTests
                 "Insert Into t_UserRight(FUserID,FRightCode) Values(2,'Sys-PayProject-1.View')",
                 "Insert Into t_UserRight(FUserID,FRightCode) Values(2,'Sys-PayProject-1.cmdInput')",
                 "Insert Into t_UserRight(FUserID,FRightCode) Values(2,'Sys-PayProject-2.View')",
+                "Update gz_column Set FProtect=1 Where FColumnName In ('gz_01','gz_02')",
+                "Insert Into t_UserRight(FUserID,FRightCode) Values(2,'Sys-PayProject-1.0.gz_02.Operate2_Visible')",
                 "Insert Into gz_Projects(FProjID,FProjName,FIndex) Values(2,'工人工资',2)",
                 "Insert Into gz_Projects(FProjID,FProjName,FIndex) Values(3,'临时工资',3)",
                 "Insert Into gz_projects_pay(FProjID,FYear,FMonth,FCheck) Values(2,2024,5,0)",
@@ -283,6 +286,10 @@ Public Class PayMgrJobsTests
                 Dim Grid = GridOf(Pay)
                 Dim Tree As TreeView = Db.Find(Of TreeView)(Pay, "BasicNodeTreeView1")
                 Assert.True(Grid.AllowEditing)
+                ' Protected columns: 基本工资 hidden, 计件工资 shown but not editable.
+                Assert.False(Grid.Cols("gz_01").Visible)
+                Assert.True(Grid.Cols("gz_02").Visible)
+                Assert.False(Grid.Cols("gz_02").AllowEditing)
                 Dim Msgs = Db.Drive(Sub() Tree.SelectedNode = Tree.Nodes(2), Nothing)
                 Assert.Contains(Msgs, Function(m) m.Contains("对不起，您没有临时工资数据的查看权限！"))
                 Assert.Equal(0, Grid.Rows.Count)
