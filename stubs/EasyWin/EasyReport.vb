@@ -20,7 +20,8 @@ Namespace Easy.Win.EasyReport
         Public UserID As Integer
         Public StatusBarStatePanel As Object
         Public StatusBarHelpPanel As Object
-        Private m_Event As New EventHandler
+        ' One event hub for the copy: a report opened through any EasyReport (002's too) reaches the program's handlers.
+        Private Shared m_Event As New EventHandler
         Public ReadOnly Property EventHandler As EventHandler
             Get
                 Return m_Event

@@ -263,4 +263,40 @@ Public Class MainProgramTests
         CloseWindow(f)
         ExitProgram(Main)
     End Sub
+    <Fact>
+    Public Sub SignInSwitchesAutoSignIn_ReportCommandsReachTheHandler_DeviceWindowOpens()
+        Dim Main As Form = StartToMainWindow()
+        Using c As Easy.Win.EasyDBConnection = Db()
+            c.Execute("Insert Into t_Employee(FCode,FName,FParentID,FWorkCardID) Values('E001','张三',1,'C100')")
+            c.Execute("Update t_User Set FEmpID=1 Where FName='Admin'")
+        End Using
+        ' 签到 window: 启动程序时自动签到 ticked, no punch now
+        Click(Main, "cmdPersonalMgr")
+        ClickNavigation(Main, Panel(Main), "SignIn")
+        Dim f As Form = Window("frmSignIn")
+        Assert.Equal("E001 张三", GetText(f, "lblEmp"))
+        OnUi(f, Sub() CType(Find(f, "chkAutoSignIn"), CheckBox).Checked = True)
+        Click(f, "btnCancel")
+        ' 原始考勤记录管理: its command reaches ModMain's handler, which tells a copy with an edition key it lacks the module
+        Click(Main, "cmdCheckOnWorkMgr")
+        ClickNavigation(Main, Panel(Main), "WorkCardDataMgr")
+        Dim r As Form = Window("frmReport")
+        EasyUser.RegisterAttachKey = "人事工资"
+        Dim Before As List(Of Form) = Shown()
+        Click(r, "cmdAddData", False)
+        Dim m As Form = NewWindow(Before)
+        Assert.Equal("对不起，您没有购买此模块！", OnUi(m, Function() CStr(Member(m, "msgbox_text"))))
+        CloseWindow(m)
+        EasyUser.RegisterAttachKey = ""
+        CloseWindow(r)
+        ' 考勤设备管理
+        ClickNavigation(Main, Panel(Main), "DeviceMgr")
+        CloseWindow(Window("frmDeviceMgr"))
+        ExitProgram(Main)
+        Main = StartToMainWindow()
+        Using c As Easy.Win.EasyDBConnection = Db()
+            Assert.Equal("1|C100|1", CStr(c.GetSingleValue("Select count(*) || '|' || max(FCardID) || '|' || max(FDeptID) from chk_Emp_WorkCard_Data Where FEmpID=1")))
+        End Using
+        ExitProgram(Main)
+    End Sub
 End Class
