@@ -20,20 +20,102 @@ Partial Class frmExport
     '注意: 以下过程是 Windows 窗体设计器所必需的
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
+        Me.Label1 = New System.Windows.Forms.Label
+        Me.clbColumns = New System.Windows.Forms.CheckedListBox
+        Me.Label2 = New System.Windows.Forms.Label
+        Me.txtFile = New System.Windows.Forms.TextBox
+        Me.btnBrowse = New System.Windows.Forms.Button
+        Me.btnOK = New System.Windows.Forms.Button
+        Me.btnCancel = New System.Windows.Forms.Button
         Me.SuspendLayout()
+        '
+        'Label1
+        '
+        Me.Label1.AutoSize = True
+        Me.Label1.Location = New System.Drawing.Point(12, 12)
+        Me.Label1.Name = "Label1"
+        Me.Label1.Size = New System.Drawing.Size(59, 12)
+        Me.Label1.TabIndex = 0
+        Me.Label1.Text = "导出的列："
+        '
+        'clbColumns
+        '
+        Me.clbColumns.CheckOnClick = True
+        Me.clbColumns.IntegralHeight = False
+        Me.clbColumns.Location = New System.Drawing.Point(12, 30)
+        Me.clbColumns.Name = "clbColumns"
+        Me.clbColumns.Size = New System.Drawing.Size(360, 200)
+        Me.clbColumns.TabIndex = 1
+        '
+        'Label2
+        '
+        Me.Label2.AutoSize = True
+        Me.Label2.Location = New System.Drawing.Point(12, 242)
+        Me.Label2.Name = "Label2"
+        Me.Label2.Size = New System.Drawing.Size(71, 12)
+        Me.Label2.TabIndex = 2
+        Me.Label2.Text = "Excel文件："
+        '
+        'txtFile
+        '
+        Me.txtFile.Location = New System.Drawing.Point(86, 238)
+        Me.txtFile.Name = "txtFile"
+        Me.txtFile.Size = New System.Drawing.Size(250, 21)
+        Me.txtFile.TabIndex = 3
+        '
+        'btnBrowse
+        '
+        Me.btnBrowse.Location = New System.Drawing.Point(340, 237)
+        Me.btnBrowse.Name = "btnBrowse"
+        Me.btnBrowse.Size = New System.Drawing.Size(32, 23)
+        Me.btnBrowse.TabIndex = 4
+        Me.btnBrowse.Text = "..."
+        '
+        'btnOK
+        '
+        Me.btnOK.Location = New System.Drawing.Point(210, 268)
+        Me.btnOK.Name = "btnOK"
+        Me.btnOK.Size = New System.Drawing.Size(75, 23)
+        Me.btnOK.TabIndex = 5
+        Me.btnOK.Text = "导出(&E)"
+        '
+        'btnCancel
+        '
+        Me.btnCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.btnCancel.Location = New System.Drawing.Point(297, 268)
+        Me.btnCancel.Name = "btnCancel"
+        Me.btnCancel.Size = New System.Drawing.Size(75, 23)
+        Me.btnCancel.TabIndex = 6
+        Me.btnCancel.Text = "取消(&C)"
         '
         'frmExport
         '
+        Me.CancelButton = Me.btnCancel
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 12.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(384, 240)
+        Me.ClientSize = New System.Drawing.Size(384, 300)
+        Me.Controls.Add(Me.Label1)
+        Me.Controls.Add(Me.clbColumns)
+        Me.Controls.Add(Me.Label2)
+        Me.Controls.Add(Me.txtFile)
+        Me.Controls.Add(Me.btnBrowse)
+        Me.Controls.Add(Me.btnOK)
+        Me.Controls.Add(Me.btnCancel)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.MaximizeBox = False
         Me.MinimizeBox = False
         Me.Name = "frmExport"
+        Me.ShowInTaskbar = False
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
         Me.Text = "自定义导出"
         Me.ResumeLayout(False)
         Me.PerformLayout()
     End Sub
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents clbColumns As System.Windows.Forms.CheckedListBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents txtFile As System.Windows.Forms.TextBox
+    Friend WithEvents btnBrowse As System.Windows.Forms.Button
+    Friend WithEvents btnOK As System.Windows.Forms.Button
+    Friend WithEvents btnCancel As System.Windows.Forms.Button
 End Class

@@ -99,6 +99,7 @@ Partial Friend Class frmPayMgr
         cmdReadData13.Enabled = EasyGrid1.AllowEditing
         cmdReadData14.Enabled = EasyGrid1.AllowEditing
         cmdReadData15.Enabled = EasyGrid1.AllowEditing
+        cmdReadData16.Enabled = EasyGrid1.AllowEditing
 
         ' Commands in the "User" category follow the same editing rule as the built-in read and
         ' change commands.
