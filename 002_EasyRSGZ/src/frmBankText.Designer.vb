@@ -105,7 +105,7 @@ Partial Class frmBankText
         Me.MinimizeBox = False
         Me.Name = "frmBankText"
         Me.ShowInTaskbar = False
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "生成银行报盘文件"
         Me.ResumeLayout(False)
         Me.PerformLayout()

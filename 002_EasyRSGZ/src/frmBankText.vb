@@ -23,7 +23,8 @@ Friend Class frmBankText
         cmbColumn.DisplayMember = "Caption"
         cmbColumn.ValueMember = "FieldName"
         cmbColumn.DataSource = t
-        cmbColumn.SelectedValue = IsNull(EasyUser.ReadPublicValue(ProjID & "-BankText-Column", ""), "")
+        Dim Saved As String = IsNull(EasyUser.ReadPublicValue(ProjID & "-BankText-Column", ""), "")
+        If Saved <> "" Then cmbColumn.SelectedValue = Saved
         txtFile.Text = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), ProjName & Year & "年" & Month & "月银行报盘.txt")
     End Sub
 

@@ -106,7 +106,7 @@ Partial Class frmExport
         Me.MinimizeBox = False
         Me.Name = "frmExport"
         Me.ShowInTaskbar = False
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "自定义导出"
         Me.ResumeLayout(False)
         Me.PerformLayout()

@@ -176,7 +176,7 @@ Partial Class frmGzReadCommandMgr
         Me.MinimizeBox = False
         Me.Name = "frmGzReadCommandMgr"
         Me.ShowInTaskbar = False
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "数据读入命令管理"
         Me.ResumeLayout(False)
         Me.PerformLayout()

@@ -95,7 +95,7 @@ Partial Class frmImport
         Me.MinimizeBox = False
         Me.Name = "frmImport"
         Me.ShowInTaskbar = False
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "从Excel导入"
         Me.ResumeLayout(False)
         Me.PerformLayout()

@@ -86,7 +86,7 @@ Partial Class frmReadDefaultColumn
         Me.MinimizeBox = False
         Me.Name = "frmReadDefaultColumn"
         Me.ShowInTaskbar = False
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "读入标准工资列"
         Me.ResumeLayout(False)
         Me.PerformLayout()

@@ -143,7 +143,7 @@ Partial Class frmReadHisColumn
         Me.MinimizeBox = False
         Me.Name = "frmReadHisColumn"
         Me.ShowInTaskbar = False
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "读入历史月份列"
         Me.ResumeLayout(False)
         Me.PerformLayout()

@@ -127,7 +127,7 @@ Partial Class frmReadSumDataSet
         Me.MinimizeBox = False
         Me.Name = "frmReadSumDataSet"
         Me.ShowInTaskbar = False
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "数据接口设置"
         Me.ResumeLayout(False)
         Me.PerformLayout()

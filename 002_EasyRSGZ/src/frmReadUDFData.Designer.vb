@@ -105,7 +105,7 @@ Partial Class frmReadUDFData
         Me.MinimizeBox = False
         Me.Name = "frmReadUDFData"
         Me.ShowInTaskbar = False
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "读入数据"
         Me.ResumeLayout(False)
         Me.PerformLayout()
