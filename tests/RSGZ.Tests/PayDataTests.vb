@@ -43,18 +43,18 @@ Public Class PayDataTests
         Next
     End Sub
 
-    ' Signs the administrator in and opens 月度工资 for May 2024, scheme 1, as frmMain's "MonthPayMgr" does.
-    Private Shared Function Open(ByVal D As Db) As Form
+    ' Signs the operator (the administrator) in and opens 月度工资 for May 2024, scheme 1, as frmMain's "MonthPayMgr" does.
+    Private Shared Function Open(ByVal D As Db, Optional ByVal User As String = "Admin") As Form
         Seed(D)
         Dim U As New Easy.Win.EasyUser.EasyUser With {.DBName = "EasyRsGz", .TryDays = 30}
         U.SaveLocalValue("EasyUser-TryStart-", Format(Today, "yyyy-MM-dd"))
         Db.Drive(Sub() Assert.True(U.Login()),
                  Sub(f As Form)
                      Db.Find(Of TextBox)(f, "txtServer").Text = "."
-                     Db.Find(Of TextBox)(f, "txtUserName").Text = "Admin"
+                     Db.Find(Of TextBox)(f, "txtUserName").Text = User
                      Db.Find(Of Button)(f, "btnOK").PerformClick()
                  End Sub)
-        Dim RSGZ As New EasyRSGZ.EasyRSGZ With {.Connection = D.Cnn, .UserID = 1}
+        Dim RSGZ As New EasyRSGZ.EasyRSGZ With {.Connection = D.Cnn, .UserID = CInt(D.Value("Select FID from t_User Where FName='" & User & "'"))}
         Db.Drive(Sub() RSGZ.PayMgr(),
                  Sub(f As Form)
                      If f.Name <> "frmMonthPayProjSel" Then Exit Sub
@@ -177,6 +177,32 @@ Public Class PayDataTests
                 Dim Msgs = Run(Pay, "读入餐费", Sub(f) If f.Name = "frmReadUDFData" Then Click(f, "btnRead"))
                 Assert.Contains(Msgs, Function(m) m.Contains("成功读入1位员工数据"))
                 Assert.Equal(100D, CDec(Pay1(D, "gz_18")))
+            Finally
+                Pay.Close()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CommandManagerIsForAdministratorsAndACommandWithoutColumnIsRefused()
+        Using D As New Db
+            D.Cnn.Execute("Insert Into t_User(FName,FPwd,FIsAdmin) Values('Clerk','',0)")
+            D.Cnn.Execute("Insert Into t_UserRight(FUserID,FRightCode) Values(2,'Sys-PayProject-1.View')")
+            D.Cnn.Execute("Insert Into t_UserRight(FUserID,FRightCode) Values(2,'Sys-PayProject-1.cmdInput')")
+            D.Cnn.Execute("Insert Into gz_readcommand(FProjID,FCommandName,FCommandText,FVisible,FTagColumnName,FIndex,FSourceString) Values(1,'cmdUDFRead1','读入餐费',1,'',1,'Select 1,2')")
+            Dim Pay As Form = Open(D, "Clerk")
+            Try
+                Dim Opened As Boolean
+                Dim Msgs = Run(Pay, "数据读入命令管理", Sub(f) Opened = Opened Or f.Name = "frmGzReadCommandMgr")
+                Assert.Contains(Msgs, Function(m) m.Contains("只有系统管理员"))
+                Assert.False(Opened)
+                Msgs = Run(Pay, "读入餐费",
+                           Sub(f)
+                               If f.Name <> "frmReadUDFData" Then Exit Sub
+                               Click(f, "btnRead")
+                               f.BeginInvoke(Sub() f.Close())
+                           End Sub)
+                Assert.Contains(Msgs, Function(m) m.Contains("还没有设置数据接口"))
             Finally
                 Pay.Close()
             End Try
