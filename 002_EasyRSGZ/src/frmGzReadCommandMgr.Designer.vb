@@ -104,11 +104,11 @@ Partial Class frmGzReadCommandMgr
         '
         'Label4
         '
-        Me.Label4.Location = New System.Drawing.Point(204, 96)
+        Me.Label4.Location = New System.Drawing.Point(204, 92)
         Me.Label4.Name = "Label4"
-        Me.Label4.Size = New System.Drawing.Size(344, 24)
+        Me.Label4.Size = New System.Drawing.Size(344, 30)
         Me.Label4.TabIndex = 8
-        Me.Label4.Text = "数据来源(SQL，第1列为人员内码，第2列为数值，可用@startdate、@enddate、@year、@month)："
+        Me.Label4.Text = "数据来源SQL：第1列为人员内码，第2列为数值；" & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "可用@startdate、@enddate、@year、@month。"
         '
         'txtSourceString
         '
