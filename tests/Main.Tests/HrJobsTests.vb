@@ -138,6 +138,7 @@ Public Class HrJobsTests
         w = Window("frmPrintPreview")
         Dim NoPrinter As Form = NewWindow(Shown().FindAll(Function(x) x.GetType().Name <> "MessageBoxForm")) ' Mono: "No printers are installed."
         If NoPrinter IsNot Nothing Then Answer(NoPrinter, DialogResult.OK)
+        If Not Soon(Function() Not IsOpen("PrintingDialog")) Then Close(Window("PrintingDialog")) ' Mono's page-making dialog
         Close(w)
         ' 启动时自动提醒: the next start opens the reminders by itself
         OnUi(f, Sub() CType(Member(f, "chkAutoShowAfterStart"), CheckBox).Checked = True)
