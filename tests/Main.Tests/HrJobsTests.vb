@@ -85,6 +85,7 @@ Public Class HrJobsTests
     ' Selects the row of the framework window's grid whose Column holds Text.
     Private Shared Sub SelectRow(ByVal f As Form, ByVal Column As String, ByVal Text As String)
         Dim g As DataGridView = CType(f, Easy.Win.FrameworkForm).Grid
+        Assert.True(Soon(Function() OnUi(f, Function() g.Rows.Cast(Of DataGridViewRow).Any(Function(r) g.Columns.Contains(Column) AndAlso CStr(r.Cells(Column).Value) = Text))))
         OnUi(f, Sub() g.CurrentCell = g.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells(Column).Value) = Text).Cells(Column))
     End Sub
 
@@ -162,7 +163,16 @@ Public Class HrJobsTests
         Sql("Insert Into Base_gz_Materiel(FName,FStockNumber,FStockMoney) Values('布',5,50)")
         Sql("Insert Into t_DBKey(FTableName,FMaxKey) Values('t_Employee','9')")
         Sql("Insert Into t_m_DBTable(FSQLTableName) Values('NoSuchTable')")
-        Dim Main As Form = StartToMainWindow()
+        Sql("Insert Into t_User(FName,FRealName,FPwd,FIsAdmin) Values('U1','操作员','',0)")
+        Start()
+        SignIn("U1", "")
+        Dim Main As Form = Window("frmMain")
+        Dim m As Form = ClickOpening(Main, "cmdInit")
+        Assert.Equal("对不起，只有系统管理员才能执行此操作！", MsgText(m))
+        Answer(m, DialogResult.OK)
+        Assert.False(IsOpen("frmSysInitialize"))
+        ExitProgram(Main)
+        Main = StartToMainWindow()
         Dim f As Form = ClickOpening(Main, "cmdInit")
         Assert.Equal("frmSysInitialize", f.Name)
         Dim OK As Button = CType(Find(f, "btnOK"), Button)
@@ -172,7 +182,7 @@ Public Class HrJobsTests
         ' a failing statement (a listed table that does not exist) undoes everything, employees included
         OnUi(f, Sub() CType(Find(f, "chkKeepEmpData"), CheckBox).Checked = False)
         Dim Ask As Form = ClickOpening(f, "btnOK")
-        Dim m As Form = Opening(Ask, Sub() Ask.DialogResult = DialogResult.Yes)
+        m = Opening(Ask, Sub() Ask.DialogResult = DialogResult.Yes)
         Assert.StartsWith("初始化失败", MsgText(m))
         Answer(m, DialogResult.OK)
         Assert.Equal(1L, CLng(Value("Select count(*) from gz_pay")))
