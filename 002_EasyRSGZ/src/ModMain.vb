@@ -29,6 +29,7 @@ Module ModMain
             EasyWhere.Connection = Value
             EasyReport.Connection = Value
             EasyPrint.Connection = Value
+            Easy.Win.QyWeiXin.WeiXin.Connection = Value
         End Set
     End Property
 
@@ -43,6 +44,7 @@ Module ModMain
             EasyWhere.UserID = Value
             EasyReport.UserID = Value
             EasyPrint.UserID = Value
+            Easy.Win.QyWeiXin.WeiXin.UserID = Value
         End Set
     End Property
 

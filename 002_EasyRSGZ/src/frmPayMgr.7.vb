@@ -287,9 +287,9 @@ Partial Friend Class frmPayMgr
                     TextField = EasyWhere.GetSysVariableValue(FieldName, True)
                 ElseIf FieldName <> "" Then
                     If EasyGrid1.Cols.IndexOf(FieldName) >= 0 Then
-                        TextField = EasyGrid1.Item(Row, FieldName)
+                        TextField = EasyGrid1.Item(Row, FieldName) & ""
                     ElseIf EmpDrow.Table.Columns.IndexOf(FieldName) >= 0 Then
-                        TextField = EmpDrow(FieldName)
+                        TextField = EmpDrow(FieldName) & ""
                     End If
                 End If
                 Text = Strings.Left(Text, p - 1) & TextField & Mid(Text, p1 + 1)

@@ -136,11 +136,11 @@ Module ModWeiXin
         SenderAgent = Cnn.GetSingleValue("Select FSenderAgent from t_weixin Where FType=1 And FAppID='" & AppID & "'")
         If SenderAgent = "service" Then
             If Cnn.GetSingleValue("Select count(*) from t_WeiXin_New Where FAppID='" & AppID & "' And FAgentID=" & AgentID & " And FToWXUserType=" & ToWXUserType & " And " & _
-                                  "FToWXUserID='" & EasyFC.SQLEncode(ToWXUserID) & "' And FContent='" & EasyFC.SQLEncode(Content) & "'") = 0 Then
+                                  "FToWXUserID='" & EasyFC.SQLEncode(ToWXUserID) & "' And FContent='text:text:" & EasyFC.SQLEncode(Content) & "'") = 0 Then
                 '微信消息信息
 
-                Cnn.Execute("Insert Into t_WeiXin_New(FMsgID,FAppID,FAgentID,FToWXUserType,FToWXUserID,FContent,FSchemeID,FSrcModule,FCreateTime)" & _
-                "Values(newid(),'" & AppID & "'," & AgentID & "," & ToWXUserType & ",'" & EasyFC.SQLEncode(ToWXUserID) & "','" & EasyFC.SQLEncode(Content) & "','','',getdate())")
+                Cnn.Execute("Insert Into t_WeiXin_New(FMsgID,FAppID,FAgentID,FToWXUserType,FToWXUserID,FToName,FToCorp,FContent,FSchemeID,FSrcModule,FCreateTime)" & _
+                "Values(newid(),'" & AppID & "'," & AgentID & "," & ToWXUserType & ",'" & EasyFC.SQLEncode(ToWXUserID) & "','" & EasyFC.SQLEncode(ToName) & "','" & EasyFC.SQLEncode(ToCorp) & "','text:text:" & EasyFC.SQLEncode(Content) & "','','',getdate())")
             End If
         Else
             Dim aWXUtil As New Easy.QyWeiXin.Util(AppID, AgentID)
@@ -408,6 +408,8 @@ Module ModWeiXin
                     End If
                 End If
                 Text = Left(Text, I - 1) & TmpStr & Mid(Text, J + 1)
+            Else
+                Exit Do '没有配对的]，其后不再有字段
             End If
 
             I = InStr(I + Len(TmpStr), Text, "[", CompareMethod.Binary)

@@ -26,7 +26,8 @@ Namespace Easy.Win.EasyBill
         Public StatusBarHelpPanel As Object
         ' Where bill and module windows open: Nothing/Form/Panel = as dialogs, otherwise a host with TabPages.
         Public MdiParent As Object
-        Private m_Event As New EventHandler
+        ' One event hub for the process: every EasyBill object (of the program and of its add-ins) hears every bill.
+        Private Shared m_Event As New EventHandler
         Public ReadOnly Property EventHandler As EventHandler
             Get
                 Return m_Event
@@ -56,9 +57,30 @@ Namespace Easy.Win.EasyBill
             Grid.Connection = Connection
         End Sub
 
-        ' A bill window for the custom print template TemplateName (its grid and input fields are filled by the caller).
+        ' A bill window for the custom print template TemplateName: its rows of t_PrintTemplateField give the grid's
+        ' columns (FType 0) and the input fields (FType 1, bound to FFieldName); the caller fills them.
         Public Function GetCustomPrintDataWindow(ByVal TemplateName As String) As DataWindow
-            Return New DataWindow(Me, TemplateName, 0)
+            Dim dw As New DataWindow(Me, TemplateName, 0)
+            Dim g As Easy.Win.EasyGrid = Nothing
+            For Each r As DataRow In Connection.GetDataTable("Select FType,FFieldName,FCaption,FDataType from t_PrintTemplateField Where FName=@p1 Order by FIndex", TemplateName).Rows
+                Dim FieldName As String = CStr(Easy.Win.EasyFC.IsNull(r("FFieldName"), ""))
+                Dim Caption As String = CStr(Easy.Win.EasyFC.IsNull(r("FCaption"), ""))
+                If CInt(r("FType")) = 0 Then
+                    If g Is Nothing Then
+                        g = New Easy.Win.EasyGrid
+                        g.Connection = Connection
+                        dw.m_Grids("Grid") = g
+                    End If
+                    Dim c As Easy.Win.EasyGrid.Column = g.Cols.Add()
+                    c.FieldName = FieldName
+                    c.Caption = Caption
+                    c.Name = Caption
+                    If Val(Easy.Win.EasyFC.IsNull(r("FDataType"), 1)) = 2 Then c.FieldType = Easy.Win.EasyGrid.Column.FieldTypeEnum.Money
+                Else
+                    dw.AddField(FieldName, Caption, "", False, New Easy.Win.Input.EasyTextBox With {.DB_FieldName = FieldName})
+                End If
+            Next
+            Return dw
         End Function
 
         ' Makes the print data of a bill window current before printing.
@@ -80,7 +102,7 @@ Namespace Easy.Win.EasyBill
         Public UpdateTableName As String = ""
         Public CurBillID As Integer
         Private m_Bill As EasyBill
-        Private m_Grids As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
+        Friend m_Grids As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
 
         Friend Sub New(ByVal Bill As EasyBill, ByVal TemplateID As String, ByVal BillID As Integer)
             MyBase.New(TemplateID)
@@ -101,11 +123,31 @@ Namespace Easy.Win.EasyBill
             Dim r As DataRow = Bill.Connection.GetSingleRow("Select * from " & UpdateTableName & " Where FBillID=" & BillID)
             If r Is Nothing Then Exit Sub
             For Each c As DataColumn In r.Table.Columns
-                AddField(c.ColumnName, c.ColumnName, CStr(Easy.Win.EasyFC.IsNull(r(c), "")))
+                AddField(c.ColumnName, c.ColumnName, CStr(Easy.Win.EasyFC.IsNull(r(c), "")), False, New Easy.Win.Input.EasyTextBox With {.DB_FieldName = c.ColumnName})
             Next
+            ' 保存 writes the changed fields of the bill row, then AfterSave.
             AddHandler Accept, Sub(s As Object, e As System.ComponentModel.CancelEventArgs)
+                                   For Each c As DataColumn In r.Table.Columns
+                                       Dim v As String = Me.Controls(c.ColumnName).Text
+                                       If c.ColumnName <> "FBillID" AndAlso v <> CStr(Easy.Win.EasyFC.IsNull(r(c), "")) Then
+                                           m_Bill.Connection.Execute("Update " & UpdateTableName & " Set " & c.ColumnName & "=@p1 Where FBillID=@p2", If(v = "", CObj(DBNull.Value), v), CurBillID)
+                                       End If
+                                   Next
                                    m_Bill.Events.RaiseAfterSave(m_Bill, New EventHandler.AfterSaveEventArgs(TemplateID, CurBillID, Me))
                                End Sub
+            ' 审核 / 反审核: the bill command (CommandClick), then its default action unless the handler undid it.
+            Dim y As Integer = btnOK.Top
+            For Each Cmd As String() In {New String() {"cmdCheck", "审核"}, New String() {"cmdUnCheck", "反审核"}}
+                Dim b As New Button With {.Name = Cmd(0), .Text = Cmd(1), .Location = New Point(If(Cmd(0) = "cmdCheck", 12, 95), y), .Size = New Size(75, 23)}
+                Dim Name As String = Cmd(0)
+                AddHandler b.Click, Sub()
+                                        Dim e As New EventHandler.CommandClickEventArgs(TemplateID, Name, CurBillID, Me)
+                                        m_Bill.Events.RaiseCommandClick(m_Bill, e)
+                                        If e.UnDoDefault Then Exit Sub
+                                        If Name = "cmdCheck" Then Check(1) Else UnCheck(1)
+                                    End Sub
+                Me.Controls.Add(b)
+            Next
         End Sub
 
         ' The bill's input fields (Easy.Win.Input controls) and the other controls.

@@ -125,12 +125,12 @@ Namespace Easy.Win
             Me.Controls.AddRange(New Control() {btnOK, btnCancel, lblMessage})
         End Sub
 
-        Public Function AddField(ByVal Name As String, ByVal Caption As String, ByVal Value As String, Optional ByVal Password As Boolean = False) As TextBox
+        Public Function AddField(ByVal Name As String, ByVal Caption As String, ByVal Value As String, Optional ByVal Password As Boolean = False, Optional ByVal Box As TextBox = Nothing) As TextBox
             Dim l As New Label
             l.Text = Caption
             l.Location = New Point(12, NextTop + 3)
             l.AutoSize = True
-            Dim t As New TextBox
+            Dim t As TextBox = If(Box, New TextBox)
             t.Name = Name
             t.Text = Value
             t.Location = New Point(110, NextTop)

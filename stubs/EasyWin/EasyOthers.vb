@@ -1,9 +1,12 @@
 ' Stand-in for the maker's framework Easy.Win (not available): the small pieces 002/004/005 call --
-' Easy.Win.OA (approval flow of bills: t_OA_Examine rows), Easy.Win.ICDevice (attendance card devices),
+' Easy.Win.OA (approval flow: t_OA_DocInfo, t_oa_files, t_OA_Examine rows), Easy.Win.ICDevice (attendance card devices),
 ' Easy.Win.Input (bill input controls), Easy.Win.SMSC (short messages: queued in t_SMS_Send).
 Namespace Easy.Win.OA
+    ' The approval flow of a document source (a row of t_OA_DocInfo: FSrcType, FSrcID): a file FFileID =
+    ' "<source>-<period>" in t_oa_files whose FCheckStep counts the passed steps (0 = submitted), each action
+    ' logged in t_OA_Examine (FStatus 0 submitted, 1 passed, 2 returned); the events are raised on one hub.
     Public Class EasyOA
-        Private m_Event As New EventHandler
+        Private Shared m_Event As New EventHandler
         ' The connection and operator of the approval calls made through the type name: the last ones given to an instance.
         Private Shared s_Connection As Easy.Win.EasyDBConnection
         Private Shared s_UserID As Integer
@@ -36,24 +39,66 @@ Namespace Easy.Win.OA
             Return s_Connection
         End Function
 
-        ' Submits QueryID/Period for approval: a pending row of t_OA_Examine. True when submitted.
+        ' The passed steps of the file, -1 when it was never submitted.
+        Private Shared Function CheckStep(ByVal FileID As String) As Integer
+            Dim v As Object = Cnn().GetSingleValue("Select FCheckStep from t_oa_files Where FFileID=@p1", FileID)
+            If v Is Nothing OrElse IsDBNull(v) Then Return -1
+            Return CInt(v)
+        End Function
+
+        Private Shared Sub Log(ByVal QueryID As String, ByVal Period As String, ByVal Status As Integer)
+            Cnn().Execute("Insert Into t_OA_Examine(FQueryID,FPeriod,FUserID,FDate,FStatus,FExamineUserID) Values(@p1,@p2,@p3,@p4,@p5,@p3)", QueryID, Period, s_UserID, Now, Status)
+        End Sub
+
+        ' Submits QueryID/Period for approval (the source needs its t_OA_DocInfo row). True when submitted.
         Public Shared Function OASubmit(ByVal QueryID As String, ByVal Period As String) As Boolean
-            Cnn().Execute("Insert Into t_OA_Examine(FQueryID,FPeriod,FUserID,FDate,FStatus) Values(@p1,@p2,@p3,@p4,0)", QueryID, Period, s_UserID, Now)
+            If CInt(Cnn().GetSingleValue("Select count(*) from t_OA_DocInfo Where FSrcID=@p1", QueryID)) = 0 Then
+                MsgBox("没有设置审批流程！", MsgBoxStyle.Exclamation, "提示")
+                Return False
+            End If
+            Dim FileID As String = QueryID & "-" & Period
+            If CheckStep(FileID) > 0 Then
+                MsgBox("该单据已在审批中！", MsgBoxStyle.Exclamation, "提示")
+                Return False
+            End If
+            If CheckStep(FileID) < 0 Then Cnn().Execute("Insert Into t_oa_files(FFileID,FCheckStep) Values(@p1,0)", FileID)
+            Log(QueryID, Period, 0)
+            m_Event.RaiseSubmit(New EventHandler.ExamineSubmitEventArgs With {.QueryID = QueryID, .QueryType = 4, .ToExamineStep = 1, .ToID = "U" & s_UserID})
             Return True
         End Function
 
+        ' 审批: the submitted file passes its next step.
         Public Shared Sub Examine(ByVal QueryID As String, ByVal Period As String)
-            Cnn().Execute("Update t_OA_Examine Set FStatus=1,FExamineUserID=@p1 Where FQueryID=@p2 And FPeriod=@p3", s_UserID, QueryID, Period)
+            Dim FileID As String = QueryID & "-" & Period
+            If CheckStep(FileID) < 0 Then
+                MsgBox("该单据还没有提交审批！", MsgBoxStyle.Exclamation, "提示")
+                Exit Sub
+            End If
+            Cnn().Execute("Update t_oa_files Set FCheckStep=FCheckStep+1 Where FFileID=@p1", FileID)
+            Log(QueryID, Period, 1)
+            m_Event.RaisePass(New EventHandler.ExaminePassEventArgs With {.QueryID = QueryID, .FromID = "U" & s_UserID})
+            MsgBox("审批通过！", MsgBoxStyle.Information, "提示")
         End Sub
 
+        ' 撤销审批: the last passed step is taken back.
         Public Shared Sub UnExamine(ByVal QueryID As String, ByVal Period As String)
-            Cnn().Execute("Update t_OA_Examine Set FStatus=0 Where FQueryID=@p1 And FPeriod=@p2", QueryID, Period)
+            Dim FileID As String = QueryID & "-" & Period
+            If CheckStep(FileID) <= 0 Then
+                MsgBox("该单据没有可撤销的审批！", MsgBoxStyle.Exclamation, "提示")
+                Exit Sub
+            End If
+            Cnn().Execute("Update t_oa_files Set FCheckStep=FCheckStep-1 Where FFileID=@p1", FileID)
+            Log(QueryID, Period, 2)
+            m_Event.RaiseReturn(New EventHandler.ExamineReturnEventArgs With {.QueryID = QueryID, .FromID = "U" & s_UserID})
+            MsgBox("已撤销审批！", MsgBoxStyle.Information, "提示")
         End Sub
 
+        ' 审批明细: the actions logged for the file ID ("<source>-<period>").
         Public Shared Sub ShowExamineDetail(ByVal ID As String)
             Dim f As New FrameworkForm("审批详情")
             f.Name = "frmExamineDetail"
-            f.ShowTable(Cnn().GetDataTable("Select * from t_OA_Examine Where FQueryID + '-' + FPeriod=@p1", ID))
+            f.ShowTable(Cnn().GetDataTable("Select FDate,FUserID,case FStatus when 0 then '提交' when 1 then '通过' else '撤销' end as FAction from t_OA_Examine Where FQueryID + '-' + FPeriod=@p1 Order by FDate", ID))
+            f.Status.Text = "已通过" & Math.Max(CheckStep(ID), 0) & "步"
             f.ShowDialog()
             f.Dispose()
         End Sub
@@ -88,6 +133,15 @@ Namespace Easy.Win.OA
         Public Event AfterExaminePass(ByVal sender As Object, ByVal e As ExaminePassEventArgs)
         Public Event AfterExamineReturn(ByVal sender As Object, ByVal e As ExamineReturnEventArgs)
         Public Event AfterExamineSubmit(ByVal sender As Object, ByVal e As ExamineSubmitEventArgs)
+        Friend Sub RaisePass(ByVal e As ExaminePassEventArgs)
+            RaiseEvent AfterExaminePass(Me, e)
+        End Sub
+        Friend Sub RaiseReturn(ByVal e As ExamineReturnEventArgs)
+            RaiseEvent AfterExamineReturn(Me, e)
+        End Sub
+        Friend Sub RaiseSubmit(ByVal e As ExamineSubmitEventArgs)
+            RaiseEvent AfterExamineSubmit(Me, e)
+        End Sub
     End Class
 End Namespace
 

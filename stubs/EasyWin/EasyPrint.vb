@@ -1,6 +1,7 @@
 ' Stand-in for the maker's framework Easy.Win (not available): Easy.Win.EasyPrint -- printing a grid or a bill
 ' window as a table of text (print preview window with its events, printing, export to a text file), and the
 ' choice of a print template (rows of t_PrintTemplate: FTemplateClass, FItemClassID, FName).
+' Printing goes to a file: each print job is a text file in the folder Print beside Easy.Win.dll.
 Namespace Easy.Win.EasyPrint
 
     Public Enum PrintTemplateClassEnum
@@ -42,7 +43,7 @@ Namespace Easy.Win.EasyPrint
         End Property
 
         ' The lines of text of a grid (EasyGrid / report grid: header and rows) or a bill window (its fields).
-        Private Shared Function TextOf(ByVal Data As Object) As List(Of String)
+        Private Function TextOf(ByVal Data As Object) As List(Of String)
             Dim Lines As New List(Of String)
             If Data Is Nothing Then Return Lines
             If TypeOf Data Is DataGridView Then
@@ -63,16 +64,24 @@ Namespace Easy.Win.EasyPrint
                 For Each c As Control In CType(Data, Form).Controls
                     If TypeOf c Is TextBox Then Lines.Add(c.Name & ": " & c.Text)
                 Next
+                If TypeOf Data Is Easy.Win.EasyBill.DataWindow AndAlso Data.Grid IsNot Nothing Then Lines.AddRange(TextOf(Data.Grid))
             Else
+                ' The visible columns; with SingleRowPrint every SingleRows rows make one slip (a single-row slip repeats
+                ' the header), slips parted by a cut line.
                 Dim h As New List(Of String)
                 For i As Integer = 0 To Data.Cols.Count - 1
-                    h.Add(CStr(Data.Cols(i).Caption))
+                    If Data.Cols(i).Visible Then h.Add(CStr(Data.Cols(i).Caption))
                 Next
-                Lines.Add(String.Join(vbTab, h.ToArray()))
+                Dim Header As String = String.Join(vbTab, h.ToArray())
+                If Not SingleRowPrint Then Lines.Add(Header)
                 For r As Integer = 0 To Data.Rows.Count - 1
+                    If SingleRowPrint AndAlso r Mod Math.Max(SingleRows, 1) = 0 Then
+                        If r > 0 Then Lines.Add("- - - - - - - - - - - - - - - - - - - -")
+                        If SingleRows <= 1 Then Lines.Add(Header)
+                    End If
                     Dim v As New List(Of String)
                     For i As Integer = 0 To Data.Cols.Count - 1
-                        v.Add(CStr(Easy.Win.EasyFC.IsNull(Data.Item(r, i), "")))
+                        If Data.Cols(i).Visible Then v.Add(CStr(Easy.Win.EasyFC.IsNull(Data.Item(r, i), "")))
                     Next
                     Lines.Add(String.Join(vbTab, v.ToArray()))
                 Next
@@ -145,7 +154,21 @@ Namespace Easy.Win.EasyPrint
             Dim PrintID As String = "", Data As Object = Nothing, Title As String = "", TypeID As PrintTemplateTypeEnum
             Args(a1, a2, a3, a5, PrintID, Data, Title, TypeID)
             Try
-                Document(Title, Data).Print()
+                Dim Folder As String = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(GetType(EasyPrint).Assembly.Location), "Print")
+                System.IO.Directory.CreateDirectory(Folder)
+                Dim Lines As List(Of String) = TextOf(Data)
+                Lines.Insert(0, Title)
+                Dim Name As String = Format(Now, "yyyyMMdd-HHmmss-fff") & "-" & PrintID
+                For Each c As Char In System.IO.Path.GetInvalidFileNameChars()
+                    Name = Name.Replace(c, "_"c)
+                Next
+                Dim FileName As String = System.IO.Path.Combine(Folder, Name & ".txt")
+                Dim n As Integer = 1
+                Do While System.IO.File.Exists(FileName)
+                    n += 1
+                    FileName = System.IO.Path.Combine(Folder, Name & "-" & n & ".txt")
+                Loop
+                System.IO.File.WriteAllLines(FileName, Lines.ToArray(), System.Text.Encoding.UTF8)
             Catch ex As Exception
                 MsgBox("打印失败：" & ex.Message, MsgBoxStyle.Exclamation)
             End Try
