@@ -125,6 +125,29 @@ Namespace Easy.Win.EasyBill
             For Each c As DataColumn In r.Table.Columns
                 AddField(c.ColumnName, c.ColumnName, CStr(Easy.Win.EasyFC.IsNull(r(c), "")), False, New Easy.Win.Input.EasyTextBox With {.DB_FieldName = c.ColumnName})
             Next
+            ' The detail rows of a bill of "<X>_Base" (the rows of "<X>_Detail" with its FBillID) in the grid "Detail".
+            If UpdateTableName.EndsWith("_Base", StringComparison.OrdinalIgnoreCase) Then
+                Dim d As DataTable = Nothing
+                Try
+                    d = Bill.Connection.GetDataTable("Select * from " & UpdateTableName.Substring(0, UpdateTableName.Length - 5) & "_Detail Where FBillID=" & BillID)
+                Catch
+                End Try
+                If d IsNot Nothing Then
+                    Dim g As New Easy.Win.EasyGrid
+                    For Each c As DataColumn In d.Columns
+                        Dim gc As Easy.Win.EasyGrid.Column = g.Cols.Add()
+                        gc.FieldName = c.ColumnName
+                        gc.Caption = c.ColumnName
+                    Next
+                    g.Rows.Count = d.Rows.Count
+                    For i As Integer = 0 To d.Rows.Count - 1
+                        For j As Integer = 0 To d.Columns.Count - 1
+                            g.Item(i, j) = d.Rows(i)(j)
+                        Next
+                    Next
+                    m_Grids("Detail") = g
+                End If
+            End If
             ' 保存 writes the changed fields of the bill row, then AfterSave.
             AddHandler Accept, Sub(s As Object, e As System.ComponentModel.CancelEventArgs)
                                    For Each c As DataColumn In r.Table.Columns

@@ -134,7 +134,7 @@ Namespace Easy.Win.EasyPrint
             Dim Bar As New ToolStrip
             Dim PrintButton As New ToolStripButton("打印")
             PrintButton.Name = "cmdPrint"
-            AddHandler PrintButton.Click, Sub() Print(a1, a2, a3, a4)
+            AddHandler PrintButton.Click, Sub() Print(a1, a2, a3, a4, a5, a6)
             Bar.Items.Add(PrintButton)
             f.Controls.Add(View)
             f.Controls.Add(Bar)
