@@ -13,6 +13,7 @@ Public Class WeiXin
         End Get
         Set(ByVal Value As Easy.Win.EasyDBConnection)
             ModWeiXin.Cnn = Value
+            ModWeiXin.EasyWhere.Connection = Value
         End Set
     End Property
 
