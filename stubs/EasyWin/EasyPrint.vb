@@ -89,27 +89,11 @@ Namespace Easy.Win.EasyPrint
             Return Lines
         End Function
 
-        Private Function Document(ByVal Title As String, ByVal Data As Object) As System.Drawing.Printing.PrintDocument
-            Dim d As New System.Drawing.Printing.PrintDocument
-            d.DocumentName = Title
-            Dim Lines As List(Of String) = Nothing
-            Dim Index As Integer
-            AddHandler d.BeginPrint, Sub()
-                                         Lines = TextOf(Data)
-                                         Lines.Insert(0, Title)
-                                         Index = 0
-                                     End Sub
-            AddHandler d.PrintPage, Sub(s As Object, e As System.Drawing.Printing.PrintPageEventArgs)
-                                        Dim f As New Font("宋体", 9)
-                                        Dim y As Single = e.MarginBounds.Top
-                                        While Index < Lines.Count AndAlso y + f.Height < e.MarginBounds.Bottom
-                                            e.Graphics.DrawString(Lines(Index).Replace(vbTab, "    "), f, Brushes.Black, e.MarginBounds.Left, y)
-                                            y += f.Height
-                                            Index += 1
-                                        End While
-                                        e.HasMorePages = Index < Lines.Count
-                                    End Sub
-            Return d
+        ' The page text of a print job: the title, then the lines of the data.
+        Private Function PageText(ByVal Title As String, ByVal Data As Object) As String
+            Dim Lines As List(Of String) = TextOf(Data)
+            Lines.Insert(0, Title)
+            Return String.Join(vbCrLf, Lines.ToArray())
         End Function
 
         ' Parses the two call shapes: (printID, data, title, ...) and (templateClass, "", title, "", dataWindow[, preview]).
@@ -129,8 +113,10 @@ Namespace Easy.Win.EasyPrint
             f.Name = "frmPrintPreview"
             f.Text = "打印预览 - " & Title
             f.Size = New Size(800, 600)
-            Dim View As New PrintPreviewControl With {.Dock = DockStyle.Fill}
-            View.Document = Document(Title, Data)
+            Dim View As New TextBox With {.Dock = DockStyle.Fill, .Multiline = True, .ReadOnly = True, .ScrollBars = ScrollBars.Both, .WordWrap = False, .Name = "txtPage"}
+            View.Font = New Font(FontFamily.GenericMonospace, 10)
+            View.Text = PageText(Title, Data)
+            AddHandler f.Shown, Sub() View.Select(0, 0)
             Dim Bar As New ToolStrip
             Dim PrintButton As New ToolStripButton("打印")
             PrintButton.Name = "cmdPrint"
@@ -143,7 +129,7 @@ Namespace Easy.Win.EasyPrint
             Commands.Click = Sub(Name As String)
                                  Dim e As New EventHandler.PreviewCommandClickEventArgs(TypeID, PrintID, Name, Objects)
                                  m_Event.RaisePreviewCommandClick(Me, e)
-                                 If e.ReGenerateDocument Then View.InvalidatePreview()
+                                 If e.ReGenerateDocument Then View.Text = PageText(Title, Data)
                              End Sub
             m_Event.RaisePreviewFormLoad(Me, New EventHandler.PreviewFormLoadEventArgs(TypeID, PrintID, Commands))
             f.ShowDialog()
@@ -156,8 +142,6 @@ Namespace Easy.Win.EasyPrint
             Try
                 Dim Folder As String = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(GetType(EasyPrint).Assembly.Location), "Print")
                 System.IO.Directory.CreateDirectory(Folder)
-                Dim Lines As List(Of String) = TextOf(Data)
-                Lines.Insert(0, Title)
                 Dim Name As String = Format(Now, "yyyyMMdd-HHmmss-fff") & "-" & PrintID
                 For Each c As Char In System.IO.Path.GetInvalidFileNameChars()
                     Name = Name.Replace(c, "_"c)
@@ -168,7 +152,7 @@ Namespace Easy.Win.EasyPrint
                     n += 1
                     FileName = System.IO.Path.Combine(Folder, Name & "-" & n & ".txt")
                 Loop
-                System.IO.File.WriteAllLines(FileName, Lines.ToArray(), System.Text.Encoding.UTF8)
+                System.IO.File.WriteAllText(FileName, PageText(Title, Data) & vbCrLf, System.Text.Encoding.UTF8)
             Catch ex As Exception
                 MsgBox("打印失败：" & ex.Message, MsgBoxStyle.Exclamation)
             End Try

@@ -146,6 +146,7 @@ Public Class PayNoticeTests
                 Assert.Matches("^工资单-李四\nFEmpName: 李四\ngz_01: 4000", Bills.Replace(vbCr, ""))
             Finally
                 Pay.Close()
+                Directory.Delete(PrintDir, True)
             End Try
         End Using
     End Sub
