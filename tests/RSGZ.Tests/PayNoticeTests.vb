@@ -174,8 +174,8 @@ Public Class PayNoticeTests
         Dim Corp = Server.AddCorp("paycorp", "sec")
         Using D As New Db
             Seed(D, "Insert Into t_SMS_Scheme(FSchemeID,FReceiveMobileNo,FContent) Values('gz_pay_notify','[FMobile]','[FEmpName]([FSex])5月基本工资[基本工资]元[FBank]')",
-                 "Insert Into t_weixin(FAppID,FType,FAppSecret,FAccessToken,FExpiresIn,FSenderAgent) Values('paycorp',1,'sec','',0,'')",
-                 "Insert Into t_weixin_agent(FAppID,FAgentID,FAppSecret,FAccessToken,FExpiresIn,Fjsapi_ticket,Fjsapi_ExpiresIn) Values('paycorp',5,'sec','',0,'',0)",
+                 "Insert Into t_weixin(FAppID,FType,FAppSecret) Values('paycorp',1,'sec')",
+                 "Insert Into t_weixin_agent(FAppID,FAgentID,FAppSecret) Values('paycorp',5,'sec')",
                  "Insert Into t_weixin_qyusers(FUserID,FAppID,FBoundERPItemID) Values('zhangsan','paycorp',1)",
                  "Insert Into t_WeiXin_Scheme(FSchemeID,FAppID,FAgentID,FContent) Values('gz_pay_notify_职员工资','paycorp',5,'text:text:[FEmpName]，5月实发[基本工资]元[@Company')")
             Dim Pay As Form = OpenPay(D)

@@ -16,8 +16,8 @@ Public Class WeiXinEventTests
                 "Insert Into Bill_Leave_Detail Values(1,4)",
                 "Insert Into t_m_form(FFormID,FName,FUpdateTableName) Values('Leave','请假单','Bill_Leave_Base')",
                 "Insert Into t_r_syspara(FKey,FValue) Values('@Company','易工')",
-                "Insert Into t_weixin(FAppID,FType,FAppSecret,FAccessToken,FExpiresIn,FSenderAgent) Values('billcorp',1,'sec2','',0,'')",
-                "Insert Into t_weixin_agent(FAppID,FAgentID,FAppSecret,FAccessToken,FExpiresIn,Fjsapi_ticket,Fjsapi_ExpiresIn) Values('billcorp',7,'sec2','',0,'',0)",
+                "Insert Into t_weixin(FAppID,FType,FAppSecret) Values('billcorp',1,'sec2')",
+                "Insert Into t_weixin_agent(FAppID,FAgentID,FAppSecret) Values('billcorp',7,'sec2')",
                 "Insert Into t_weixin_qyusers(FUserID,FAppID,FBoundERPItemID) Values('zhangsan','billcorp',1)",
                 "Insert Into t_WeiXin_Scheme(FSchemeID,FModule,FDataID,FCreateWhen,FActive,FIndex,FReplyProc,FAppID,FAgentID,FReceiveWXUserID,FReceiveName,FReceiveCorp,FContent) " &
                 "Values('s1',0,'Leave','Save',1,1,0,'billcorp',7,'u1,party:2,tag:3,@all','','','text:text:请假[FDays]天[Detail.FHours]小时[@Company]')",
