@@ -1,6 +1,7 @@
 ' Stand-in for the maker's framework Easy.Win (not available): Easy.Win.EasyPrint -- printing a grid or a bill
 ' window as a table of text (print preview window with its events, printing, export to a text file), and the
 ' choice of a print template (rows of t_PrintTemplate: FTemplateClass, FItemClassID, FName).
+' Printing goes to a file: each print job is a text file in the folder Print beside Easy.Win.dll.
 Namespace Easy.Win.EasyPrint
 
     Public Enum PrintTemplateClassEnum
@@ -42,7 +43,7 @@ Namespace Easy.Win.EasyPrint
         End Property
 
         ' The lines of text of a grid (EasyGrid / report grid: header and rows) or a bill window (its fields).
-        Private Shared Function TextOf(ByVal Data As Object) As List(Of String)
+        Private Function TextOf(ByVal Data As Object) As List(Of String)
             Dim Lines As New List(Of String)
             If Data Is Nothing Then Return Lines
             If TypeOf Data Is DataGridView Then
@@ -63,16 +64,24 @@ Namespace Easy.Win.EasyPrint
                 For Each c As Control In CType(Data, Form).Controls
                     If TypeOf c Is TextBox Then Lines.Add(c.Name & ": " & c.Text)
                 Next
+                If TypeOf Data Is Easy.Win.EasyBill.DataWindow AndAlso Data.Grid IsNot Nothing Then Lines.AddRange(TextOf(Data.Grid))
             Else
+                ' The visible columns; with SingleRowPrint every SingleRows rows make one slip (a single-row slip repeats
+                ' the header), slips parted by a cut line.
                 Dim h As New List(Of String)
                 For i As Integer = 0 To Data.Cols.Count - 1
-                    h.Add(CStr(Data.Cols(i).Caption))
+                    If Data.Cols(i).Visible Then h.Add(CStr(Data.Cols(i).Caption))
                 Next
-                Lines.Add(String.Join(vbTab, h.ToArray()))
+                Dim Header As String = String.Join(vbTab, h.ToArray())
+                If Not SingleRowPrint Then Lines.Add(Header)
                 For r As Integer = 0 To Data.Rows.Count - 1
+                    If SingleRowPrint AndAlso r Mod Math.Max(SingleRows, 1) = 0 Then
+                        If r > 0 Then Lines.Add("- - - - - - - - - - - - - - - - - - - -")
+                        If SingleRows <= 1 Then Lines.Add(Header)
+                    End If
                     Dim v As New List(Of String)
                     For i As Integer = 0 To Data.Cols.Count - 1
-                        v.Add(CStr(Easy.Win.EasyFC.IsNull(Data.Item(r, i), "")))
+                        If Data.Cols(i).Visible Then v.Add(CStr(Easy.Win.EasyFC.IsNull(Data.Item(r, i), "")))
                     Next
                     Lines.Add(String.Join(vbTab, v.ToArray()))
                 Next
@@ -80,27 +89,11 @@ Namespace Easy.Win.EasyPrint
             Return Lines
         End Function
 
-        Private Function Document(ByVal Title As String, ByVal Data As Object) As System.Drawing.Printing.PrintDocument
-            Dim d As New System.Drawing.Printing.PrintDocument
-            d.DocumentName = Title
-            Dim Lines As List(Of String) = Nothing
-            Dim Index As Integer
-            AddHandler d.BeginPrint, Sub()
-                                         Lines = TextOf(Data)
-                                         Lines.Insert(0, Title)
-                                         Index = 0
-                                     End Sub
-            AddHandler d.PrintPage, Sub(s As Object, e As System.Drawing.Printing.PrintPageEventArgs)
-                                        Dim f As New Font("宋体", 9)
-                                        Dim y As Single = e.MarginBounds.Top
-                                        While Index < Lines.Count AndAlso y + f.Height < e.MarginBounds.Bottom
-                                            e.Graphics.DrawString(Lines(Index).Replace(vbTab, "    "), f, Brushes.Black, e.MarginBounds.Left, y)
-                                            y += f.Height
-                                            Index += 1
-                                        End While
-                                        e.HasMorePages = Index < Lines.Count
-                                    End Sub
-            Return d
+        ' The page text of a print job: the title, then the lines of the data.
+        Private Function PageText(ByVal Title As String, ByVal Data As Object) As String
+            Dim Lines As List(Of String) = TextOf(Data)
+            Lines.Insert(0, Title)
+            Return String.Join(vbCrLf, Lines.ToArray())
         End Function
 
         ' Parses the two call shapes: (printID, data, title, ...) and (templateClass, "", title, "", dataWindow[, preview]).
@@ -120,12 +113,14 @@ Namespace Easy.Win.EasyPrint
             f.Name = "frmPrintPreview"
             f.Text = "打印预览 - " & Title
             f.Size = New Size(800, 600)
-            Dim View As New PrintPreviewControl With {.Dock = DockStyle.Fill}
-            View.Document = Document(Title, Data)
+            Dim View As New TextBox With {.Dock = DockStyle.Fill, .Multiline = True, .ReadOnly = True, .ScrollBars = ScrollBars.Both, .WordWrap = False, .Name = "txtPage"}
+            View.Font = New Font(FontFamily.GenericMonospace, 10)
+            View.Text = PageText(Title, Data)
+            AddHandler f.Shown, Sub() View.Select(0, 0)
             Dim Bar As New ToolStrip
             Dim PrintButton As New ToolStripButton("打印")
             PrintButton.Name = "cmdPrint"
-            AddHandler PrintButton.Click, Sub() Print(a1, a2, a3, a4)
+            AddHandler PrintButton.Click, Sub() Print(a1, a2, a3, a4, a5, a6)
             Bar.Items.Add(PrintButton)
             f.Controls.Add(View)
             f.Controls.Add(Bar)
@@ -134,7 +129,7 @@ Namespace Easy.Win.EasyPrint
             Commands.Click = Sub(Name As String)
                                  Dim e As New EventHandler.PreviewCommandClickEventArgs(TypeID, PrintID, Name, Objects)
                                  m_Event.RaisePreviewCommandClick(Me, e)
-                                 If e.ReGenerateDocument Then View.InvalidatePreview()
+                                 If e.ReGenerateDocument Then View.Text = PageText(Title, Data)
                              End Sub
             m_Event.RaisePreviewFormLoad(Me, New EventHandler.PreviewFormLoadEventArgs(TypeID, PrintID, Commands))
             f.ShowDialog()
@@ -145,7 +140,19 @@ Namespace Easy.Win.EasyPrint
             Dim PrintID As String = "", Data As Object = Nothing, Title As String = "", TypeID As PrintTemplateTypeEnum
             Args(a1, a2, a3, a5, PrintID, Data, Title, TypeID)
             Try
-                Document(Title, Data).Print()
+                Dim Folder As String = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(GetType(EasyPrint).Assembly.Location), "Print")
+                System.IO.Directory.CreateDirectory(Folder)
+                Dim Name As String = Format(Now, "yyyyMMdd-HHmmss-fff") & "-" & PrintID
+                For Each c As Char In System.IO.Path.GetInvalidFileNameChars()
+                    Name = Name.Replace(c, "_"c)
+                Next
+                Dim FileName As String = System.IO.Path.Combine(Folder, Name & ".txt")
+                Dim n As Integer = 1
+                Do While System.IO.File.Exists(FileName)
+                    n += 1
+                    FileName = System.IO.Path.Combine(Folder, Name & "-" & n & ".txt")
+                Loop
+                System.IO.File.WriteAllText(FileName, PageText(Title, Data) & vbCrLf, System.Text.Encoding.UTF8)
             Catch ex As Exception
                 MsgBox("打印失败：" & ex.Message, MsgBoxStyle.Exclamation)
             End Try
