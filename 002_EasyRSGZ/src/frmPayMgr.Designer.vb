@@ -1,4 +1,4 @@
-' The form's designer part (it was missing): the commands, menus, toolbar, tree, grid and status bar that the
+' The form's designer part: the commands, menus, toolbar, tree, grid and status bar that the
 ' code of frmPayMgr.vb … frmPayMgr.8.vb uses, and each of its handlers joined to its event.
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmPayMgr

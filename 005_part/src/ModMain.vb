@@ -109,7 +109,7 @@ Module ModMain
         If System.IO.File.Exists(Application.StartupPath + "\通用人事工资管理系统帮助.chm") Then
             Call Process.Start(Application.StartupPath + "\通用人事工资管理系统帮助.chm")
         Else
-            EasyUser.Help(Form.ActiveForm, EasyUser.ProgramName) ' the shown window; frmMain here made a second, hidden main window
+            EasyUser.Help(Form.ActiveForm, EasyUser.ProgramName)
         End If
     End Sub
     Private Sub ReportEvent_CommandClick(ByVal sender As Object, ByVal e As Easy.Win.EasyReport.EventHandler.CommandClickEventArgs) Handles ReportEvent.CommandClick
