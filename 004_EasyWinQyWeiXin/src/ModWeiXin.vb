@@ -354,7 +354,7 @@ Module ModWeiXin
                 FieldName = Mid(Text, I + 1, J - I - 1)
                 Quoted = SqlText AndAlso (Len(Left(Text, I - 1)) - Len(Replace(Left(Text, I - 1), "'", ""))) Mod 2 = 1
                 If Left(FieldName, 1) = "@" Then
-                    TmpStr = EasyWhere.GetSysVariableValue(FieldName, True, EasyFC.FieldType.Text)
+                    TmpStr = EasyWhere.GetSysVariableValue(FieldName, True, EasyFC.FieldType.fvString)
                 Else
                     If FieldName <> "" Then
                         c = dw.BaseItemEditor(FieldName)
