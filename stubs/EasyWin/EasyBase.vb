@@ -257,7 +257,6 @@ Namespace Easy.Win.EasyBase
     ' The department tree of the payroll screens: nodes with a group key (FNodeKey).
     Public Class BasicNodeTreeView
         Inherits TreeView
-        Public Event AfterLoadRoot(ByVal sender As Object, ByVal e As System.EventArgs)
 
         ' A node the caller added with Name "B0<item class>" and one empty child gets, when it first expands, the
         ' groups of that class's items (the departments, Base_Dept, of the signed-in database): Text FName,

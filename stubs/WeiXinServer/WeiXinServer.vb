@@ -27,7 +27,6 @@ Namespace WeiXinServer
         Public ReadOnly Relayed As New List(Of String)
         Public ReadOnly Codes As New Dictionary(Of String, String)
         Public TokenRequests As Integer
-        Public TicketRequests As Integer
 
         Public Sub New(ByVal CorpID As String)
             Me.CorpID = CorpID
@@ -187,7 +186,6 @@ Namespace WeiXinServer
 
             Select Case Path.Substring("/cgi-bin/".Length)
                 Case "get_jsapi_ticket"
-                    c.TicketRequests += 1
                     Return New JObject From {{"errcode", 0}, {"errmsg", "ok"}, {"ticket", Guid.NewGuid.ToString("N")}, {"expires_in", TokenExpiresIn}}
 
                 Case "menu/create"
