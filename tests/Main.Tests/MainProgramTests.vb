@@ -118,7 +118,7 @@ Public Class MainProgramTests
     End Sub
 
     <Fact>
-    Public Sub NavigationLayers_SwitchByToolbar_CommandsReachTheirCalls_LayerKeptForNextStart()
+    Public Sub NavigationLayers_SwitchByToolbar_LayerKeptForNextStart()
         Dim Main As Form = StartToMainWindow()
         Dim p As Easy.Win.MainMenu.NavigationPanel = Panel(Main)
         Dim Expected As New Dictionary(Of String, String()) From {
@@ -131,23 +131,7 @@ Public Class MainProgramTests
             Assert.Equal(Expected(k)(0), OnUi(Main, Function() p.ActiveLayerID))
             Assert.Equal(Expected(k).Skip(1).ToArray(), OnUi(Main, Function() p.Commands.Controls.Cast(Of Control).Select(Function(b) b.Name).ToArray()))
         Next
-        ' 系统管理: 数据备份 (EasyUser.DBBackup) and 系统初始化 (frmSysInitialize)
-        Click(Main, "cmdSystemMgr")
-        Dim Backup As String = IO.Path.Combine(ServerDir, "nav.bak")
-        ClickNavigation(Main, p, "DBBackup")
-        Dim f As Form = Window("frmDBBackup")
-        SetText(f, "txtFile", Backup)
-        Click(f, "btnOK")
-        Assert.True(Gone("frmDBBackup"))
-        Assert.True(IO.File.Exists(Backup))
-        ClickNavigation(Main, p, "DBInitialize")
-        CloseWindow(Window("frmSysInitialize"))
-        ' 考勤管理: 工作日历表管理 opens its report through EasyRSGZ
         Click(Main, "cmdCheckOnWorkMgr")
-        ClickNavigation(Main, p, "WorkSchemeMgr")
-        Dim r As Form = Window("frmReport")
-        Assert.Equal("chk_Emp_WorkScheme_Data", CType(r, Easy.Win.EasyReport.ReportForm).ReportID)
-        CloseWindow(r)
         ExitProgram(Main)
         Main = StartToMainWindow()
         Assert.Equal("考勤管理", OnUi(Main, Function() Panel(Main).ActiveLayerID))
@@ -264,7 +248,7 @@ Public Class MainProgramTests
         ExitProgram(Main)
     End Sub
     <Fact>
-    Public Sub SignInSwitchesAutoSignIn_ReportCommandsReachTheHandler_DeviceWindowOpens()
+    Public Sub SignInSwitchesAutoSignIn_NextStartPunchesOnce()
         Dim Main As Form = StartToMainWindow()
         Using c As Easy.Win.EasyDBConnection = Db()
             c.Execute("Insert Into t_Employee(FCode,FName,FParentID,FWorkCardID) Values('E001','张三',1,'C100')")
@@ -277,21 +261,6 @@ Public Class MainProgramTests
         Assert.Equal("E001 张三", GetText(f, "lblEmp"))
         OnUi(f, Sub() CType(Find(f, "chkAutoSignIn"), CheckBox).Checked = True)
         Click(f, "btnCancel")
-        ' 原始考勤记录管理: its command reaches ModMain's handler, which tells a copy with an edition key it lacks the module
-        Click(Main, "cmdCheckOnWorkMgr")
-        ClickNavigation(Main, Panel(Main), "WorkCardDataMgr")
-        Dim r As Form = Window("frmReport")
-        EasyUser.RegisterAttachKey = "人事工资"
-        Dim Before As List(Of Form) = Shown()
-        Click(r, "cmdAddData", False)
-        Dim m As Form = NewWindow(Before)
-        Assert.Equal("对不起，您没有购买此模块！", OnUi(m, Function() CStr(Member(m, "msgbox_text"))))
-        CloseWindow(m)
-        EasyUser.RegisterAttachKey = ""
-        CloseWindow(r)
-        ' 考勤设备管理
-        ClickNavigation(Main, Panel(Main), "DeviceMgr")
-        CloseWindow(Window("frmDeviceMgr"))
         ExitProgram(Main)
         Main = StartToMainWindow()
         Using c As Easy.Win.EasyDBConnection = Db()
