@@ -25,6 +25,12 @@ Partial Class frmMonthPayProjSel
         Me.Label1 = New System.Windows.Forms.Label
         Me.btnOK = New System.Windows.Forms.Button
         Me.btnCancel = New System.Windows.Forms.Button
+        Me.Label2 = New System.Windows.Forms.Label
+        Me.nudYear = New System.Windows.Forms.NumericUpDown
+        Me.nudMonth = New System.Windows.Forms.NumericUpDown
+        Me.btnNewMonth = New System.Windows.Forms.Button
+        CType(Me.nudYear, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.nudMonth, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
         'Label1
@@ -45,11 +51,42 @@ Partial Class frmMonthPayProjSel
         '
         Me.EasyGrid1.Location = New System.Drawing.Point(12, 42)
         Me.EasyGrid1.Name = "EasyGrid1"
-        Me.EasyGrid1.Size = New System.Drawing.Size(360, 240)
+        Me.EasyGrid1.Size = New System.Drawing.Size(360, 210)
+        '
+        'Label2
+        '
+        Me.Label2.AutoSize = True
+        Me.Label2.Location = New System.Drawing.Point(12, 265)
+        Me.Label2.Name = "Label2"
+        Me.Label2.Text = "年/月:"
+        '
+        'nudYear
+        '
+        Me.nudYear.Location = New System.Drawing.Point(80, 261)
+        Me.nudYear.Maximum = New Decimal(New Integer() {2100, 0, 0, 0})
+        Me.nudYear.Minimum = New Decimal(New Integer() {1990, 0, 0, 0})
+        Me.nudYear.Name = "nudYear"
+        Me.nudYear.Size = New System.Drawing.Size(60, 21)
+        Me.nudYear.Value = New Decimal(New Integer() {1990, 0, 0, 0})
+        '
+        'nudMonth
+        '
+        Me.nudMonth.Location = New System.Drawing.Point(146, 261)
+        Me.nudMonth.Maximum = New Decimal(New Integer() {13, 0, 0, 0})
+        Me.nudMonth.Minimum = New Decimal(New Integer() {1, 0, 0, 0})
+        Me.nudMonth.Name = "nudMonth"
+        Me.nudMonth.Size = New System.Drawing.Size(44, 21)
+        Me.nudMonth.Value = New Decimal(New Integer() {1, 0, 0, 0})
+        '
+        'btnNewMonth
+        '
+        Me.btnNewMonth.Location = New System.Drawing.Point(200, 259)
+        Me.btnNewMonth.Name = "btnNewMonth"
+        Me.btnNewMonth.Size = New System.Drawing.Size(90, 23)
+        Me.btnNewMonth.Text = "新建月份(&N)"
         '
         'btnOK
         '
-        Me.btnOK.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.btnOK.Location = New System.Drawing.Point(120, 292)
         Me.btnOK.Name = "btnOK"
         Me.btnOK.Size = New System.Drawing.Size(75, 23)
@@ -73,6 +110,10 @@ Partial Class frmMonthPayProjSel
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.cmbProj)
         Me.Controls.Add(Me.EasyGrid1)
+        Me.Controls.Add(Me.Label2)
+        Me.Controls.Add(Me.nudYear)
+        Me.Controls.Add(Me.nudMonth)
+        Me.Controls.Add(Me.btnNewMonth)
         Me.Controls.Add(Me.btnOK)
         Me.Controls.Add(Me.btnCancel)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
@@ -80,7 +121,9 @@ Partial Class frmMonthPayProjSel
         Me.MinimizeBox = False
         Me.Name = "frmMonthPayProjSel"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
-        Me.Text = "选择工资月份及方案"
+        Me.Text = "月度工资"
+        CType(Me.nudYear, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.nudMonth, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
         Me.PerformLayout()
     End Sub
@@ -89,4 +132,8 @@ Partial Class frmMonthPayProjSel
     Friend WithEvents EasyGrid1 As Easy.Win.EasyGrid
     Friend WithEvents btnOK As System.Windows.Forms.Button
     Friend WithEvents btnCancel As System.Windows.Forms.Button
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents nudYear As System.Windows.Forms.NumericUpDown
+    Friend WithEvents nudMonth As System.Windows.Forms.NumericUpDown
+    Friend WithEvents btnNewMonth As System.Windows.Forms.Button
 End Class
