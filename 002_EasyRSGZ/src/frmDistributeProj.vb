@@ -26,6 +26,8 @@ Public Class frmDistributeProj
         Dim Sql As String = "Select FID,FCode,FName from t_Employee Where FDisabled=0 And FID @ (Select FEmpID from gz_pay_standard Where FProjID=@p1) Order by FCode"
         lstEmp.DataSource = Texts(CnnMain.GetDataTable(Sql.Replace("FID @", "FID Not In"), ProjID()))
         lstProjEmp.DataSource = Texts(CnnMain.GetDataTable(Sql.Replace("FID @", "FID In"), ProjID()))
+        lstEmp.ClearSelected()
+        lstProjEmp.ClearSelected()
     End Sub
 
     Private Function Texts(ByVal dt As DataTable) As DataTable

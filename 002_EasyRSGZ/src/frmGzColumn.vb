@@ -114,7 +114,7 @@ Public Class frmGzColumn
             MsgBox("该工资方案已有月度工资数据，不能删除！", MsgBoxStyle.Exclamation, ApplicationTitle)
             Exit Sub
         End If
-        If MsgBox("确定要删除工资方案“" & cmbProj.Text & "”吗？", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, ApplicationTitle) <> MsgBoxResult.Yes Then Exit Sub
+        If MsgBox("确定要删除工资方案【" & cmbProj.Text & "】吗？", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, ApplicationTitle) <> MsgBoxResult.Yes Then Exit Sub
         CnnAccount.Execute("Delete from gz_column Where FProjID=@p1", ProjID)
         CnnAccount.Execute("Delete from gz_pay_standard Where FProjID=@p1", ProjID)
         CnnAccount.Execute("Delete from gz_Projects Where FProjID=@p1", ProjID)

@@ -6,6 +6,8 @@ Public Class LicenceTests
     Public Sub PayrollNeedsThePayrollEditionAndAttendanceTheFullOne()
         Dim RSGZ As New EasyRSGZ.EasyRSGZ
         Dim Opened As New List(Of String)
+        Dim D As New Db
+        RSGZ.Connection = D.Cnn
         Try
             Easy.Win.EasyUser.EasyUser.RegisterAttachKey = "人事"
             Assert.Contains("对不起，您没有购买此模块！ ", Db.Drive(Sub() RSGZ.PayMgr(), Sub(f) Opened.Add(f.Name)))
@@ -18,6 +20,7 @@ Public Class LicenceTests
                                           End Sub)
             Assert.Equal({"frmMonthPayProjSel"}, Opened.ToArray())
         Finally
+            D.Dispose()
             Easy.Win.EasyUser.EasyUser.RegisterAttachKey = ""
         End Try
     End Sub
