@@ -23,6 +23,7 @@ Public Class frmGzColumn
             AddCol("FProtect", "权限控制(1/0)", False, True, True)
             AddCol("FColumnExpression", "计算公式", False, True, True)
             AddCol("FIndex", "顺序", False, False, False)
+            .Cols("FDataType").Width = 130
             .Cols("FColumnExpression").Width = 200
         End With
         LoadProjects(0)
