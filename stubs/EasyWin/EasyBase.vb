@@ -51,6 +51,15 @@ Namespace Easy.Win.EasyBase
                                                      Reload()
                                                  End If
                                              End Sub)
+            f.AddButton("cmdLogicDelete", "作废", Sub()
+                                                      If f.Grid.CurrentRow IsNot Nothing Then
+                                                          DeleteItem(ClassID(), CInt(f.Grid.CurrentRow.Cells("FID").Value), True)
+                                                          Reload()
+                                                      End If
+                                                  End Sub)
+            f.AddButton("cmdImport", "引入", Sub()
+                                                 If ClassID() <> "" AndAlso ImportFile(ClassID()) Then Reload()
+                                             End Sub)
             f.AddButton("cmdHelp", "帮助", Sub()
                                                Dim e As New EventHandler.CommandClickEventArgs("cmdHelp")
                                                m_Event.RaiseOnHelpClick(Me, e)
@@ -64,12 +73,16 @@ Namespace Easy.Win.EasyBase
             f.Dispose()
         End Sub
 
-        ' Deletes an item inside a transaction; BasicAfterDelete may cancel it.
-        Public Function DeleteItem(ByVal ItemClassID As String, ByVal ItemID As Integer) As Boolean
+        ' Deletes an item inside a transaction (a logical delete only marks it FDisabled=1); BasicAfterDelete may cancel it.
+        Public Function DeleteItem(ByVal ItemClassID As String, ByVal ItemID As Integer, Optional ByVal LogicDelete As Boolean = False) As Boolean
             Connection.BeginTrans()
             Try
-                Connection.Execute("Delete from " & TableOf(ItemClassID) & " Where FID=" & ItemID)
-                Dim e As New EventHandler.BasicDeleteEventArgs(ItemClassID, ItemID, False)
+                If LogicDelete Then
+                    Connection.Execute("Update " & TableOf(ItemClassID) & " Set FDisabled=1 Where FID=" & ItemID)
+                Else
+                    Connection.Execute("Delete from " & TableOf(ItemClassID) & " Where FID=" & ItemID)
+                End If
+                Dim e As New EventHandler.BasicDeleteEventArgs(ItemClassID, ItemID, LogicDelete)
                 m_Event.RaiseBasicAfterDelete(Me, e)
                 If e.Cancel Then
                     If Connection.TransBegined Then Connection.RollbackTrans()
@@ -100,6 +113,38 @@ Namespace Easy.Win.EasyBase
             Next
         End Sub
 
+        ' 引入: a text file (UTF-8; first line the field names, then one item a line, fields separated by tabs) into the class.
+        Public Function ImportFile(ByVal ItemClassID As String) As Boolean
+            Dim f As New FieldsForm("引入基础资料")
+            f.Name = "frmImportBasicData"
+            f.AddField("txtFile", "文件:", "")
+            AddHandler f.Accept, Sub(s As Object, e As System.ComponentModel.CancelEventArgs)
+                                     Try
+                                         Dim Lines() As String = System.IO.File.ReadAllLines(f.Field("txtFile").Text, System.Text.Encoding.UTF8)
+                                         Dim Items As New DataTable
+                                         For Each Name As String In Lines(0).Split(ControlChars.Tab)
+                                             Items.Columns.Add(Name.Trim())
+                                         Next
+                                         For Each Line As String In Lines.Skip(1)
+                                             If Line.Trim() = "" Then Continue For
+                                             Dim r As DataRow = Items.NewRow()
+                                             Dim v() As String = Line.Split(ControlChars.Tab)
+                                             For i As Integer = 0 To Math.Min(v.Length, Items.Columns.Count) - 1
+                                                 If v(i) <> "" Then r(i) = v(i)
+                                             Next
+                                             Items.Rows.Add(r)
+                                         Next
+                                         ImportItems(ItemClassID, Items)
+                                     Catch ex As Exception
+                                         e.Cancel = True
+                                         f.lblMessage.Text = "引入失败：" & ex.Message
+                                     End Try
+                                 End Sub
+            Dim Done As Boolean = (f.ShowDialog() = DialogResult.OK)
+            f.Dispose()
+            Return Done
+        End Function
+
         ' The item card: one text field for each column; a changed field raises BasicItemPropChanged, 确定 saves.
         Public Sub BasicItemEdit(ByVal ItemClassID As String, ByVal ItemID As Object, Optional ByVal Grid As Object = Nothing, Optional ByVal Modal As Boolean = True)
             Dim Table As String = TableOf(ItemClassID)
@@ -108,18 +153,27 @@ Namespace Easy.Win.EasyBase
             Dim f As New FieldsForm("资料卡片")
             f.Name = "frmBasicItemEdit"
             Dim Editor As New DataEditor(f)
+            Dim Checks As New List(Of Action)
             For Each c As DataColumn In Row.Table.Columns
-                Dim t As TextBox = f.AddField(c.ColumnName, c.ColumnName, CStr(Easy.Win.EasyFC.IsNull(Row(c), "")))
+                ' (dates and flags shown as the database reads them back when saved)
+                Dim v As Object = Row(c)
+                Dim t As TextBox = f.AddField(c.ColumnName, c.ColumnName, If(TypeOf v Is Date, CDate(v).ToString("yyyy-MM-dd HH:mm:ss"), If(TypeOf v Is Boolean, If(CBool(v), "1", "0"), CStr(Easy.Win.EasyFC.IsNull(v, "")))))
                 If c.ColumnName.ToUpper() = "FID" Then t.ReadOnly = True
                 Dim Old As String = t.Text
-                AddHandler t.Validated, Sub()
-                                            If t.Text <> Old Then
-                                                m_Event.RaiseBasicItemPropChanged(Me, New EventHandler.BasicItemPropChangedEventArgs(ItemClassID, c.ColumnName, t.Text, Editor))
-                                                Old = t.Text
-                                            End If
-                                        End Sub
+                Dim Check As Action = Sub()
+                                          If t.Text <> Old Then
+                                              Old = t.Text
+                                              m_Event.RaiseBasicItemPropChanged(Me, New EventHandler.BasicItemPropChangedEventArgs(ItemClassID, c.ColumnName, t.Text, Editor))
+                                          End If
+                                      End Sub
+                Checks.Add(Check)
+                AddHandler t.Validated, Sub() Check()
             Next
             AddHandler f.Accept, Sub(s As Object, e As System.ComponentModel.CancelEventArgs)
+                                     ' a field edited and not left yet counts as changed when 确定 is pressed
+                                     For Each Check As Action In Checks
+                                         Check()
+                                     Next
                                      Dim Sets As New List(Of String), Vals As New List(Of Object)
                                      For Each c As DataColumn In Row.Table.Columns
                                          If c.ColumnName.ToUpper() <> "FID" Then
@@ -203,7 +257,30 @@ Namespace Easy.Win.EasyBase
     ' The department tree of the payroll screens: nodes with a group key (FNodeKey).
     Public Class BasicNodeTreeView
         Inherits TreeView
-        Public Event AfterLoadRoot(ByVal sender As Object, ByVal e As System.EventArgs)
+
+        ' A node the caller added with Name "B0<item class>" and one empty child gets, when it first expands, the
+        ' groups of that class's items (the departments, Base_Dept, of the signed-in database): Text FName,
+        ' Name FNodeKey, each under the department whose key is the longest start of its own.
+        Protected Overrides Sub OnBeforeExpand(ByVal e As TreeViewCancelEventArgs)
+            Dim Node As TreeNode = e.Node
+            If Node IsNot Nothing AndAlso Node.Name.StartsWith("B0") AndAlso Node.Nodes.Count = 1 AndAlso Node.Nodes(0).Text = "" Then
+                Dim Cnn As Easy.Win.EasyDBConnection = New Easy.Win.EasyUser.EasyUser().Connection
+                If Cnn IsNot Nothing Then
+                    Node.Nodes.Clear()
+                    Dim Added As New List(Of TreeNode)
+                    For Each r As DataRow In Cnn.GetDataTable("Select FNodeKey,FName from Base_Dept Where FNodeKey<>'' Order by FNodeKey").Rows
+                        Dim Key As String = CStr(r("FNodeKey"))
+                        Dim Parent As TreeNode = Nothing
+                        For Each a As TreeNode In Added
+                            If Key.StartsWith(a.Name) AndAlso Key <> a.Name AndAlso (Parent Is Nothing OrElse a.Name.Length > Parent.Name.Length) Then Parent = a
+                        Next
+                        Dim n As TreeNode = If(Parent, Node).Nodes.Add(Key, CStr(Easy.Win.EasyFC.IsNull(r("FName"), "")))
+                        Added.Add(n)
+                    Next
+                End If
+            End If
+            MyBase.OnBeforeExpand(e)
+        End Sub
         ' The FNodeKey of the selected department node (its Name), "" for a node that is no department.
         Public ReadOnly Property SelectedGroupNodeKey As String
             Get

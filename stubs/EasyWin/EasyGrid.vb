@@ -252,6 +252,7 @@ Namespace Easy.Win
                 End Property
                 Public Property Style() As C1.Win.C1FlexGrid.CellStyle
                     Get
+                        Owner.m_RowStyles.TryGetValue(Data, m_Style)
                         Return m_Style
                     End Get
                     Set(ByVal Value As C1.Win.C1FlexGrid.CellStyle)
@@ -711,7 +712,6 @@ Namespace Easy.Win
             Dim d As DataRow = m_Table.NewRow()
             m_Table.Rows.Add(d)
             m_Rows.Add(d)
-            If m_Row < 0 Then m_Row = 0
             If m_Redraw AndAlso Not m_Filling Then ShowAll()
             Return d
         End Function
@@ -816,7 +816,12 @@ Namespace Easy.Win
                         Dim dc As DataColumn = m_Table.Columns(c.DataName)
                         v = Convert(v, dc.DataType)
                         If dc.DataType Is GetType(Decimal) AndAlso Not IsDBNull(v) Then v = Math.Round(CDec(v), 10)
-                        If Not Object.Equals(d(dc), v) Then d(dc) = v : Mark(d, dc.ColumnName)
+                        If Not Object.Equals(d(dc), v) Then
+                            d(dc) = v : Mark(d, dc.ColumnName)
+                        ElseIf Which Is Nothing AndAlso d.HasVersion(DataRowVersion.Original) AndAlso Not Object.Equals(d(dc, DataRowVersion.Original), v) Then
+                            ' Computed before (after a cell edit) but not yet written: a full recalculation marks it for Update.
+                            Mark(d, dc.ColumnName)
+                        End If
                     Next
                 Catch ex As Exception
                     ' An expression System.Data cannot read leaves the column as it is.

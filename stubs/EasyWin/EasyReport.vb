@@ -20,7 +20,8 @@ Namespace Easy.Win.EasyReport
         Public UserID As Integer
         Public StatusBarStatePanel As Object
         Public StatusBarHelpPanel As Object
-        Private m_Event As New EventHandler
+        ' One event hub for the copy: a report opened through any EasyReport (002's too) reaches the program's handlers.
+        Private Shared m_Event As New EventHandler
         Public ReadOnly Property EventHandler As EventHandler
             Get
                 Return m_Event
@@ -131,10 +132,12 @@ Namespace Easy.Win.EasyReport
             RefreshData()
         End Sub
 
-        ' Raises CommandClick for a report command; the commands have no default action here.
+        ' Raises CommandClick for a report command; unless the handler undoes it, the default action runs (here, with
+        ' no command definitions, it only says so on the status line).
         Public Sub Command(ByVal CommandName As String)
             Dim e As New EventHandler.CommandClickEventArgs(ReportID, CommandName)
             m_Report.Events.RaiseCommandClick(m_Report, e)
+            If Not e.UnDoDefault Then Status.Text = "已执行：" & CommandName
         End Sub
 
         Public Sub RefreshData()
