@@ -64,15 +64,11 @@ Public Class PayMgrTests
         Dim m = Db.Drive(Sub() RSGZ.PayMgr(),
                          Sub(f As Form)
                              If f.Name <> "frmMonthPayProjSel" Then Exit Sub
-                             Dim Sel As Easy.Win.EasyGrid = Db.Find(Of Easy.Win.EasyGrid)(f, "EasyGrid1")
-                             Sel.ColumnInfo = "FYear;FMonth"
-                             Dim r = Sel.Rows.Add()
-                             r("FYear") = Year : r("FMonth") = Month
-                             Sel.Row = 0
-                             Dim cmb As ComboBox = Db.Find(Of ComboBox)(f, "cmbProj")
-                             cmb.DataSource = D.Cnn.GetDataTable("Select FProjID,FProjName from gz_Projects")
-                             cmb.ValueMember = "FProjID" : cmb.DisplayMember = "FProjName"
-                             cmb.SelectedValue = ProjID
+                             ' The scheme, then the month (新建月份 picks the row of a month the scheme has).
+                             Db.Find(Of ComboBox)(f, "cmbProj").SelectedValue = ProjID
+                             Db.Find(Of NumericUpDown)(f, "nudYear").Value = Year
+                             Db.Find(Of NumericUpDown)(f, "nudMonth").Value = Month
+                             Db.Find(Of Button)(f, "btnNewMonth").PerformClick()
                              Db.Find(Of Button)(f, "btnOK").PerformClick()
                          End Sub)
         If Messages IsNot Nothing Then Messages.AddRange(m)
