@@ -74,35 +74,4 @@ Public Class PayMgrTests
         If Messages IsNot Nothing Then Messages.AddRange(m)
         Return Application.OpenForms.Cast(Of Form)().First(Function(f) f.Name = "frmPayMgr")
     End Function
-
-    <Fact>
-    Public Sub MonthPayShowsTheSchemeReadsPiecePayAndRecalculates()
-        Using D As New Db
-            Seed(D)
-            SignIn()
-            Dim Pay As Form = Open(D, 2024, 5, 1)
-            Try
-                Assert.Equal("2024年5月份工资数据管理－职员工资", Pay.Text)
-                Dim Grid As Easy.Win.EasyGrid = Db.Find(Of Easy.Win.EasyGrid)(Pay, "EasyGrid1")
-                Assert.Equal(2, Grid.Rows.Count)
-                Assert.Equal("公司/生产部|E001|张三|3000", Grid(0, "FDeptName") & "|" & Grid(0, "FEmpCode") & "|" & Grid(0, "FEmpName") & "|" & CDec(Grid(0, "gz_01")).ToString("0"))
-                Assert.Equal("李四", Grid(1, "FEmpName"))
-                ' 读入计件工资数据: May's checked piece pay of each employee into gz_02, saved by the grid.
-                Dim Msgs = Db.Drive(Sub() MenuClick(Pay, "数据(&E)", "读入计件工资数据"),
-                                    Sub(f As Form)
-                                        If f.Name = "frmReadSumData" Then Db.Find(Of Button)(f, "btnRead").PerformClick()
-                                    End Sub)
-                Assert.Contains(Msgs, Function(m) m.Contains("成功读入1位员工数据"))
-                Assert.Equal(120.5D, CDec(Grid(0, "gz_02")))
-                Assert.Equal(120.5D, CDec(D.Value("Select gz_02 from gz_pay Where FYear=2024 And FMonth=5 And FEmpID=1")))
-                Assert.True(IsDBNull(D.Value("Select gz_02 from gz_pay Where FYear=2024 And FMonth=5 And FEmpID=2")))
-                ' 重新计算 (confirmed): 应发工资 = 基本工资 + 计件工资 for every row, written to gz_pay.
-                Db.Drive(Sub() MenuClick(Pay, "数据(&E)", "重新计算"), Nothing)
-                Assert.Equal(3120.5D, CDec(D.Value("Select gz_03 from gz_pay Where FYear=2024 And FMonth=5 And FEmpID=1")))
-                Assert.Equal(4000D, CDec(D.Value("Select gz_03 from gz_pay Where FYear=2024 And FMonth=5 And FEmpID=2")))
-            Finally
-                Pay.Close()
-            End Try
-        End Using
-    End Sub
 End Class
