@@ -30,14 +30,7 @@ Public Class AttendanceTests
     End Sub
     ' Signs in operator Name (empty password) as the program's sign-in window does.
     Private Shared Sub SignIn(ByVal Name As String)
-        Dim U As New Easy.Win.EasyUser.EasyUser With {.DBName = "EasyRsGz", .TryDays = 30}
-        U.SaveLocalValue("EasyUser-TryStart-", Format(Today, "yyyy-MM-dd"))
-        Db.Drive(Sub() Assert.True(U.Login()),
-                 Sub(f As Form)
-                     Db.Find(Of TextBox)(f, "txtServer").Text = "."
-                     Db.Find(Of TextBox)(f, "txtUserName").Text = Name
-                     Db.Find(Of Button)(f, "btnOK").PerformClick()
-                 End Sub)
+        PayMgrTests.SignIn(Name)
     End Sub
 
     ' Runs Job; when the window named Name shows, Prepare gets it and its button Button is clicked. Returns the

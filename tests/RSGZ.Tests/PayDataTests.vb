@@ -46,29 +46,8 @@ Public Class PayDataTests
     ' Signs the operator (the administrator) in and opens 月度工资 for May 2024, scheme 1, as frmMain's "MonthPayMgr" does.
     Private Shared Function Open(ByVal D As Db, Optional ByVal User As String = "Admin") As Form
         Seed(D)
-        Dim U As New Easy.Win.EasyUser.EasyUser With {.DBName = "EasyRsGz", .TryDays = 30}
-        U.SaveLocalValue("EasyUser-TryStart-", Format(Today, "yyyy-MM-dd"))
-        Db.Drive(Sub() Assert.True(U.Login()),
-                 Sub(f As Form)
-                     Db.Find(Of TextBox)(f, "txtServer").Text = "."
-                     Db.Find(Of TextBox)(f, "txtUserName").Text = User
-                     Db.Find(Of Button)(f, "btnOK").PerformClick()
-                 End Sub)
-        Dim RSGZ As New EasyRSGZ.EasyRSGZ With {.Connection = D.Cnn, .UserID = CInt(D.Value("Select FID from t_User Where FName='" & User & "'"))}
-        Db.Drive(Sub() RSGZ.PayMgr(),
-                 Sub(f As Form)
-                     If f.Name <> "frmMonthPayProjSel" Then Exit Sub
-                     Dim Sel As Easy.Win.EasyGrid = Db.Find(Of Easy.Win.EasyGrid)(f, "EasyGrid1")
-                     Sel.ColumnInfo = "FYear;FMonth"
-                     Dim r = Sel.Rows.Add()
-                     r("FYear") = 2024 : r("FMonth") = 5
-                     Sel.Row = 0
-                     Dim cmb As ComboBox = Db.Find(Of ComboBox)(f, "cmbProj")
-                     cmb.DataSource = D.Cnn.GetDataTable("Select FProjID,FProjName from gz_Projects")
-                     cmb.ValueMember = "FProjID" : cmb.DisplayMember = "FProjName"
-                     Db.Find(Of Button)(f, "btnOK").PerformClick()
-                 End Sub)
-        Return Application.OpenForms.Cast(Of Form)().First(Function(f) f.Name = "frmPayMgr")
+        PayMgrTests.SignIn(User)
+        Return PayMgrTests.Open(D, 2024, 5, 1, CInt(D.Value("Select FID from t_User Where FName='" & User & "'")))
     End Function
 
     ' The entry Text of the main menu (any of its menus).

@@ -1,8 +1,7 @@
 Imports Xunit
 
-' 月度工资 (EasyRSGZ.PayMgr → frmPayMgr) with the administrator signed in, as frmMain's "MonthPayMgr" runs it: the
-' scheme's rows through the grid's SourceString, a read of piece pay written back by the grid's Update, and a
-' recalculation of the expression column.
+' Shared set-up of the 月度工资 tests: a month of a scheme, sign-in, and EasyRSGZ.PayMgr → frmPayMgr as frmMain's
+' "MonthPayMgr" runs it.
 Public Class PayMgrTests
     Friend Shared Sub Seed(ByVal D As Db)
         For Each Sql As String In {

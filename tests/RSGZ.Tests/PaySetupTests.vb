@@ -19,14 +19,7 @@ Public Class PaySetupTests
     End Sub
 
     Private Shared Function SignIn(ByVal D As Db, ByVal User As String) As EasyRSGZ.EasyRSGZ
-        Dim U As New Easy.Win.EasyUser.EasyUser With {.DBName = "EasyRsGz", .TryDays = 30}
-        U.SaveLocalValue("EasyUser-TryStart-", Format(Today, "yyyy-MM-dd"))
-        Db.Drive(Sub() Assert.True(U.Login()),
-                 Sub(f As Form)
-                     Db.Find(Of TextBox)(f, "txtServer").Text = "."
-                     Db.Find(Of TextBox)(f, "txtUserName").Text = User
-                     Db.Find(Of Button)(f, "btnOK").PerformClick()
-                 End Sub)
+        PayMgrTests.SignIn(User)
         Dim RSGZ As New EasyRSGZ.EasyRSGZ
         RSGZ.Connection = D.Cnn
         RSGZ.UserID = D.Cnn.GetSingleValue("Select FID from t_User Where FName='" & User & "'")
