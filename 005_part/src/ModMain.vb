@@ -66,6 +66,8 @@ Module ModMain
             EasyReport.StatusBarHelpPanel = MainFrm.stbHelp
             EasyPrint.Connection = Cnn
             EasyPrint.UserID = UserID
+            EasyOA.Connection = Cnn
+            EasyOA.UserID = UserID
             '启动应用自动签到
             Dim employeeid As Integer = EasyUser.GetLoginEmployeeID
             If employeeid > 0 Then

@@ -418,6 +418,9 @@ Namespace C1.Win.C1Command
                 If c Is Nothing Then Return Nothing
                 If Not (TypeOf Item Is ToolStripControlHost AndAlso CType(Item, ToolStripControlHost).Control Is c) Then
                     Item = New ToolStripControlHost(c)
+                    ' Disposed with its bar (a ToolStrip disposes its items); its finalizer would dispose the hosted
+                    ' control from the finalizer thread at process end and lay out windows that are gone.
+                    GC.SuppressFinalize(Item)
                 End If
                 Return Item
             End If

@@ -2,6 +2,8 @@
 ' operators and rights, local and public values, application scripts, database install/backup and the user
 ' screens, with the members 002, 004 and 005 call. Operators are rows of t_User, rights rows of t_UserRight,
 ' public values rows of t_r_syspara, scripts rows of t_Script, the operation log t_OperateLog (Data\EasyRsGz).
+' The trial's first start is a local value; once it is there, a value that is not a date, or a date after today,
+' counts as a trial that is over.
 Namespace Easy.Win.EasyUser
 
     Public Enum Operate2Enum
@@ -64,13 +66,15 @@ Namespace Easy.Win.EasyUser
             End Get
         End Property
 
-        ' Days of the trial used so far; the first start is recorded.
+        ' Days of the trial used so far; the first start (no value yet) is recorded. A value that is not a date, or a
+        ' date after today, counts as a trial that is over.
         Public Function TryDaysUsed() As Integer
             Dim s As String = LocalStore.Read(TryStartKey, "")
-            If s = "" OrElse Not IsDate(s) Then
+            If s = "" Then
                 s = Format(Today, "yyyy-MM-dd")
                 LocalStore.Save(TryStartKey, s)
             End If
+            If Not IsDate(s) OrElse CDate(s) > Today Then Return TryDays
             Return CInt(DateDiff(DateInterval.Day, CDate(s), Today))
         End Function
 

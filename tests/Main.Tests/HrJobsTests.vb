@@ -1,8 +1,8 @@
 Imports System.Reflection
 Imports Xunit
 
-' The main program's own jobs on top of the framework (issue 6): 人事提醒, 系统初始化, auto sign-in, and ModMain's
-' answers to the framework's base-data and report events, each run from frmMain as a user runs it.
+' The main program's own jobs on top of the framework (issue 6): 人事提醒, 系统初始化, auto sign-in, ModMain's
+' answers to the framework's base-data and report events, and 月度工资's OA approval, each run from frmMain as a user runs it.
 Public Class HrJobsTests
     Implements IDisposable
 
@@ -313,6 +313,48 @@ Public Class HrJobsTests
             Close(s)
         Next
         Close(List)
+        ExitProgram(Main)
+    End Sub
+
+    ' 月度工资 of a scheme with an approval flow (t_OA_DocInfo), opened from the navigation panel after a plain sign-in.
+    <Fact>
+    Public Sub PayMonthInOA_SubmitApprove_WithdrawRefused_UnapproveLogWithdraw()
+        Sql("Insert Into t_Employee(FCode,FName,FParentID) Values('E001','张三',1)")
+        Sql("Insert Into gz_Projects(FProjID,FProjName,FIndex) Values(1,'职员工资',1)")
+        Sql("Insert Into gz_projects_pay(FProjID,FYear,FMonth,FCheck) Values(1,2024,5,0)")
+        Sql("Insert Into gz_column(FProjID,FColumnName,FColumnDesc,FColumnCaption,FDataType,FVisible,FAllowEdit,FProtect,FIndex,FColumnExpression) Values(1,'gz_01','基本工资','',2,1,1,0,1,'')")
+        Sql("Insert Into gz_pay(FYear,FMonth,FProjID,FEmpID,FDeptID,gz_01) Values(2024,5,1,1,1,6000)")
+        Sql("Insert Into t_OA_DocInfo(FSrcType,FSrcID) Values(4,'Sys-PayProject-1')")
+        Dim Main As Form = StartToMainWindow()
+        Click(Main, "cmdPayMgr")
+        ClickNavigation(Main, CType(Member(Member(Main, "frmNvg"), "NavigationPanel1"), Control), "MonthPayMgr")
+        Dim Sel As Form = Window("frmMonthPayProjSel")
+        OnUi(Sel, Sub()
+                      CType(Find(Sel, "cmbProj"), ComboBox).SelectedValue = 1
+                      CType(Find(Sel, "nudYear"), NumericUpDown).Value = 2024
+                      CType(Find(Sel, "nudMonth"), NumericUpDown).Value = 5
+                      CType(Find(Sel, "btnNewMonth"), Button).PerformClick()
+                  End Sub)
+        Click(Sel, "btnOK")
+        Dim Pay As Form = Window("frmPayMgr")
+        Dim Steps As Func(Of String) = Function() Value("Select FCheckStep from t_oa_files Where FFileID='Sys-PayProject-1-20245'") & "/" & Value("Select count(*) from t_OA_Examine")
+        For Each c As String() In {({"cmdCheck", "审核成功！", "0/1"}), ({"cmdOAExamine", "审批通过！", "1/2"}), ({"cmdUnCheck", "当前工资数据已进入审批或已终审，不能弃审！", "1/2"}), ({"cmdOAUnExamine", "已撤销审批！", "0/3"})}
+            Dim m As Form = ClickOpening(Pay, c(0))
+            Assert.Equal(c(1), MsgText(m))
+            Answer(m, DialogResult.OK)
+            Assert.Equal(c(2), Steps())
+        Next
+        Dim Log As Form = ClickOpening(Pay, "cmdOAExamineDetail")
+        Assert.Equal({"提交", "通过", "撤销"}, OnUi(Log, Function() CType(Log, Easy.Win.FrameworkForm).Table.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("FAction"))).ToArray()))
+        Close(Log)
+        ' 撤回 with no step passed: asked, then the month is open again
+        Dim Ask As Form = ClickOpening(Pay, "cmdUnCheck")
+        Assert.Equal("确定反审核当前工资数据表？", MsgText(Ask))
+        Dim Done As Form = Opening(Ask, Sub() Ask.DialogResult = DialogResult.Yes)
+        Assert.Equal("反审核成功！", MsgText(Done))
+        Answer(Done, DialogResult.OK)
+        Assert.Equal(0, CInt(Value("Select FCheck from gz_projects_pay Where FProjID=1 And FYear=2024 And FMonth=5")))
+        Close(Pay)
         ExitProgram(Main)
     End Sub
 End Class

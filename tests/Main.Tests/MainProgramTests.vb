@@ -199,7 +199,7 @@ Public Class MainProgramTests
         SignIn("Admin", "")
         Dim Oa As Easy.Win.OA.EasyOA = CType(ModMainField("EasyOA"), Easy.Win.OA.EasyOA)
         Dim Until As Date = Now.AddSeconds(10)
-        While Oa.Connection IsNot EasyUser.Connection AndAlso Now < Until
+        While (EasyUser.Connection Is Old OrElse Oa.Connection IsNot EasyUser.Connection) AndAlso Now < Until
             Threading.Thread.Sleep(100)
         End While
         Assert.NotSame(Old, EasyUser.Connection)

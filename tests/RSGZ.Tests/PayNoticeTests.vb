@@ -1,7 +1,7 @@
 Imports System.IO
 Imports Xunit
 
-' The pay screen's printing, SMS and WeChat notices, OA approval and reports (frmPayMgr opened through EasyRSGZ.PayMgr
+' The pay screen's printing, SMS and WeChat notices and reports (frmPayMgr opened through EasyRSGZ.PayMgr
 ' as frmMain runs it); WeChat goes to the WeiXinServer stand-in, printing to the files of EasyPrint's Print folder.
 Public Class PayNoticeTests
     Public Shared ReadOnly Server As WeiXinServer.Server = StartServer()
@@ -35,7 +35,6 @@ Public Class PayNoticeTests
     ' Signs in User, then opens 月度工资 for 2024-5, scheme 1.
     Public Shared Function OpenPay(ByVal D As Db, Optional ByVal User As String = "Admin") As Form
         PayMgrTests.SignIn(User)
-        Dim OA As New Easy.Win.OA.EasyOA With {.Connection = D.Cnn, .UserID = 1}
         Return PayMgrTests.Open(D, 2024, 5, 1)
     End Function
 
@@ -173,30 +172,6 @@ Public Class PayNoticeTests
                 Click(Pay, "发送微信通知")
                 Assert.Equal(1, Corp.Messages.Count)
                 Assert.Equal("zhangsan text:text:张三，5月实发6000元[@Company", D.Value("Select FToWXUserID + ' ' + FContent from t_WeiXin_New"))
-            Finally
-                Pay.Close()
-            End Try
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub OASubmitApproveWithdrawAndDetail()
-        Using D As New Db
-            Seed(D, "Insert Into t_OA_DocInfo(FSrcType,FSrcID) Values(4,'Sys-PayProject-1')")
-            Dim Pay As Form = OpenPay(D)
-            Try
-                Assert.Contains(Click(Pay, "提交"), Function(m) m.Contains("审核成功"))
-                Assert.Equal(0, CInt(D.Value("Select FCheckStep from t_oa_files Where FFileID='Sys-PayProject-1-20245'")))
-                Assert.Contains(Click(Pay, "审批"), Function(m) m.Contains("审批通过"))
-                Assert.Equal(1, CInt(D.Value("Select FCheckStep from t_oa_files Where FFileID='Sys-PayProject-1-20245'")))
-                Click(Pay, "反审批")
-                Assert.Equal(0, CInt(D.Value("Select FCheckStep from t_oa_files Where FFileID='Sys-PayProject-1-20245'")))
-                Dim Steps As Integer = -1
-                Click(Pay, "审批记录", Sub(f As Form)
-                                       Steps = Db.Find(Of DataGridView)(f, "Grid").Rows.Count
-                                       f.Close()
-                                   End Sub)
-                Assert.Equal(3, Steps)
             Finally
                 Pay.Close()
             End Try
