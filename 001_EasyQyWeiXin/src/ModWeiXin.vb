@@ -220,10 +220,10 @@ Module ModWeiXin
                     Case "sp"
                         Dim ProcName As String = SendMsg.Substring(n + 1)
                         Try
-                            Dim sCmd As SqlClient.SqlCommand = m_Connection.NewCommand(ProcName)
+                            Dim sCmd As Common.DbCommand = m_Connection.NewCommand(ProcName)
                             sCmd.Connection = m_Connection.Connection
                             sCmd.CommandType = CommandType.StoredProcedure
-                            SqlClient.SqlCommandBuilder.DeriveParameters(sCmd)
+                            m_Connection.DeriveParameters(sCmd)
                             Dim n1 As Integer = 0
                             For n2 As Integer = 0 To sCmd.Parameters.Count - 1
                                 If sCmd.Parameters(n2).Direction = ParameterDirection.Input Or sCmd.Parameters(n2).Direction = ParameterDirection.InputOutput Then
@@ -236,7 +236,7 @@ Module ModWeiXin
                                 End If
                             Next
                             Dim m_DataTable As New DataTable
-                            Dim m_Adapter As SqlClient.SqlDataAdapter = m_Connection.NewDataAdapter(sCmd)
+                            Dim m_Adapter As Common.DbDataAdapter = m_Connection.NewDataAdapter(sCmd)
                             sCmd.CommandTimeout = 600
                             m_Adapter.Fill(m_DataTable)
                             If m_DataTable.Rows.Count > 0 Then
@@ -418,10 +418,10 @@ Module ModWeiXin
                     Case "sp"
                         Dim ProcName As String = RespMsg.Substring(n + 1)
                         Try
-                            Dim sCmd As SqlClient.SqlCommand = m_Connection.NewCommand(ProcName)
+                            Dim sCmd As Common.DbCommand = m_Connection.NewCommand(ProcName)
                             sCmd.Connection = m_Connection.Connection
                             sCmd.CommandType = CommandType.StoredProcedure
-                            SqlClient.SqlCommandBuilder.DeriveParameters(sCmd)
+                            m_Connection.DeriveParameters(sCmd)
                             Dim n1 As Integer = 0
                             For n2 As Integer = 0 To sCmd.Parameters.Count - 1
                                 If sCmd.Parameters(n2).Direction = ParameterDirection.Input Or sCmd.Parameters(n2).Direction = ParameterDirection.InputOutput Then
@@ -434,7 +434,7 @@ Module ModWeiXin
                                 End If
                             Next
                             Dim m_DataTable As New DataTable
-                            Dim m_Adapter As SqlClient.SqlDataAdapter = m_Connection.NewDataAdapter(sCmd)
+                            Dim m_Adapter As Common.DbDataAdapter = m_Connection.NewDataAdapter(sCmd)
                             sCmd.CommandTimeout = 600
                             m_Adapter.Fill(m_DataTable)
                             If m_DataTable.Rows.Count > 0 Then

@@ -26,6 +26,7 @@ Partial Public Class frmDBBackFile
     Friend WithEvents txtPath As System.Windows.Forms.TextBox
     Friend WithEvents Label2 As System.Windows.Forms.Label
     Friend WithEvents txtFile As System.Windows.Forms.TextBox
+    Friend WithEvents lstFile As System.Windows.Forms.ListBox
     Friend WithEvents btnOK As System.Windows.Forms.Button
     Friend WithEvents btnCancel As System.Windows.Forms.Button
     '注意: 以下过程是 Windows 窗体设计器所必需的
@@ -36,6 +37,7 @@ Partial Public Class frmDBBackFile
         Me.txtPath = New System.Windows.Forms.TextBox
         Me.Label2 = New System.Windows.Forms.Label
         Me.txtFile = New System.Windows.Forms.TextBox
+        Me.lstFile = New System.Windows.Forms.ListBox
         Me.btnOK = New System.Windows.Forms.Button
         Me.btnCancel = New System.Windows.Forms.Button
         Me.SuspendLayout()
@@ -72,19 +74,26 @@ Partial Public Class frmDBBackFile
         Me.txtFile.TabIndex = 3
         Me.txtFile.Text = ""
         '
+        'lstFile
+        '
+        Me.lstFile.Location = New System.Drawing.Point(104, 76)
+        Me.lstFile.Name = "lstFile"
+        Me.lstFile.Size = New System.Drawing.Size(320, 100)
+        Me.lstFile.TabIndex = 4
+        '
         'btnOK
         '
-        Me.btnOK.Location = New System.Drawing.Point(264, 88)
+        Me.btnOK.Location = New System.Drawing.Point(264, 188)
         Me.btnOK.Name = "btnOK"
-        Me.btnOK.TabIndex = 4
+        Me.btnOK.TabIndex = 5
         Me.btnOK.Text = "确定(&O)"
         '
         'btnCancel
         '
         Me.btnCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
-        Me.btnCancel.Location = New System.Drawing.Point(352, 88)
+        Me.btnCancel.Location = New System.Drawing.Point(352, 188)
         Me.btnCancel.Name = "btnCancel"
-        Me.btnCancel.TabIndex = 5
+        Me.btnCancel.TabIndex = 6
         Me.btnCancel.Text = "放弃(&C)"
         '
         'frmDBBackFile
@@ -92,11 +101,12 @@ Partial Public Class frmDBBackFile
         Me.AcceptButton = Me.btnOK
         Me.AutoScaleBaseSize = New System.Drawing.Size(6, 14)
         Me.CancelButton = Me.btnCancel
-        Me.ClientSize = New System.Drawing.Size(440, 133)
+        Me.ClientSize = New System.Drawing.Size(440, 233)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.txtPath)
         Me.Controls.Add(Me.Label2)
         Me.Controls.Add(Me.txtFile)
+        Me.Controls.Add(Me.lstFile)
         Me.Controls.Add(Me.btnOK)
         Me.Controls.Add(Me.btnCancel)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog

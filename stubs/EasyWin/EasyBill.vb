@@ -34,7 +34,8 @@ Namespace Easy.Win.EasyBill
             End Get
         End Property
 
-        ' The bill batch-processing centre: the bill templates; 打开 lists a template's bills, 审核 checks the chosen one.
+        ' The bill batch-processing centre: lists the bill templates, with 帮助 and 关于; bills themselves are reached
+        ' from 人事提醒's reports (ShowBill).
         Public Sub BillMgrCenter(ByVal Owner As Form, ByVal Title As String)
             Dim f As New FrameworkForm(Title)
             f.Name = "frmBillMgrCenter"

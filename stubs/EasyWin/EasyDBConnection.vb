@@ -3,7 +3,7 @@
 ' (Mono.Data.Sqlite) laid out as a SQL Server "server folder" (see SqlServerStandIn.vb): the server named in the
 ' connection string is mapped to a folder by the setting EASY_SQLSERVER_DIR, "initial catalog" picks a database
 ' of that folder's master catalog, and the T-SQL the parts send is rewritten to SQLite (SqlServerTSql.vb).
-Imports System.Data.SqlClient
+Imports System.Data.Common
 Imports Mono.Data.Sqlite
 
 Namespace Easy.Win
@@ -17,7 +17,6 @@ Namespace Easy.Win
         Private m_Server As String = ""         ' the mapped server folder while open
         Private m_Database As String = ""       ' the database name while open
         Private m_DataFile As String = ""       ' its data file while open
-        Private m_SqlConnection As SqlConnection
         Private m_Functions As Dictionary(Of String, String())   ' the database's functions (CREATE FUNCTION)
 
         Public Sub New()
@@ -166,7 +165,7 @@ Namespace Easy.Win
             End Using
         End Function
 
-        ' The rows of a query (also of xp_fileexist and RESTORE FILELISTONLY).
+        ' The rows of a query (also of xp_fileexist, xp_dirtree and RESTORE FILELISTONLY).
         Public Function GetDataTable(ByVal SQL As String) As DataTable
             Return GetDataTable(SQL, Nothing)
         End Function
@@ -174,7 +173,7 @@ Namespace Easy.Win
         Public Function GetDataTable(ByVal SQL As String, ByVal ParamArray Values() As Object) As DataTable
             CheckOpen()
             Dim Table As DataTable = Nothing
-            If SqlServerStandIn.TryAdminStatement(Me, SQL, Table) Then
+            If SqlServerStandIn.TryAdminStatement(Me, SQL, Table, Values) Then
                 If Table Is Nothing Then Table = New DataTable
                 Return Table
             End If
@@ -289,28 +288,113 @@ Namespace Easy.Win
             End Get
         End Property
 
-        ' For callers that work with SqlClient directly (001 runs stored procedures this way): a SqlConnection on
-        ' this ConnectionString. It reaches a real SQL Server only; there is none here, so opening it fails.
-        Public ReadOnly Property Connection() As SqlConnection
+        ' For callers that run stored procedures through ADO.NET (001): the open database's connection, and commands
+        ' and adapters over the database's stored procedures (CREATE PROCEDURE, kept in sysprocedures).
+        Public ReadOnly Property Connection() As DbConnection
             Get
-                If m_SqlConnection Is Nothing OrElse m_SqlConnection.ConnectionString <> m_ConnectionString Then
-                    m_SqlConnection = New SqlConnection(m_ConnectionString)
-                End If
-                Return m_SqlConnection
+                Return m_Cnn
             End Get
         End Property
 
-        ' A SqlCommand with this command text (a stored procedure's name) and the connection's timeout.
-        Public Function NewCommand(ByVal CommandText As String) As SqlCommand
-            Dim Cmd As New SqlCommand(CommandText)
-            Cmd.CommandTimeout = m_CommandTimeout
-            Return Cmd
+        ' A command with this command text (a stored procedure's name) and the connection's timeout.
+        Public Function NewCommand(ByVal CommandText As String) As DbCommand
+            Return New ProcedureCommand(Me) With {.CommandText = CommandText, .CommandTimeout = m_CommandTimeout}
         End Function
 
-        ' A SqlDataAdapter over that command.
-        Public Function NewDataAdapter(ByVal Command As SqlCommand) As SqlDataAdapter
-            Return New SqlDataAdapter(Command)
+        ' A data adapter over that command.
+        Public Function NewDataAdapter(ByVal Command As DbCommand) As DbDataAdapter
+            Return New ProcedureAdapter With {.SelectCommand = Command}
         End Function
+
+        ' Puts the stored procedure's parameters (all input) into the command, as SqlCommandBuilder.DeriveParameters does.
+        Public Sub DeriveParameters(ByVal Command As DbCommand)
+            Command.Parameters.Clear()
+            For Each Name As String In Procedure(Command.CommandText)(0).Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
+                Dim P As DbParameter = Command.CreateParameter()
+                P.ParameterName = Name
+                Command.Parameters.Add(P)
+            Next
+        End Sub
+
+        ' The stored procedure's parameters and body; throws as SQL Server does when there is none of that name.
+        Friend Function Procedure(ByVal Name As String) As String()
+            CheckOpen()
+            If Name.StartsWith("dbo.", StringComparison.OrdinalIgnoreCase) Then Name = Name.Substring(4)
+            Dim Row As DataRow = Nothing
+            If TableExists("sysprocedures") Then Row = GetSingleRow("Select params, body from sysprocedures Where name=@p1", Name)
+            If Row Is Nothing Then Throw New Exception("找不到存储过程 '" & Name & "'。")
+            Return New String() {CStr(Row(0)), CStr(Row(1))}
+        End Function
+
+        ' A stored procedure's command: runs the procedure's SELECT on the owner with the values of its parameters.
+        Private Class ProcedureCommand
+            Inherits DbCommand
+            Private ReadOnly m_Owner As EasyDBConnection
+            Private ReadOnly m_Parameters As SqliteParameterCollection = New SqliteCommand().Parameters
+
+            Public Sub New(ByVal Owner As EasyDBConnection)
+                m_Owner = Owner
+            End Sub
+
+            Public Overrides Property CommandText As String
+            Public Overrides Property CommandTimeout As Integer
+            Public Overrides Property CommandType As CommandType
+            Public Overrides Property DesignTimeVisible As Boolean
+            Public Overrides Property UpdatedRowSource As UpdateRowSource
+            Protected Overrides Property DbConnection As DbConnection
+            Protected Overrides Property DbTransaction As DbTransaction
+
+            Protected Overrides ReadOnly Property DbParameterCollection As DbParameterCollection
+                Get
+                    Return m_Parameters
+                End Get
+            End Property
+
+            Protected Overrides Function CreateDbParameter() As DbParameter
+                Return New SqliteParameter()
+            End Function
+
+            ' The body with @p1, @p2, ... in place of the procedure's parameters.
+            Private Function Run() As DataTable
+                Dim P() As String = m_Owner.Procedure(CommandText)
+                Dim Names() As String = P(0).Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
+                Dim Values(Names.Length - 1) As Object
+                For i As Integer = 0 To Names.Length - 1
+                    Dim k As Integer = m_Parameters.IndexOf(Names(i))
+                    Values(i) = If(k >= 0, m_Parameters(k).Value, DBNull.Value)
+                Next
+                Dim Body As New System.Text.StringBuilder
+                For Each T As SqlServerTSql.Tok In SqlServerTSql.Tokenize(P(1))
+                    Dim k As Integer = Array.FindIndex(Names, Function(n) String.Equals(n, T.Text, StringComparison.OrdinalIgnoreCase))
+                    Body.Append(If(T.Kind = SqlServerTSql.TokKind.Word AndAlso k >= 0, "@p" & (k + 1), T.Text))
+                Next
+                Return m_Owner.GetDataTable(Body.ToString(), Values)
+            End Function
+
+            Protected Overrides Function ExecuteDbDataReader(ByVal behavior As CommandBehavior) As DbDataReader
+                Return Run().CreateDataReader()
+            End Function
+
+            Public Overrides Function ExecuteNonQuery() As Integer
+                Run()
+                Return -1
+            End Function
+
+            Public Overrides Function ExecuteScalar() As Object
+                Dim T As DataTable = Run()
+                Return If(T.Rows.Count > 0 AndAlso T.Columns.Count > 0, T.Rows(0)(0), Nothing)
+            End Function
+
+            Public Overrides Sub Cancel()
+            End Sub
+
+            Public Overrides Sub Prepare()
+            End Sub
+        End Class
+
+        Private Class ProcedureAdapter
+            Inherits DbDataAdapter
+        End Class
 
     End Class
 End Namespace

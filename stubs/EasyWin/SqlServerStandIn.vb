@@ -6,7 +6,7 @@
 ' its logical file names (data, log). The log file (.ldf) is an empty file kept beside it, as recorded.
 ' The admin statements are done on the files: BACKUP DATABASE (a SQLite copy), RESTORE FILELISTONLY,
 ' RESTORE DATABASE [WITH MOVE] (from such a copy, or from a text T-SQL script, batches separated by GO lines
-' or ';', which is run to build the database), sp_attach_db, sp_detach_db and xp_fileexist.
+' or ';', which is run to build the database), sp_attach_db, sp_detach_db, xp_fileexist and xp_dirtree (depth 1).
 ' Paths in SQL may use '\' and a drive letter; they are taken as paths of this machine.
 Imports System.IO
 Imports System.Text
@@ -285,7 +285,7 @@ Namespace Easy.Win
         End Function
 
         ' Does the admin statement in SQL on the connection's server; False when SQL is not one.
-        Friend Function TryAdminStatement(ByVal Conn As EasyDBConnection, ByVal Sql As String, ByRef Result As DataTable) As Boolean
+        Friend Function TryAdminStatement(ByVal Conn As EasyDBConnection, ByVal Sql As String, ByRef Result As DataTable, Optional ByVal Values() As Object = Nothing) As Boolean
             Dim All As List(Of SqlServerTSql.Tok) = SqlServerTSql.Tokenize(Sql)
             Dim W As New List(Of SqlServerTSql.Tok)
             For Each T As SqlServerTSql.Tok In All
@@ -309,6 +309,11 @@ Namespace Easy.Win
             Select Case Head
                 Case "xp_fileexist"
                     Result = FileExist(Folder, Unquote(W(i + 1)))
+                    Return True
+                Case "xp_dirtree"
+                    ' The folder: a literal, or a value @pN.
+                    Dim A As SqlServerTSql.Tok = W(i + 1)
+                    Result = DirTree(Folder, If(A.Text.StartsWith("@p") AndAlso Values IsNot Nothing, CStr(Values(CInt(Val(A.Text.Substring(2))) - 1)), Unquote(A)))
                     Return True
                 Case "sp_attach_db", "sp_detach_db"
                     ' Arguments: [@name =] 'value', ...
@@ -356,6 +361,23 @@ Namespace Easy.Win
             Dim F As String = NativePath(Folder, P)
             Dim Parent As String = If(F = "", Nothing, Path.GetDirectoryName(F.TrimEnd("/"c)))
             T.Rows.Add(If(F <> "" AndAlso File.Exists(F), 1, 0), If(F <> "" AndAlso Directory.Exists(F), 1, 0), If(Parent IsNot Nothing AndAlso Directory.Exists(Parent), 1, 0))
+            Return T
+        End Function
+
+        ' xp_dirtree 'folder', 1, 1: the folder's subfolders (file 0) and files (file 1).
+        Private Function DirTree(ByVal Folder As String, ByVal P As String) As DataTable
+            Dim T As New DataTable
+            T.Columns.Add("subdirectory", GetType(String))
+            T.Columns.Add("depth", GetType(Integer))
+            T.Columns.Add("file", GetType(Integer))
+            Dim F As String = NativePath(Folder, P)
+            If F = "" OrElse Not Directory.Exists(F) Then Return T
+            For Each D As String In Directory.GetDirectories(F).OrderBy(Function(x) x)
+                T.Rows.Add(Path.GetFileName(D), 1, 0)
+            Next
+            For Each N As String In Directory.GetFiles(F).OrderBy(Function(x) x)
+                T.Rows.Add(Path.GetFileName(N), 1, 1)
+            Next
             Return T
         End Function
 

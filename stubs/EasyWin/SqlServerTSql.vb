@@ -8,6 +8,8 @@
 '   default collation does. [brackets] are understood by SQLite itself.
 '   CREATE FUNCTION [dbo.]f(@a type, ...) RETURNS type AS [BEGIN] RETURN expr [END]: kept in the table sysfunctions
 '   of the database; a call f(x, ...) is replaced by (expr) with the arguments in place of the parameters.
+'   CREATE PROC[EDURE] [dbo.]p [(]@a type, ...[)] AS SELECT ...: kept in the table sysprocedures of the database;
+'   EasyDBConnection's NewCommand runs it as a stored-procedure command, @a, ... taking its parameters' values.
 '   charindex( is a registered function; '+' next to a string literal becomes '||'.
 Imports System.Text
 Imports Mono.Data.Sqlite
@@ -145,6 +147,10 @@ Namespace Easy.Win
                     Out.Append(CreateFunction(S, NextSig(S, First)))
                     Continue For
                 End If
+                If S(First).IsWord("CREATE") AndAlso (SigAt(S, NextSig(S, First)).IsWord("PROCEDURE") OrElse SigAt(S, NextSig(S, First)).IsWord("PROC")) Then
+                    Out.Append(CreateProcedure(S, NextSig(S, First)))
+                    Continue For
+                End If
                 If S(First).IsWord("DROP") AndAlso SigAt(S, NextSig(S, First)).IsWord("FUNCTION") Then
                     Dim n As Integer = NextSig(S, NextSig(S, First))
                     If SigAt(S, n).IsWord("dbo") AndAlso SigAt(S, NextSig(S, n)).IsP(".") Then n = NextSig(S, NextSig(S, n))
@@ -192,6 +198,21 @@ Namespace Easy.Win
                 If Last >= 0 AndAlso Body(Last).IsP(";") Then Body(Last).Text = ""
             End If
             Return FunctionTable & ";" & vbLf & "INSERT OR REPLACE INTO sysfunctions(name,params,body) VALUES(" & Q(Name) & "," & Q(String.Join(",", Params)) & "," & Q(Join(Body).Trim()) & ");" & vbLf
+        End Function
+
+        ' CREATE PROCEDURE name [(]@a type, ...[)] AS SELECT ... -> a row of sysprocedures.
+        Private Function CreateProcedure(ByVal S As List(Of Tok), ByVal ProcedureWord As Integer) As String
+            Dim n As Integer = NextSig(S, ProcedureWord)
+            If SigAt(S, n).IsWord("dbo") AndAlso SigAt(S, NextSig(S, n)).IsP(".") Then n = NextSig(S, NextSig(S, n))
+            Dim Params As New List(Of String)
+            Dim i As Integer = NextSig(S, n)
+            While i < S.Count AndAlso Not S(i).IsWord("AS")
+                If S(i).Kind = TokKind.Word AndAlso S(i).Text.StartsWith("@") AndAlso (PrevSig(S, i) = n OrElse S(PrevSig(S, i)).IsP("(") OrElse S(PrevSig(S, i)).IsP(",")) Then Params.Add(S(i).Text)
+                i += 1
+            End While
+            If i >= S.Count Then Throw New Exception("CREATE PROCEDURE " & SigAt(S, n).Name & ": 只支持 AS SELECT 形式的存储过程。")
+            Return "CREATE TABLE IF NOT EXISTS sysprocedures(name varchar(128) COLLATE NOCASE PRIMARY KEY, params text, body text);" & vbLf &
+                   "INSERT OR REPLACE INTO sysprocedures(name,params,body) VALUES(" & Q(SigAt(S, n).Name) & "," & Q(String.Join(",", Params)) & "," & Q(Join(S.GetRange(i + 1, S.Count - i - 1)).Trim()) & ");" & vbLf
         End Function
 
         ' Replaces calls of the database's functions by their bodies.

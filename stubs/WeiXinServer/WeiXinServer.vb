@@ -4,6 +4,8 @@
 ' tags, menus, media and messages in memory and answers the endpoints that Easy.QyWeiXin.dll (001) calls, in their
 ' documented JSON shapes, with errcode/errmsg for bad secrets, bad or expired tokens and unknown ids.
 ' Point 001 at it with the setting QyWeiXinApiBase=http://127.0.0.1:<port>.
+' What the real service's administrator and users do is asked on the paths /admin/tag?corpid=&name= (makes a tag)
+' and /admin/code?corpid=&userid= (the OAuth code of a user's sign-in).
 Imports System.IO
 Imports System.Net
 Imports System.Text
@@ -154,6 +156,11 @@ Namespace WeiXinServer
                 If Q("corpid") Is Nothing OrElse Not Corps.TryGetValue(Q("corpid"), c) Then Return Err(40013, "invalid corpid")
                 c.Relayed.Add(Encoding.UTF8.GetString(Body))
                 Return Ok()
+            End If
+            If Path = "/admin/tag" OrElse Path = "/admin/code" Then
+                If Q("corpid") Is Nothing OrElse Not Corps.TryGetValue(Q("corpid"), c) Then Return Err(40013, "invalid corpid")
+                If Path = "/admin/tag" Then Return New JObject From {{"errcode", 0}, {"errmsg", "ok"}, {"tagid", c.AddTag(If(Q("name"), ""))}}
+                Return New JObject From {{"errcode", 0}, {"errmsg", "ok"}, {"code", c.IssueCode(If(Q("userid"), ""))}}
             End If
             If Path = "/cgi-bin/gettoken" Then
                 If Q("corpid") Is Nothing OrElse Not Corps.TryGetValue(Q("corpid"), c) Then Return Err(40013, "invalid corpid")

@@ -143,16 +143,19 @@ Public Class DBMgrTests
         Assert.Equal(3L, Value("Check", "Select FID from t_Emp Where FName='王五'"))
     End Sub
 
-    ' ---- job 4: restore under a new name into a chosen folder, then over an existing database ----
+    ' ---- job 4: restore under a new name into a chosen folder (the backup picked from the server folder's files), then
+    ' over an existing database ----
     <Fact>
     Public Sub Restore_NewNameIntoChosenFolder_AndOverExistingAfterAsking()
         MakeDB(Dir, "Sales")
         Directory.CreateDirectory(Path.Combine(Dir, "new"))
         Using C As EasyDBConnection = Connect("master")
             C.Execute("BACKUP DATABASE [Sales] TO DISK='" & Dir & "\s.bak' WITH INIT")
+            C.Execute("BACKUP DATABASE [Sales] TO DISK='" & Dir & "\t.bak' WITH INIT")
         End Using
         Dim Restore As UI.UIStep = UI.At(Of frmMain)(Sub(f) f.btnResore.PerformClick())
         Dim Listed As Boolean
+        Dim Backups() As String = Nothing
         Dim U As UI = Main(Login(""), Restore,
                            UI.At(Of frmDBRestore)(Sub(f)
                                                         f.txtDBName.Text = "Copy"
@@ -160,7 +163,8 @@ Public Class DBMgrTests
                                                     End Sub),
                            UI.At(Of frmDBBackFile)(Sub(f)
                                                          f.txtPath.Text = Dir
-                                                         f.txtFile.Text = "s.bak"
+                                                         Backups = f.lstFile.Items.Cast(Of String)().Where(Function(n) n.EndsWith(".bak")).ToArray()
+                                                         f.lstFile.SelectedItem = "s.bak"
                                                          f.btnOK.PerformClick()
                                                      End Sub),
                            UI.At(Of frmDBRestore)(Sub(f) f.btnGetDBPath.PerformClick()),
@@ -184,6 +188,7 @@ Public Class DBMgrTests
                            UI.Answer(DialogResult.Yes),
                            CloseMain())
         Assert.Equal({"还原成功！", "你所指定的数据库名称已经存在，是否覆盖？", "还原成功！"}, U.Messages.ToArray())
+        Assert.Equal({"s.bak", "t.bak"}, Backups)
         Assert.True(Listed)
         Assert.Equal(Path.Combine(Dir, "new", "Copy.mdf"), Value("master", "Select f.filename from sysaltfiles f inner join sysdatabases d on d.dbid=f.dbid Where d.name='Copy' And f.fileid=1"))
         Assert.Equal(2L, Value("Copy", "Select count(*) from t_Emp"))

@@ -94,6 +94,23 @@ Public Class MessageTests
     End Sub
 
     <Fact>
+    Public Sub Template_StoredProcedureTextPerReceiver_UnknownProcedureGivesTheError()
+        Dim Corp = Server.AddCorp("wxSp", "sSp")
+        Dim u = NewUtil("wxSp", "sSp")
+        Cnn.Execute("CREATE TABLE t_sp_emp (FUserID varchar(50), FName nvarchar(50))")
+        Cnn.Execute("Insert into t_sp_emp values ('zhangsan', '张三'); Insert into t_sp_emp values ('lisi', '李四')")
+        Cnn.Execute("CREATE PROCEDURE dbo.wx_pay @UserID varchar(50), @Para varchar(50) AS SELECT FName + '，' + @Para + '工资已发放' FROM t_sp_emp WHERE FUserID = @UserID")
+        For Each User As String In {"zhangsan", "lisi"}
+            Dim m = u.BuildSendMsg("text:sp:wx_pay", User, "11月")
+            m.touser = User
+            m.agentid = "5"
+            u.SendMessage(m)
+        Next
+        Assert.Equal({"zhangsan 张三，11月工资已发放", "lisi 李四，11月工资已发放"}, Corp.Messages.Select(Function(x) CStr(JObject.Parse(x)("touser")) & " " & CStr(JObject.Parse(x)("text")("content"))).ToArray())
+        Assert.Contains("找不到存储过程 'no_such'", DirectCast(u.BuildSendMsg("text:sp:no_such", "zhangsan", ""), SendTextMessage).text.content)
+    End Sub
+
+    <Fact>
     Public Sub Templates_UnknownTypeLoneBracketNoColon()
         Server.AddCorp("wxTpl", "sT")
         Dim u = NewUtil("wxTpl", "sT")
