@@ -167,7 +167,8 @@ Namespace Easy.Win.EasyBill
                                    Next
                                    m_Bill.Events.RaiseAfterSave(m_Bill, New EventHandler.AfterSaveEventArgs(TemplateID, CurBillID, Me))
                                End Sub
-            ' 审核 / 反审核: the bill command (CommandClick), then its default action unless the handler undid it.
+            ' 审核 / 反审核: the bill command (CommandClick), then its default action unless the handler undid it: through
+            ' the template's approval flow when it has one (EasyOA.BillExamine), then checked/unchecked.
             Dim y As Integer = btnOK.Top
             For Each Cmd As String() In {New String() {"cmdCheck", "审核"}, New String() {"cmdUnCheck", "反审核"}}
                 Dim b As New Button With {.Name = Cmd(0), .Text = Cmd(1), .Location = New Point(If(Cmd(0) = "cmdCheck", 12, 95), y), .Size = New Size(75, 23)}
@@ -176,6 +177,7 @@ Namespace Easy.Win.EasyBill
                                         Dim e As New EventHandler.CommandClickEventArgs(TemplateID, Name, CurBillID, Me)
                                         m_Bill.Events.RaiseCommandClick(m_Bill, e)
                                         If e.UnDoDefault Then Exit Sub
+                                        If Not Easy.Win.OA.EasyOA.BillExamine(m_Bill.Connection, m_Bill.UserID, TemplateID, CurBillID, Me, Name = "cmdCheck") Then Exit Sub
                                         If Name = "cmdCheck" Then Check(1) Else UnCheck(1)
                                     End Sub
                 Me.Controls.Add(b)

@@ -1,10 +1,12 @@
 ' Stand-in for the maker's framework Easy.Win (not available): the small pieces 002/004/005 call --
-' Easy.Win.OA (approval flow: t_OA_DocInfo, t_oa_files, t_OA_Examine rows), Easy.Win.ICDevice (attendance card devices),
+' Easy.Win.OA (approval flow: t_OA_DocInfo, t_oa_files, t_OA_Examine rows; its events come from bill windows only), Easy.Win.ICDevice (attendance card devices),
 ' Easy.Win.Input (bill input controls), Easy.Win.SMSC (short messages: queued in t_SMS_Send).
 Namespace Easy.Win.OA
     ' The approval flow of a document source (a row of t_OA_DocInfo: FSrcType, FSrcID): a file FFileID =
     ' "<source>-<period>" in t_oa_files whose FCheckStep counts the passed steps (0 = submitted), each action
-    ' logged in t_OA_Examine (FStatus 0 submitted, 1 passed, 2 returned); the events are raised on one hub.
+    ' logged in t_OA_Examine (FStatus 0 submitted, 1 passed, 2 returned). A bill window whose template has a flow
+    ' runs 审核/反审核 through it (file "<template>-<bill>") and raises the events, on one hub, with the window as
+    ' DataForm; the pay month's calls through the type name raise none.
     Public Class EasyOA
         Private Shared m_Event As New EventHandler
         ' The connection and operator of the approval calls made through the type name: the last ones given to an instance.
@@ -40,65 +42,92 @@ Namespace Easy.Win.OA
         End Function
 
         ' The passed steps of the file, -1 when it was never submitted.
-        Private Shared Function CheckStep(ByVal FileID As String) As Integer
-            Dim v As Object = Cnn().GetSingleValue("Select FCheckStep from t_oa_files Where FFileID=@p1", FileID)
+        Private Shared Function CheckStep(ByVal C As Easy.Win.EasyDBConnection, ByVal FileID As String) As Integer
+            Dim v As Object = C.GetSingleValue("Select FCheckStep from t_oa_files Where FFileID=@p1", FileID)
             If v Is Nothing OrElse IsDBNull(v) Then Return -1
             Return CInt(v)
         End Function
 
-        Private Shared Sub Log(ByVal QueryID As String, ByVal Period As String, ByVal Status As Integer)
-            Cnn().Execute("Insert Into t_OA_Examine(FQueryID,FPeriod,FUserID,FDate,FStatus,FExamineUserID) Values(@p1,@p2,@p3,@p4,@p5,@p3)", QueryID, Period, s_UserID, Now, Status)
+        Private Shared Sub Log(ByVal C As Easy.Win.EasyDBConnection, ByVal UserID As Integer, ByVal QueryID As String, ByVal Period As String, ByVal Status As Integer)
+            C.Execute("Insert Into t_OA_Examine(FQueryID,FPeriod,FUserID,FDate,FStatus,FExamineUserID) Values(@p1,@p2,@p3,@p4,@p5,@p3)", QueryID, Period, UserID, Now, Status)
         End Sub
 
+        ' The calls through the type name (the pay month's) have no document window, so they raise no events:
+        ' the handlers of the events read the bill window (DataForm).
         ' Submits QueryID/Period for approval (the source needs its t_OA_DocInfo row). True when submitted.
         Public Shared Function OASubmit(ByVal QueryID As String, ByVal Period As String) As Boolean
-            If CInt(Cnn().GetSingleValue("Select count(*) from t_OA_DocInfo Where FSrcID=@p1", QueryID)) = 0 Then
-                MsgBox("没有设置审批流程！", MsgBoxStyle.Exclamation, "提示")
-                Return False
-            End If
-            Dim FileID As String = QueryID & "-" & Period
-            If CheckStep(FileID) > 0 Then
-                MsgBox("该单据已在审批中！", MsgBoxStyle.Exclamation, "提示")
-                Return False
-            End If
-            If CheckStep(FileID) < 0 Then Cnn().Execute("Insert Into t_oa_files(FFileID,FCheckStep) Values(@p1,0)", FileID)
-            Log(QueryID, Period, 0)
-            m_Event.RaiseSubmit(New EventHandler.ExamineSubmitEventArgs With {.QueryID = QueryID, .QueryType = 4, .ToExamineStep = 1, .ToID = "U" & s_UserID})
-            Return True
+            Return Submit(Cnn(), s_UserID, QueryID, Period, Nothing)
         End Function
 
         ' 审批: the submitted file passes its next step.
         Public Shared Sub Examine(ByVal QueryID As String, ByVal Period As String)
-            Dim FileID As String = QueryID & "-" & Period
-            If CheckStep(FileID) < 0 Then
-                MsgBox("该单据还没有提交审批！", MsgBoxStyle.Exclamation, "提示")
-                Exit Sub
-            End If
-            Cnn().Execute("Update t_oa_files Set FCheckStep=FCheckStep+1 Where FFileID=@p1", FileID)
-            Log(QueryID, Period, 1)
-            m_Event.RaisePass(New EventHandler.ExaminePassEventArgs With {.QueryID = QueryID, .FromID = "U" & s_UserID})
-            MsgBox("审批通过！", MsgBoxStyle.Information, "提示")
+            Pass(Cnn(), s_UserID, QueryID, Period, Nothing)
         End Sub
 
         ' 撤销审批: the last passed step is taken back.
         Public Shared Sub UnExamine(ByVal QueryID As String, ByVal Period As String)
-            Dim FileID As String = QueryID & "-" & Period
-            If CheckStep(FileID) <= 0 Then
-                MsgBox("该单据没有可撤销的审批！", MsgBoxStyle.Exclamation, "提示")
-                Exit Sub
-            End If
-            Cnn().Execute("Update t_oa_files Set FCheckStep=FCheckStep-1 Where FFileID=@p1", FileID)
-            Log(QueryID, Period, 2)
-            m_Event.RaiseReturn(New EventHandler.ExamineReturnEventArgs With {.QueryID = QueryID, .FromID = "U" & s_UserID})
-            MsgBox("已撤销审批！", MsgBoxStyle.Information, "提示")
+            TakeBack(Cnn(), s_UserID, QueryID, Period, Nothing)
         End Sub
+
+        ' 审核 (Check) / 反审核 of bill BillID of template TemplateID in its window DataForm: when the template has
+        ' an approval flow, 审核 submits the bill, or passes its step once submitted, and 反审核 takes a passed
+        ' step back, with DataForm in the events. True when the bill is then checked/unchecked.
+        Friend Shared Function BillExamine(ByVal C As Easy.Win.EasyDBConnection, ByVal UserID As Integer, ByVal TemplateID As String, ByVal BillID As Integer, ByVal DataForm As Object, ByVal Check As Boolean) As Boolean
+            If CInt(C.GetSingleValue("Select count(*) from t_OA_DocInfo Where FSrcID=@p1", TemplateID)) = 0 Then Return True
+            If Not Check Then Return TakeBack(C, UserID, TemplateID, CStr(BillID), DataForm)
+            If CheckStep(C, TemplateID & "-" & BillID) >= 0 Then Return Pass(C, UserID, TemplateID, CStr(BillID), DataForm)
+            Submit(C, UserID, TemplateID, CStr(BillID), DataForm)
+            Return False
+        End Function
+
+        Private Shared Function Submit(ByVal C As Easy.Win.EasyDBConnection, ByVal UserID As Integer, ByVal QueryID As String, ByVal Period As String, ByVal DataForm As Object) As Boolean
+            If CInt(C.GetSingleValue("Select count(*) from t_OA_DocInfo Where FSrcID=@p1", QueryID)) = 0 Then
+                MsgBox("没有设置审批流程！", MsgBoxStyle.Exclamation, "提示")
+                Return False
+            End If
+            Dim FileID As String = QueryID & "-" & Period
+            If CheckStep(C, FileID) > 0 Then
+                MsgBox("该单据已在审批中！", MsgBoxStyle.Exclamation, "提示")
+                Return False
+            End If
+            If CheckStep(C, FileID) < 0 Then C.Execute("Insert Into t_oa_files(FFileID,FCheckStep) Values(@p1,0)", FileID)
+            Log(C, UserID, QueryID, Period, 0)
+            If DataForm IsNot Nothing Then m_Event.RaiseSubmit(New EventHandler.ExamineSubmitEventArgs With {.QueryID = QueryID, .QueryType = 4, .ToExamineStep = 1, .ToID = "U" & UserID, .DataForm = DataForm})
+            Return True
+        End Function
+
+        Private Shared Function Pass(ByVal C As Easy.Win.EasyDBConnection, ByVal UserID As Integer, ByVal QueryID As String, ByVal Period As String, ByVal DataForm As Object) As Boolean
+            Dim FileID As String = QueryID & "-" & Period
+            If CheckStep(C, FileID) < 0 Then
+                MsgBox("该单据还没有提交审批！", MsgBoxStyle.Exclamation, "提示")
+                Return False
+            End If
+            C.Execute("Update t_oa_files Set FCheckStep=FCheckStep+1 Where FFileID=@p1", FileID)
+            Log(C, UserID, QueryID, Period, 1)
+            If DataForm IsNot Nothing Then m_Event.RaisePass(New EventHandler.ExaminePassEventArgs With {.QueryID = QueryID, .FromID = "U" & UserID, .DataForm = DataForm})
+            MsgBox("审批通过！", MsgBoxStyle.Information, "提示")
+            Return True
+        End Function
+
+        Private Shared Function TakeBack(ByVal C As Easy.Win.EasyDBConnection, ByVal UserID As Integer, ByVal QueryID As String, ByVal Period As String, ByVal DataForm As Object) As Boolean
+            Dim FileID As String = QueryID & "-" & Period
+            If CheckStep(C, FileID) <= 0 Then
+                MsgBox("该单据没有可撤销的审批！", MsgBoxStyle.Exclamation, "提示")
+                Return False
+            End If
+            C.Execute("Update t_oa_files Set FCheckStep=FCheckStep-1 Where FFileID=@p1", FileID)
+            Log(C, UserID, QueryID, Period, 2)
+            If DataForm IsNot Nothing Then m_Event.RaiseReturn(New EventHandler.ExamineReturnEventArgs With {.QueryID = QueryID, .FromID = "U" & UserID, .DataForm = DataForm})
+            MsgBox("已撤销审批！", MsgBoxStyle.Information, "提示")
+            Return True
+        End Function
 
         ' 审批明细: the actions logged for the file ID ("<source>-<period>").
         Public Shared Sub ShowExamineDetail(ByVal ID As String)
             Dim f As New FrameworkForm("审批详情")
             f.Name = "frmExamineDetail"
             f.ShowTable(Cnn().GetDataTable("Select FDate,FUserID,case FStatus when 0 then '提交' when 1 then '通过' else '撤销' end as FAction from t_OA_Examine Where FQueryID + '-' + FPeriod=@p1 Order by FDate", ID))
-            f.Status.Text = "已通过" & Math.Max(CheckStep(ID), 0) & "步"
+            f.Status.Text = "已通过" & Math.Max(CheckStep(Cnn(), ID), 0) & "步"
             f.ShowDialog()
             f.Dispose()
         End Sub
