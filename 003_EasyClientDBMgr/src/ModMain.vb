@@ -165,7 +165,7 @@ Module ModMain
                 Dim tmp As String = sr.ReadLine
                 While (Not (tmp Is Nothing))
                     Dim p As Integer = InStr(tmp, "=")
-                    Select Case LCase(Left(tmp, p - 1))
+                    Select Case LCase(Left(tmp, Max(p - 1, 0)))
                         Case "dbserver"
                             m_DBServer = Mid(tmp, p + 1)
                         Case "dbuser"

@@ -323,12 +323,15 @@ Public Class DBMgrTests
         End Using
     End Function
 
-    <Fact>
-    Public Sub LogInfoFillsTheLogin_AndAPresetDatabaseIsTheOnlyOneShown()
+    ' Sep: the line break between settings; a blank line or one without "=" is passed over.
+    <Theory>
+    <InlineData(vbCrLf)>
+    <InlineData(vbCrLf & vbCrLf & "[LogInfo]" & vbCrLf)>
+    Public Sub LogInfoFillsTheLogin_AndAPresetDatabaseIsTheOnlyOneShown(ByVal Sep As String)
         MakeDB(Dir, "Sales")
         MakeDB(Dir, "Other")
         Directory.CreateDirectory(Path.Combine(Dir, "app"))
-        File.WriteAllText(Path.Combine(Dir, "app", "LogInfo.ini"), "dbserver=." & vbCrLf & "dbuser=sa" & vbCrLf & "dbpwd=" & Cryptogram("pw") & vbCrLf & "dbconnecttype=1" & vbCrLf & "dbname=Sales" & vbCrLf)
+        File.WriteAllText(Path.Combine(Dir, "app", "LogInfo.ini"), "dbserver=." & Sep & "dbuser=sa" & Sep & "dbpwd=" & Cryptogram("pw") & Sep & "dbconnecttype=1" & Sep & "dbname=Sales" & vbCrLf)
         Assert.Equal({"login . sa pw True", "main 1 Sales False " & Path.Combine(Dir, "Sales.mdf")}, RunChild("preset"))
     End Sub
 
