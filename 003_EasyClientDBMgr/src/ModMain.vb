@@ -23,11 +23,12 @@ Module ModMain
         While FindWindow(Nothing, "Microsoft SQL Server Desktop Engine")
             Threading.Thread.Sleep(10)
         End While
-        Shell("net start mssqlserver", AppWinStyle.Hide)
+        Shell("net start mssqlserver", AppWinStyle.Hide, True)
 
         Try
             CnnMaster.Open()
-        Catch
+        Catch ex As Exception
+            MsgBox("数据库服务器连接失败，无法还原数据库！原因：" & ex.Message, MsgBoxStyle.Exclamation)
             Exit Sub
         End Try
 
