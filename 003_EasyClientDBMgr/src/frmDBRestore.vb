@@ -120,8 +120,11 @@ Public Class frmDBRestore
             ' A timeout of 0 means no limit, since a restore can take longer than the usual
             ' command timeout.
             CnnMaster.CommandTimeout = 0
-            CnnMaster.Execute(SQL)
-            CnnMaster.CommandTimeout = CmdTimeout
+            Try
+                CnnMaster.Execute(SQL)
+            Finally
+                CnnMaster.CommandTimeout = CmdTimeout
+            End Try
 
             frmSplash.Close()
             frmSplash = Nothing

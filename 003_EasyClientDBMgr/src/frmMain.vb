@@ -29,8 +29,11 @@ Public Class frmMain
                 ' INIT overwrites any backup sets already in the target file. The name is
                 ' bracket-quoted with ] doubled, and the path is a literal with ' doubled, so
                 ' names containing those characters still work.
-                CnnMaster.Execute("BACKUP DATABASE [" & cmbDBName.Text.Replace("]", "]]") & "] TO DISK ='" & (dlg.txtPath.Text & dlg.txtFile.Text).Replace("'", "''") & "' WITH INIT")
-                CnnMaster.CommandTimeout = nTimer
+                Try
+                    CnnMaster.Execute("BACKUP DATABASE [" & cmbDBName.Text.Replace("]", "]]") & "] TO DISK ='" & (dlg.txtPath.Text & dlg.txtFile.Text).Replace("'", "''") & "' WITH INIT")
+                Finally
+                    CnnMaster.CommandTimeout = nTimer
+                End Try
                 dlgSplash.Close()
                 dlgSplash = Nothing
                 MsgBox("备份成功！", MsgBoxStyle.Information)
@@ -57,12 +60,12 @@ Public Class frmMain
             Next
             If m_DBName <> "" Then
                 cmbDBName.Text = m_DBName
-            Else
-                ' With no user databases this line throws, and the empty Catch leaves the list
-                ' blank.
+            ElseIf Tbl.Rows.Count > 0 Then
+                ' With no user databases the list stays blank.
                 cmbDBName.SelectedIndex = 0
             End If
         Catch ex As Exception
+            MsgBox("读取数据库列表失败！" & ex.Message, MsgBoxStyle.Exclamation)
         End Try
     End Sub
 
@@ -114,8 +117,11 @@ Public Class frmMain
                 Try
                     Dim nTimer As Integer = CnnMaster.CommandTimeout
                     CnnMaster.CommandTimeout = 0
-                    CnnMaster.Execute(strSQL)
-                    CnnMaster.CommandTimeout = nTimer
+                    Try
+                        CnnMaster.Execute(strSQL)
+                    Finally
+                        CnnMaster.CommandTimeout = nTimer
+                    End Try
                     dlgSplash.Close()
                     dlgSplash = Nothing
                     MsgBox("数据库附加成功！", MsgBoxStyle.Information)
@@ -153,8 +159,11 @@ Public Class frmMain
             CnnMaster.CommandTimeout = 0
             ' The 'true' second argument skips the statistics update that sp_detach_db would
             ' otherwise run before detaching.
-            CnnMaster.Execute("sp_detach_db '" & cmbDBName.Text.Replace("'", "''") & "', 'true'")
-            CnnMaster.CommandTimeout = nTimer
+            Try
+                CnnMaster.Execute("sp_detach_db '" & cmbDBName.Text.Replace("'", "''") & "', 'true'")
+            Finally
+                CnnMaster.CommandTimeout = nTimer
+            End Try
             dlgSplash.Close()
             dlgSplash.Dispose()
             dlgSplash = Nothing
