@@ -24,7 +24,10 @@ Public Class frmLoginMaster
         If m_ConnectType = 0 Then
             ConnectionString = "workstation id=" & m_DBServer & ";packet size=4096;integrated security=SSPI;data source=" & m_DBServer & ";persist security info=False;initial catalog=master"
         Else
-            ConnectionString = "workstation id=" & m_DBServer & ";packet size=4096;user id=" & m_DBUser & ";data source=" & m_DBServer & ";persist security info=True;initial catalog=master;password=" & m_DBPWD
+            Dim Builder As New SqlClient.SqlConnectionStringBuilder("packet size=4096;persist security info=True;initial catalog=master")
+            Builder.WorkstationID = m_DBServer : Builder.DataSource = m_DBServer
+            Builder.UserID = m_DBUser : Builder.Password = m_DBPWD
+            ConnectionString = Builder.ConnectionString
         End If
 
         CnnMaster.Close()
