@@ -162,29 +162,29 @@ Module ModMain
 
                 f.Attributes = FileAttributes.Normal
 
-                Dim sr As New StreamReader(FileName, System.Text.Encoding.Default)
-                Dim tmp As String = sr.ReadLine
-                While (Not (tmp Is Nothing))
-                    Dim p As Integer = InStr(tmp, "=")
-                    Select Case LCase(Left(tmp, Max(p - 1, 0)))
-                        Case "dbserver"
-                            m_DBServer = Mid(tmp, p + 1)
-                        Case "dbuser"
-                            m_DBUser = Mid(tmp, p + 1)
-                        Case "dbpwd"
-                            m_DBPWD = Cryptogram(Mid(tmp, p + 1))
-                        Case "dbconnecttype"
-                            m_ConnectType = Val(Mid(tmp, p + 1))
-                        Case "dbname"
-                            m_DBName = Mid(tmp, p + 1)
-                    End Select
-                    tmp = sr.ReadLine
-                End While
-                sr.Close()
-                sr = Nothing
+                Using sr As New StreamReader(FileName, System.Text.Encoding.Default)
+                    Dim tmp As String = sr.ReadLine
+                    While (Not (tmp Is Nothing))
+                        Dim p As Integer = InStr(tmp, "=")
+                        Select Case LCase(Left(tmp, Max(p - 1, 0)))
+                            Case "dbserver"
+                                m_DBServer = Mid(tmp, p + 1)
+                            Case "dbuser"
+                                m_DBUser = Mid(tmp, p + 1)
+                            Case "dbpwd"
+                                m_DBPWD = Cryptogram(Mid(tmp, p + 1))
+                            Case "dbconnecttype"
+                                m_ConnectType = Val(Mid(tmp, p + 1))
+                            Case "dbname"
+                                m_DBName = Mid(tmp, p + 1)
+                        End Select
+                        tmp = sr.ReadLine
+                    End While
+                End Using
             End If
             f = Nothing
-        Catch
+        Catch ex As Exception
+            MsgBox("读取配置文件LogInfo.ini出错：" & ex.Message, MsgBoxStyle.Exclamation, "提示")
         End Try
 
         Dim frmLogin As New frmLoginMaster
