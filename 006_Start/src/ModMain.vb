@@ -36,7 +36,7 @@ Module ModMain
 
                     While Not (line Is Nothing)
                         r = InStr(line, "=")
-                        Select Case LCase(Left$(line, r - 1))
+                        Select Case LCase(Left$(line, Math.Max(r - 1, 0)))
                             Case "updatemode"
                                 UpMode = LCase(Trim$(Mid$(line, r + 1)))
                             Case "ftpserver", "server"

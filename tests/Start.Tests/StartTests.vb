@@ -133,6 +133,13 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub StartIni_BlankAndSectionLines_ArePassedOver()
+        File.WriteAllText(P("Start.ini"), "[Start]" & vbCrLf & vbCrLf & StartIni()) : File.WriteAllText(P("Version.ini"), "2.0")
+        Assert.DoesNotContain("MSG|", Run("ok"))
+        Assert.True(Launched())
+    End Sub
+
+    <Fact>
     Public Sub RemoteUpdate_Cancel_DownloadsAndLaunchesNothing()
         StartIni() : File.WriteAllText(P("Version.ini"), "1.0")
         Assert.Contains("frmUpdate|", Run("cancel"))
