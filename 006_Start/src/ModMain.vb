@@ -247,7 +247,7 @@ Module ModMain
                     frmSp = Nothing
 
                     ' 读取服务器内的文件
-                    If Version < NewVersion Then
+                    If IsNewerVersion(Version, NewVersion) Then
                         Dim UpgradeDlg As New frmUpdate()
                         If arg.Length > 0 AndAlso arg(0) = "Server" Then
                             UpgradeDlg.Label1.Text = "    检测到了最新的应用程序版本，点击【确定】下载最新的版本。"
@@ -380,7 +380,7 @@ Module ModMain
                 ConfigFile = Nothing
 
                 ' 更新
-                If Version < NewVersion Then
+                If IsNewerVersion(Version, NewVersion) Then
                     Dim UpgradeDlg As New frmProgress()
                     UpgradeDlg.lblCopyMsg.Text = "正在更新..."
                     UpgradeDlg.Show()
@@ -497,6 +497,14 @@ Module ModMain
             Exit Sub
         End Try
     End Sub
+
+    ' True when NewVersion is later than Version: dotted numbers compare part by part (1.10 is later than 1.9),
+    ' other versions as text.
+    Private Function IsNewerVersion(ByVal Version As String, ByVal NewVersion As String) As Boolean
+        Dim Local, Server As System.Version
+        If System.Version.TryParse(Version, Local) AndAlso System.Version.TryParse(NewVersion, Server) Then Return Local < Server
+        Return Version < NewVersion
+    End Function
 
     Public Function Encrypt(ByVal StrInput As String, ByVal rgbKey As String, ByVal rgbIV As String) As String
         Dim byKey() As Byte = System.Text.Encoding.Default.GetBytes(rgbKey)

@@ -124,9 +124,11 @@ Public Class StartTests
         Assert.True(Launched())
     End Sub
 
-    <Fact>
-    Public Sub RemoteUpdate_SameVersion_LaunchesWithoutDownload()
-        StartIni() : File.WriteAllText(P("Version.ini"), "2.0")
+    <Theory>
+    <InlineData("2.0")>
+    <InlineData("10.0")>
+    Public Sub RemoteUpdate_SameOrLaterVersion_LaunchesWithoutDownload(ByVal local As String)
+        StartIni() : File.WriteAllText(P("Version.ini"), local)
         Assert.DoesNotContain("frmUpdate", Run("ok"))
         Assert.False(File.Exists(P("App.dll")))
         Assert.True(Launched())
@@ -188,11 +190,13 @@ Public Class StartTests
         Assert.False(Launched())
     End Sub
 
-    <Fact>
-    Public Sub PushMode_NewerUpdateTemp_CopiesFilesAndLaunches()
-        StartIni(mode:="push") : File.WriteAllText(P("Version.ini"), "1.0")
+    <Theory>
+    <InlineData("1.0", "2.0")>
+    <InlineData("1.9", "1.10")>
+    Public Sub PushMode_NewerUpdateTemp_CopiesFilesAndLaunches(ByVal local As String, ByVal newer As String)
+        StartIni(mode:="push") : File.WriteAllText(P("Version.ini"), local)
         Directory.CreateDirectory(P("UpdateTemp/sub"))
-        File.WriteAllText(P("UpdateTemp/Update.ini"), "Version=2.0")
+        File.WriteAllText(P("UpdateTemp/Update.ini"), "Version=" & newer)
         For Each f As String In {"App.dll", "sub/a.txt", "LogInfo.ini"}
             File.WriteAllText(P("UpdateTemp/" & f), "pushed " & f)
             File.SetLastWriteTimeUtc(P("UpdateTemp/" & f), New DateTime(2026, 1, 2, 3, 4, 5, DateTimeKind.Utc))
@@ -201,7 +205,7 @@ Public Class StartTests
         Assert.Equal("pushed sub/a.txt", File.ReadAllText(P("sub/a.txt")))
         Assert.Equal(New DateTime(2026, 1, 2, 3, 4, 5, DateTimeKind.Utc), File.GetLastWriteTimeUtc(P("App.dll")))
         Assert.False(File.Exists(P("LogInfo.ini")))
-        Assert.Equal("2.0", Version())
+        Assert.Equal(newer, Version())
         Assert.True(Launched())
     End Sub
 
