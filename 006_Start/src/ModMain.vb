@@ -494,7 +494,7 @@ Module ModMain
                 End If
             Next
         Catch ex As Exception
-            Exit Sub
+            Throw
         End Try
     End Sub
 

@@ -151,6 +151,19 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub RemoteUpdate_SubfolderCannotBeListed_FailsAndKeepsTheVersion()
+        Dim d As String = Path.Combine(Ftp.Root, "nolist")
+        Directory.CreateDirectory(d)
+        File.WriteAllText(Path.Combine(d, "Update.ini"), "Version=2.0")
+        ' A link to a folder outside the server's root: listed as a folder, but the server refuses to enter it.
+        Process.Start("ln", "-s " & Dir & " " & Path.Combine(d, "sub")).WaitForExit()
+        File.WriteAllText(P("Start.ini"), StartIni().Replace("FtpDir=pkg", "FtpDir=nolist")) : File.WriteAllText(P("Version.ini"), "1.0")
+        Assert.Contains("MSG|升级失败|应用程序升级失败！", Run("ok"))
+        Assert.Equal("1.0", Version())
+        Assert.False(Launched())
+    End Sub
+
+    <Fact>
     Public Sub FtpUnreachable_CorrectedLogin_RewritesStartIniAndUpdates()
         Dim deadPort As Integer = FtpServerFixture.FreePort()
         StartIni(port:=deadPort) : File.WriteAllText(P("Version.ini"), "1.0")
