@@ -94,9 +94,10 @@ Partial Friend Class frmPayMgr
                                 End If
                             End If
 
-                            ' Once the line runs out of columns, the rest of this employee's
-                            ' columns, including non-gz_ ones, are not written.
-                            If j < .Cols.Count Then
+                            ' Once the line runs out of columns (the last one is the
+                            ' signature's), the rest of this employee's columns, including
+                            ' non-gz_ ones, are not written.
+                            If j < .Cols.Count - 1 Then
                                 .Item(nGZRow, j) = EasyGrid1.Cols(i).Caption
                                 .Item(nGZRow + 1, j) = EasyGrid1.ItemDisplay(r0, i)
                                 j += 1

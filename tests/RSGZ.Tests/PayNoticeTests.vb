@@ -129,6 +129,21 @@ Public Class PayNoticeTests
         End Using
     End Sub
 
+    ' 折行工资条 with more visible pay columns than its line holds: the 签字 column stays last.
+    <Fact>
+    Public Sub WrappedPayslipKeepsTheSignatureWhenPayColumnsFillTheLine()
+        Using D As New Db
+            Seed(D, Enumerable.Range(3, 7).Select(Function(n) "Insert Into gz_column(FProjID,FColumnName,FColumnDesc,FColumnCaption,FDataType,FVisible,FAllowEdit,FProtect,FIndex,FColumnExpression) Values(1,'gz_0" & n & "','项" & n & "','',2,1,1,0," & n & ",'')").ToArray())
+            Dim Pay As Form = OpenPay(D)
+            Try
+                Assert.Matches("\n序号.*姓名\t基本工资\t扣缴个税\t项3.*\t签字\n", Print(Pay, "打印(&P)", "折行工资条").Replace(vbCr, ""))
+            Finally
+                Pay.Close()
+                Directory.Delete(PrintDir, True)
+            End Try
+        End Using
+    End Sub
+
     <Fact>
     Public Sub WithoutThePrintRightNothingIsPrinted()
         Using D As New Db
