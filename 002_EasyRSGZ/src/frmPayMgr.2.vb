@@ -211,6 +211,7 @@ Partial Friend Class frmPayMgr
                                     MSG.Dispose()
                                     MSG = Nothing
                                 End If
+                                dd.Dispose()
                             End If
                         Else
                             MsgBox("没有可打印的数据！", MsgBoxStyle.Information, "提示")

@@ -687,33 +687,32 @@ Friend Class frmReadAllData
         ' it.
         tbRead = CnnMain.GetDataTable("Select * from gz_readcommand Where FProjID=" & Me.ProjID & " And FVisible=1 And FTagColumnName<>'' order by FIndex")
         For Each dr0 In tbRead.Rows
-            ' The whole command text is lowercased so the placeholders match in any case.
-            ' Everything else in the text is lowercased too, string literals included.
-            sql = LCase(dr0("FSourceString"))
+            ' The placeholders match in any case; the rest of the text stays as written.
+            sql = dr0("FSourceString")
             ' Each pass replaces one occurrence and searches again from just past its start. The
             ' inserted text never contains the placeholder, so the loop ends. Dates go in quoted
             ' as 'yyyy-MM-dd'. @year and @month go in as bare numbers, so month 3 becomes 3.
             ' Matching is by prefix, so a longer token that begins with a placeholder name is
             ' rewritten as well.
-            i = InStr(sql, "@startdate")
+            i = InStr(sql, "@startdate", CompareMethod.Text)
             Do While i > 0
                 sql = Strings.Left(sql, i - 1) & "'" & Format(Me.DateTimePicker1.Value, "yyyy-MM-dd") & "'" & Mid(sql, i + 10)
-                i = InStr(i + 1, sql, "@startdate")
+                i = InStr(i + 1, sql, "@startdate", CompareMethod.Text)
             Loop
-            i = InStr(sql, "@enddate")
+            i = InStr(sql, "@enddate", CompareMethod.Text)
             Do While i > 0
                 sql = Strings.Left(sql, i - 1) & "'" & Format(Me.DateTimePicker2.Value, "yyyy-MM-dd") & "'" & Mid(sql, i + 8)
-                i = InStr(i + 1, sql, "@enddate")
+                i = InStr(i + 1, sql, "@enddate", CompareMethod.Text)
             Loop
-            i = InStr(sql, "@year")
+            i = InStr(sql, "@year", CompareMethod.Text)
             Do While i > 0
                 sql = Strings.Left(sql, i - 1) & Me.Year & Mid(sql, i + 5)
-                i = InStr(i + 1, sql, "@year")
+                i = InStr(i + 1, sql, "@year", CompareMethod.Text)
             Loop
-            i = InStr(sql, "@month")
+            i = InStr(sql, "@month", CompareMethod.Text)
             Do While i > 0
                 sql = Strings.Left(sql, i - 1) & Me.Month & Mid(sql, i + 6)
-                i = InStr(i + 1, sql, "@month")
+                i = InStr(i + 1, sql, "@month", CompareMethod.Text)
             Loop
             frmsp = New frmSplash
             frmsp.Label1.Text = "正在读入工资数据，请稍等..."
