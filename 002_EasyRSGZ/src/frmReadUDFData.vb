@@ -38,10 +38,10 @@ Friend Class frmReadUDFData
             MsgBox("还没有设置数据接口，请先在【数据读入命令管理】中设置！", MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, ApplicationTitle)
             Exit Sub
         End If
-        Dim sql As String = LCase(IsNull(Command("FSourceString"), ""))
-        sql = sql.Replace("@startdate", "'" & Format(Me.DateTimePicker1.Value, "yyyy-MM-dd") & "'")
-        sql = sql.Replace("@enddate", "'" & Format(Me.DateTimePicker2.Value, "yyyy-MM-dd") & "'")
-        sql = sql.Replace("@year", CStr(Me.Year)).Replace("@month", CStr(Me.Month))
+        Dim sql As String = IsNull(Command("FSourceString"), "")
+        sql = Strings.Replace(sql, "@startdate", "'" & Format(Me.DateTimePicker1.Value, "yyyy-MM-dd") & "'", Compare:=CompareMethod.Text)
+        sql = Strings.Replace(sql, "@enddate", "'" & Format(Me.DateTimePicker2.Value, "yyyy-MM-dd") & "'", Compare:=CompareMethod.Text)
+        sql = Strings.Replace(Strings.Replace(sql, "@year", CStr(Me.Year), Compare:=CompareMethod.Text), "@month", CStr(Me.Month), Compare:=CompareMethod.Text)
         Dim f As New frmSplash
         f.Label1.Text = "正在读入数据，请稍等..."
         f.Show()
