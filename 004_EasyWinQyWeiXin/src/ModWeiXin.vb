@@ -550,7 +550,7 @@ Module ModWeiXin
                 StepName = "(" & StepName & ")"
             End If
             For Each SchemeDataRow In SchemeDataTable.Rows
-                SendWeiXin_Set(SchemeDataRow("FSchemeID"), SchemeDataRow("FReplyProc"), e.DataForm.CurBillID, e.ToID, GuideItem, "单据系统", SchemeDataRow("FAppID"), SchemeDataRow("FAgentID"), _
+                SendWeiXin_Set(SchemeDataRow("FSchemeID"), SchemeDataRow("FReplyProc"), BillID, e.ToID, GuideItem, "单据系统", SchemeDataRow("FAppID"), SchemeDataRow("FAgentID"), _
                                SetReceiverText(e.DataForm, Replace(SchemeDataRow("FReceiveWXUserID"), "@OA_ReceiveEmpID", ReceiveEmpID)), SetReceiverText(e.DataForm, Replace(SchemeDataRow("FReceiveName"), "@OA_ReceiveEmpID", ReceiveEmpID)), SetReceiverText(e.DataForm, Replace(SchemeDataRow("FReceiveCorp"), "@OA_ReceiveEmpID", ReceiveEmpID)), SetText(e.DataForm, Replace(Replace(SchemeDataRow("FContent"), "[]", StepName), "@OA_ReceiveEmpID", ReceiveEmpID)))
             Next
 
