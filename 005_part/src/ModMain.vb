@@ -266,6 +266,7 @@ Module ModMain
         Dim frm As frmAbout
         frm = New frmAbout
         frm.ShowDialog()
+        frm.Dispose()
         frm = Nothing
         e.UnDoDefault = True
     End Sub
@@ -274,6 +275,7 @@ Module ModMain
         Dim frm As frmAbout
         frm = New frmAbout
         frm.ShowDialog()
+        frm.Dispose()
         frm = Nothing
         e.UnDoDefault = True
     End Sub
@@ -292,6 +294,7 @@ Module ModMain
         Dim frm As frmAbout
         frm = New frmAbout
         frm.ShowDialog()
+        frm.Dispose()
         frm = Nothing
         e.UnDoDefault = True
     End Sub
@@ -305,6 +308,7 @@ Module ModMain
         Dim frm As frmAbout
         frm = New frmAbout
         frm.ShowDialog()
+        frm.Dispose()
         frm = Nothing
         e.UnDoDefault = True
     End Sub

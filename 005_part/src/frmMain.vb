@@ -119,6 +119,7 @@ Public Class frmMain
     Private Sub cmdAbout_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdAbout.Click
         Dim f As New frmAbout()
         f.ShowDialog()
+        f.Dispose()
         f = Nothing
     End Sub
 
