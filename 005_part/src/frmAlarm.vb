@@ -6,6 +6,7 @@ Public Class frmAlarm
 
     Private Sub frmAlarm_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
         EasyUser.SaveLocalValue("AutoShowAfterStart", IIf(chkAutoShowAfterStart.Checked, "1", "0"))
+        SkinEvent = Nothing
 
     End Sub
 
@@ -188,8 +189,8 @@ Public Class frmAlarm
                                 day = "DATEDIFF(day,getdate(),a.FEndDate)"
                                 s = "人"
                         End Select
-                        ' This count has only the upper bound, unlike the count built at load.
-                        sqlstr = "Select count(*) from (" + Microsoft.VisualBasic.Left(dr.Item("FSourceString"), Len(dr.Item("FSourceString")) - 1) + " And " + day + "<=" + AlarmLimitDays.ToString + ") a"
+                        ' As at load, the count leaves out records already past their date (Alarm15 excepted).
+                        sqlstr = "Select count(*) from (" + Microsoft.VisualBasic.Left(dr.Item("FSourceString"), Len(dr.Item("FSourceString")) - 1) + IIf(dr("FReportID") = "Alarm15", "", " And " + day + ">=0") + " And " + day + "<=" + AlarmLimitDays.ToString + ") a"
                         iNumber = Cnn.GetSingleValue(sqlstr)
                         Me.GridItem(Nothing, "FNumber") = iNumber
                         If iNumber > 0 Then
