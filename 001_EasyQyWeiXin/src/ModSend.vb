@@ -20,8 +20,8 @@ Module ModSend
             rdata = PostJsonData(url, json_data)
             Dim Result As Result
             Result = JsonConvert.DeserializeObject(rdata, GetType(Result))
-            ' Only a positive errcode throws. Zero passes as success.
-            If Result.errcode > 0 Then
+            ' Any errcode other than zero throws, a negative one (system busy) as well.
+            If Result.errcode <> 0 Then
                 Throw New Exception(Result.errmsg)
             End If
         Else

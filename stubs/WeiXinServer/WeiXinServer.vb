@@ -29,6 +29,7 @@ Namespace WeiXinServer
         Public ReadOnly Relayed As New List(Of String)
         Public ReadOnly Codes As New Dictionary(Of String, String)
         Public TokenRequests As Integer
+        Public Busy As Boolean   ' message/send answers the service's busy reply (errcode -1)
 
         Public Sub New(ByVal CorpID As String)
             Me.CorpID = CorpID
@@ -335,6 +336,7 @@ Namespace WeiXinServer
         End Function
 
         Private Function SendMessage(ByVal c As Corp, ByVal Json As JObject) As JObject
+            If c.Busy Then Return Err(-1, "system busy")
             If Json Is Nothing Then Return Err(44004, "empty post data")
             Dim MsgType As String = CStr(Json("msgtype"))
             If Array.IndexOf({"text", "image", "voice", "video", "file", "news", "mpnews"}, MsgType) < 0 Then Return Err(40008, "invalid message type")

@@ -130,5 +130,8 @@ Public Class MessageTests
         Dim ex = Assert.Throws(Of Exception)(Sub() Send(u, m, Corp))
         Assert.Equal("invalid media_id", ex.Message)
         Assert.Empty(Corp.Messages)
+        Corp.Busy = True    ' a negative errcode is a failure too
+        ex = Assert.Throws(Of Exception)(Sub() Send(u, u.BuildSendMsg("text:text:忙", "", ""), Corp))
+        Assert.Equal("system busy", ex.Message)
     End Sub
 End Class
