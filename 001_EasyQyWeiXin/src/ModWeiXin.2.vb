@@ -1,8 +1,8 @@
 Imports Easy.Win
 Imports Newtonsoft.Json
 ''' <summary>
-''' All fields are module-level, so every caller in the process shares the token, its timing and the
-''' current message and media ids.
+''' All fields are module-level, so every caller in the process shares the token and its timing.
+''' The current message and media ids are kept per thread.
 ''' </summary>
 Module ModWeiXin
     Public m_Token As String
@@ -13,8 +13,8 @@ Module ModWeiXin
     Public AccessToken_Time As Date
     Public m_Connection As EasyDBConnection
     Public SenderAgent As String
-    Public Cur_MessageID As String
-    Public Cur_MediaID As String
+    <ThreadStatic()> Public Cur_MessageID As String
+    <ThreadStatic()> Public Cur_MediaID As String
     Public DirectSend As Boolean = False
     ''' <summary>
     ''' Seconds from 1970-01-01 in local time. Example at UTC+8: the start is 1970-01-01 08:00, so
@@ -375,12 +375,11 @@ GoOnGet:
                     With article(i - 1)
                         .title = SetContent(sa(0), UserID, Para) '标题
                         Dim thumb_media_id As String = ""
-                        ' Each article uploads its own cover, but a message row holds one media
-                        ' id, so the last upload is the one stored. When a cached id is set, every
-                        ' article gets that same cover.
-                        If Cur_MediaID = "" Then
+                        ' A message row holds one media id: the first article's cover, which is
+                        ' stored and reused. Every later article uploads its own cover each time.
+                        If Cur_MediaID = "" OrElse i > 1 Then
                             thumb_media_id = UploadMedia(sa(1), "image")
-                            If Cur_MessageID <> "" AndAlso thumb_media_id <> "" Then
+                            If Cur_MessageID <> "" AndAlso thumb_media_id <> "" AndAlso i = 1 Then
                                 m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(thumb_media_id) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
                             End If
                         Else
@@ -578,9 +577,9 @@ GoOnGet:
                     With article(i - 1)
                         .title = SetContent(sa(0), UserID, Para) '标题
                         Dim thumb_media_id As String = ""
-                        If Cur_MediaID = "" Then
+                        If Cur_MediaID = "" OrElse i > 1 Then
                             thumb_media_id = UploadMedia(sa(1), "image")
-                            If Cur_MessageID <> "" AndAlso thumb_media_id <> "" Then
+                            If Cur_MessageID <> "" AndAlso thumb_media_id <> "" AndAlso i = 1 Then
                                 m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(thumb_media_id) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
                             End If
                         Else

@@ -163,8 +163,8 @@ Module ModWeiXin
     ''' <summary>生成需要发送的消息</summary>
     Public DirectSend As Boolean = False
     Public SenderAgent As String
-    Public Cur_MessageID As String
-    Public Cur_MediaID As String
+    <ThreadStatic()> Public Cur_MessageID As String '每个线程各自一份
+    <ThreadStatic()> Public Cur_MediaID As String
     Public Function BuildSendMsg(ByVal SendMsg As String, ByVal UserID As String, ByVal Para As String) As SendBaseMessage
         BuildSendMsg = Nothing
 
@@ -341,9 +341,9 @@ Module ModWeiXin
                     With m_mpNews
                         .title = SetContent(r(0), UserID, Para)
                         Dim m_MediaID As String = ""
-                        If Cur_MediaID = "" Then
+                        If Cur_MediaID = "" OrElse n1 > 1 Then '消息行只存第一篇的封面
                             m_MediaID = UploadMedia(r(1), "image")
-                            If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(m_MediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
+                            If Cur_MessageID <> "" AndAlso m_MediaID <> "" AndAlso n1 = 1 Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(m_MediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
                         Else
                             m_MediaID = Cur_MediaID
                         End If
@@ -525,9 +525,9 @@ Module ModWeiXin
                     With m_mpNews
                         .title = SetContent(r(0), UserID, Para)
                         Dim m_MediaID As String = ""
-                        If Cur_MediaID = "" Then
+                        If Cur_MediaID = "" OrElse n1 > 1 Then '消息行只存第一篇的封面
                             m_MediaID = UploadMedia(r(1), "image")
-                            If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(m_MediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
+                            If Cur_MessageID <> "" AndAlso m_MediaID <> "" AndAlso n1 = 1 Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(m_MediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
                         Else
                             m_MediaID = Cur_MediaID
                         End If

@@ -70,9 +70,36 @@ Public Class MessageTests
         Assert.False(IsDBNull(Saved("FUploadDate")))
         Assert.Equal(MediaID, CStr(Send(u, u.BuildSendMsg("message:logo", "", ""), Corp)("image")("media_id")))
         Assert.Equal(1, Corp.Media.Count)
+        ' A stored mpnews of two articles keeps each article's cover when it is sent again.
+        Dim Img2 As String = TempFile("wx_logo2.jpg", "LOGO2")
+        Cnn.Execute("Insert into t_weixin_messages (FMsgID, FMsgContent) values (@p1, @p2)", "mp",
+                    "mpnews:" & String.Join(vbTab, {"甲", Img, "0", "", "", "", "一", " ", "乙", Img2, "0", "", "", "", "二"}))
+        For k As Integer = 1 To 2
+            Dim a = Send(u, u.BuildSendMsg("message:mp", "", ""), Corp)("mpnews")("articles")
+            Assert.Equal({"LOGO", "LOGO2"}, a.Select(Function(x) Text.Encoding.UTF8.GetString(Corp.Media(CStr(x("thumb_media_id"))))).ToArray())
+        Next
         ' A failing build is sent as a text with the error; an unknown message gives Nothing.
         Assert.Contains("不存在", DirectCast(u.BuildSendMsg("message:lost", "", ""), SendTextMessage).text.content)
         Assert.Null(u.BuildSendMsg("message:none", "", ""))
+    End Sub
+
+    <Fact>
+    Public Sub Message_BuiltOnTwoThreadsKeepsItsOwnRow()
+        Server.AddCorp("wxThr", "sThr")
+        Dim u = NewUtil("wxThr", "sThr")
+        Dim Host As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)   ' serves the remote image of thrA
+        Host.Start()
+        Cnn.Execute("Insert into t_weixin_messages (FMsgID, FMsgContent) values (@p1, @p2)", "thrA", "image:http://127.0.0.1:" & CType(Host.LocalEndpoint, Net.IPEndPoint).Port & "/a.jpg")
+        Cnn.Execute("Insert into t_weixin_messages (FMsgID, FMsgContent) values (@p1, @p2)", "thrB", "text:text:乙")
+        Dim A = Task.Run(Function() u.BuildSendMsg("message:thrA", "", ""))
+        Using c = Host.AcceptTcpClient()    ' while thrA waits for its image, thrB is built on this thread
+            Assert.Equal("乙", DirectCast(u.BuildSendMsg("message:thrB", "", ""), SendTextMessage).text.content)
+            c.GetStream().Read(New Byte(4095) {}, 0, 4096)
+            Dim r() As Byte = Text.Encoding.ASCII.GetBytes("HTTP/1.0 200 OK" & vbCrLf & "Content-Length: 3" & vbCrLf & vbCrLf & "IMG")
+            c.GetStream().Write(r, 0, r.Length)
+        End Using
+        Host.Stop()
+        Assert.Equal(DirectCast(A.Result, SendImageMessage).image.media_id, CStr(Cnn.GetSingleValue("Select FMediaID from t_weixin_messages where FMsgID=@p1", "thrA")))
     End Sub
 
     <Fact>
