@@ -107,7 +107,7 @@ Module ModWeiXin
             End If
         End If
         jsapi_noncestr = System.Guid.NewGuid.ToString.Substring(0, 16) '随机串
-        jsapi_timestamp = Now().Millisecond '时间戳
+        jsapi_timestamp = ConvertDateTimeInt(Now()) '时间戳（秒）
         Dim tSignString As String = "jsapi_ticket=" & jsapi_ticket & "&noncestr=" & jsapi_noncestr & "&timestamp=" & jsapi_timestamp & "&url=" & url
         jsapi_signature = System.Web.Security.FormsAuthentication.HashPasswordForStoringInConfigFile(tSignString, "SHA1") '生成签名
         Return Nothing

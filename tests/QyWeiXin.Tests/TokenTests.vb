@@ -57,6 +57,8 @@ Public Class TokenTests
         Dim Ticket As String = CStr(Row("t_weixin_agent", "wxJs")("Fjsapi_ticket"))
         Assert.NotEqual("", Ticket)
         Assert.Equal(16, u.jsapi_noncestr.Length)
+        Dim Secs As Long = DateTimeOffset.UtcNow.ToUnixTimeSeconds()    ' the timestamp is seconds since 1970 UTC
+        Assert.InRange(CLng(u.jsapi_timestamp), Secs - 60, Secs + 60)
         Dim Hash() As Byte = SHA1.Create().ComputeHash(Encoding.UTF8.GetBytes("jsapi_ticket=" & Ticket & "&noncestr=" & u.jsapi_noncestr & "&timestamp=" & u.jsapi_timestamp & "&url=" & Url))
         Assert.Equal(String.Concat(Hash.Select(Function(b) b.ToString("X2"))), u.jsapi_signature)
     End Sub
