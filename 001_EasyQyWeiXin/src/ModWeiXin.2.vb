@@ -97,6 +97,8 @@ GoOnGet:
                 WC.DownloadFile(FileName, TmpFile)
             Catch ex As Exception
                 ' Any download failure is reported as the remote file not existing.
+                WC.Dispose()
+                IO.File.Delete(TmpFile)
                 Throw New Exception("上传的远程媒体文件" & FileName & "不存在！")
             End Try
             FileName = TmpFile
@@ -104,18 +106,19 @@ GoOnGet:
             If Not IO.File.Exists(FileName) Then Throw New Exception("上传的本地媒体文件" & FileName & "不存在！")
         End If
         strRef = "https://qyapi.weixin.qq.com/cgi-bin/media/upload?access_token=" & AccessToken & "&type=" & Type
-        bytRet = WC.UploadFile(strRef, FileName)
-        strReturn = System.Text.Encoding.Default.GetString(bytRet)
-        ' The media id is cut by position from the reply. Mid drops the outer characters (the
-        ' quotes).
-        MediaID = GetSubString(GetSubString(strReturn, ",", 2), ":", 2)
-        MediaID = Mid(MediaID, 2, Len(MediaID) - 2)
-        WC.Dispose()
-        WC = Nothing
-        ' The temporary copy is deleted only for downloaded files; a local file is left alone.
-        If TmpFile <> "" Then
-            IO.File.Delete(TmpFile)
-        End If
+        Try
+            bytRet = WC.UploadFile(strRef, FileName)
+            strReturn = System.Text.Encoding.Default.GetString(bytRet)
+            ' The media id is read from the reply; an error reply has none, which gives Nothing.
+            MediaID = Linq.JObject.Parse(strReturn).Value(Of String)("media_id")
+        Finally
+            WC.Dispose()
+            WC = Nothing
+            ' The temporary copy is deleted only for downloaded files; a local file is left alone.
+            If TmpFile <> "" Then
+                IO.File.Delete(TmpFile)
+            End If
+        End Try
         UploadMedia = MediaID
     End Function
     Public Sub DownloadMedia(ByVal MediaID As String, ByVal SaveFileName As String)

@@ -127,6 +127,7 @@ Module ModWeiXin
             Try
                 Cli.DownloadFile(FileName, MyFile)
             Catch ex As Exception
+                Cli.Dispose() : System.IO.File.Delete(MyFile)
                 Throw New Exception("上传的远程媒体文件" & FileName & "不存在！")
             End Try
             FileName = MyFile
@@ -136,12 +137,14 @@ Module ModWeiXin
         End If
 
         Dim url As String = ApiBase & "/cgi-bin/media/upload?access_token=" & AccessToken & "&type=" & Type
-        Dim ReturnData() As Byte = Cli.UploadFile(url, FileName)
-        Dim str As String = System.Text.Encoding.Default.GetString(ReturnData)
-        UploadMedia = GetSubString(GetSubString(str, ",", 2), ":", 2)
-        UploadMedia = Mid(UploadMedia, 2, Len(UploadMedia) - 2)
-        Cli.Dispose() : Cli = Nothing
-        If MyFile <> "" Then System.IO.File.Delete(MyFile)
+        Try
+            Dim ReturnData() As Byte = Cli.UploadFile(url, FileName)
+            Dim str As String = System.Text.Encoding.Default.GetString(ReturnData)
+            UploadMedia = Linq.JObject.Parse(str).Value(Of String)("media_id") '出错的返回没有 media_id，得 Nothing
+        Finally
+            Cli.Dispose() : Cli = Nothing
+            If MyFile <> "" Then System.IO.File.Delete(MyFile)
+        End Try
     End Function
     ''' <summary>下载保存媒体资源</summary>
     Public Sub DownloadMedia(ByVal MediaID As String, ByVal SaveFileName As String)

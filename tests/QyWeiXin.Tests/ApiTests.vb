@@ -97,6 +97,7 @@ Public Class ApiTests
         File.WriteAllBytes(Src, Bytes)
         Dim MediaID As String = u.UploadMedia(Src, "file")
         Assert.StartsWith("M", MediaID)
+        Assert.Null(u.UploadMedia(Src, "bad"))    ' an error reply gives no media id
         Assert.Equal(Bytes, u.DownloadMedia(MediaID))
         u.DownloadMedia(MediaID, Dst)
         Assert.Equal(Bytes, File.ReadAllBytes(Dst))
