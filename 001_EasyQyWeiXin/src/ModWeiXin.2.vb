@@ -27,11 +27,11 @@ Module ModWeiXin
         Return (time - startTime).TotalSeconds
     End Function
     ''' <summary>
-    ''' Adds seconds to 1970-01-01 with no time-zone shift, so this gives back ConvertDateTimeInt's
-    ''' input only where the local offset is zero.
+    ''' Adds seconds to the same local start as ConvertDateTimeInt, so it gives back that
+    ''' function's input.
     ''' </summary>
     Public Function ConvertIntDateTime(ByVal unixtime As Integer) As DateTime
-        Dim StartTime As New Date(1970, 1, 1)
+        Dim StartTime As DateTime = TimeZone.CurrentTimeZone.ToLocalTime(New DateTime(1970, 1, 1))
         Return StartTime.AddSeconds(unixtime)
     End Function
 

@@ -27,7 +27,7 @@ Module ModWeiXin
         Return CInt((time - start).TotalSeconds)
     End Function
     Public Function ConvertIntDateTime(ByVal unixtime As Int32) As DateTime
-        Dim start As DateTime = New DateTime(1970, 1, 1)
+        Dim start As DateTime = TimeZone.CurrentTimeZone.ToLocalTime(New DateTime(1970, 1, 1))
         Return start.AddSeconds(unixtime)
     End Function
 
