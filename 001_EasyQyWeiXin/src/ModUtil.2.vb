@@ -349,7 +349,7 @@ Module ModUtil
         If userinfoByCode.errcode = 0 Then
             Return userinfoByCode.UserId
         Else
-            Return userinfoByCode.errmsg
+            Return ""
         End If
     End Function
     ''' <summary>

@@ -574,14 +574,14 @@ Module ModUtil
 
         Dim Result2 As userinfoByCode = JsonConvert.DeserializeObject(Result, GetType(userinfoByCode))
 
-        ' Returns UserId when errcode is 0 and errmsg otherwise. Both come back as plain strings.
+        ' Returns UserId when errcode is 0, otherwise an empty string (no user).
         If Result2.errcode = 0 Then
             
             Return Result2.UserId
 
         Else
 
-            Return Result2.errmsg
+            Return ""
 
         End If
 

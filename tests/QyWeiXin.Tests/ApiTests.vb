@@ -112,7 +112,7 @@ Public Class ApiTests
         Assert.True(u.CreateUser(New UserInfo With {.userid = "wangwu", .name = "王五", .department = {1}}))
         Dim Code As String = Corp.IssueCode("wangwu")
         Assert.Equal("wangwu", u.GetUserIDByCode(Code))
-        Assert.Equal("invalid code", u.GetUserIDByCode(Code))
+        Assert.Equal("", u.GetUserIDByCode(Code))    ' a used code gives no user, not the error text
         Assert.Equal("", u.AuthSucc("wangwu"))
         Assert.Equal(1, CInt(Corp.Users("wangwu")("status")))
         Assert.Equal("userid not found", u.AuthSucc("nobody"))
