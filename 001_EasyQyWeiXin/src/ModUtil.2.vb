@@ -327,16 +327,14 @@ Module ModUtil
 #Region "微信OAuth2.0"
     Public Sub SetUrlWithCode(ByVal redirect_uri As String, ByVal state As String)
         GetAccessToken()
-        Dim rdata As String
         Dim url As String
-        url = "https://open.weixin.qq.com/connect/oauth2/authorize?appid=" & m_AppId & "&redirect_uri=" & redirect_uri & "&response_type=code&scope=snsapi_base&state=" & state & "#wechat_redirect"
-        rdata = GetJsonData(url)
-        Dim Result As Result
-        Result = JsonConvert.DeserializeObject(rdata, GetType(Result))
+        url = "https://open.weixin.qq.com/connect/oauth2/authorize?appid=" & m_AppId & "&redirect_uri=" & System.Web.HttpUtility.UrlEncode(redirect_uri) & "&response_type=code&scope=snsapi_base&state=" & state & "#wechat_redirect"
+        ' 授权页面由用户的浏览器打开：把当前网页请求转到该地址
+        System.Web.HttpContext.Current.Response.Redirect(url)
     End Sub
     ''' <summary>
-    ''' agentid is fixed at 0. On failure errmsg is returned in place of a user id, so the result
-    ''' alone cannot show which one it is.
+    ''' agentid is fixed at 0. On failure (e.g. an invalid or expired code) no user id, an empty
+    ''' string, is returned.
     ''' </summary>
     Public Function GetUserIDByCode(ByVal code As String) As String
         GetAccessToken()

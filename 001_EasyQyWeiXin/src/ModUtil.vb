@@ -538,13 +538,10 @@ Module ModUtil
         Dim url As String
 
         url = "https://open.weixin.qq.com/connect/oauth2/authorize?appid=" & m_AppId & "&redirect_uri=" & _
-            redirect_uri & "&response_type=code&scope=snsapi_base&state=" & state & "#wechat_redirect"
+            System.Web.HttpUtility.UrlEncode(redirect_uri) & "&response_type=code&scope=snsapi_base&state=" & state & "#wechat_redirect"
 
-        Dim Result As String
-
-        Result = GetJsonData(url)
-
-        Dim Result2 As Result = JsonConvert.DeserializeObject(Result, GetType(Result))
+        ' 授权页面由用户的浏览器打开：把当前网页请求转到该地址
+        System.Web.HttpContext.Current.Response.Redirect(url)
 
     End Sub
 
