@@ -91,24 +91,24 @@ Module ModUtil
             If i > 0 Then json_data = json_data & ","
             Dim Menu As Menu = Menus(i)
             If Menu.SubMenu.Count > 0 Then
-                json_data = json_data & "{""name"":""" & Menu.Text & """,""sub_button"":["
+                json_data = json_data & "{""name"":" & JsonConvert.ToString(Menu.Text) & ",""sub_button"":["
                 For j = 0 To Menu.SubMenu.Count - 1
                     Dim SubMenu As Menu = Menu.SubMenu(j)
                     If j > 0 Then json_data = json_data & ","
                     Select Case SubMenu.Type
                         Case Menu.MenuTypeEnum.Click
-                            json_data = json_data & "{""type"":""click"",""name"":""" & SubMenu.Text & """,""key"":""" & SubMenu.Key & """}"
+                            json_data = json_data & "{""type"":""click"",""name"":" & JsonConvert.ToString(SubMenu.Text) & ",""key"":" & JsonConvert.ToString(SubMenu.Key) & "}"
                         Case Menu.MenuTypeEnum.View
-                            json_data = json_data & "{""type"":""view"",""name"":""" & SubMenu.Text & """,""url"":""" & SubMenu.Url & """}"
+                            json_data = json_data & "{""type"":""view"",""name"":" & JsonConvert.ToString(SubMenu.Text) & ",""url"":" & JsonConvert.ToString(SubMenu.Url) & "}"
                     End Select
                 Next
                 json_data = json_data & "]}"
             Else
                 Select Case Menu.Type
                     Case Menu.MenuTypeEnum.Click
-                        json_data = json_data & "{""type"":""click"",""name"":""" & Menu.Text & """,""key"":""" & Menu.Key & """}"
+                        json_data = json_data & "{""type"":""click"",""name"":" & JsonConvert.ToString(Menu.Text) & ",""key"":" & JsonConvert.ToString(Menu.Key) & "}"
                     Case Menu.MenuTypeEnum.View
-                        json_data = json_data & "{""type"":""view"",""name"":""" & Menu.Text & """,""url"":""" & Menu.Url & """}"
+                        json_data = json_data & "{""type"":""view"",""name"":" & JsonConvert.ToString(Menu.Text) & ",""url"":" & JsonConvert.ToString(Menu.Url) & "}"
                 End Select
             End If
         Next
@@ -264,7 +264,7 @@ Module ModUtil
         Dim json_data As String
         Dim url As String
         url = ApiBase & "/cgi-bin/department/create?access_token=" & AccessToken
-        json_data = "{""name"":""" & GroupName & """,""parentid"":""" & ParentID & """,""order"":""" & Order & """}"
+        json_data = "{""name"":" & JsonConvert.ToString(GroupName) & ",""parentid"":""" & ParentID & """,""order"":""" & Order & """}"
         Dim rdata As String
         rdata = PostJsonData(url, json_data)
         Dim GroupCreated As GroupCreated
@@ -282,7 +282,7 @@ Module ModUtil
         Dim url As String
         url = ApiBase & "/cgi-bin/department/update?access_token=" & AccessToken
         ' The id goes as a JSON number, while parentid and order are quoted strings.
-        json_data = "{""id"":" & GroupID & ",""name"":""" & NewName & """,""parentid"":""" & ParentID & """,""order"":""" & Order & """}"
+        json_data = "{""id"":" & GroupID & ",""name"":" & JsonConvert.ToString(NewName) & ",""parentid"":""" & ParentID & """,""order"":""" & Order & """}"
         Dim rdata As String
         rdata = PostJsonData(url, json_data)
         Dim Result As Result

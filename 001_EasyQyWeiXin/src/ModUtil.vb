@@ -110,7 +110,7 @@ Module ModUtil
             ' and Url are not sent.
             If Menu.SubMenu.Count > 0 Then '带有子菜单的菜单
 
-                json_data = json_data & "{""name"":""" & Menu.Text & """" & _
+                json_data = json_data & "{""name"":" & JsonConvert.ToString(Menu.Text) & _
                     ",""sub_button"":["
 
                 For k As Integer = 0 To Menu.SubMenu.Count - 1
@@ -125,11 +125,11 @@ Module ModUtil
                     ' never written.
                     Select Case SubMenu.Type
                         Case Menu.MenuTypeEnum.Click
-                            json_data = json_data & "{""type"":""click"",""name"":""" & SubMenu.Text & """" & _
-                                ",""key"":""" & SubMenu.Key & """}"
+                            json_data = json_data & "{""type"":""click"",""name"":" & JsonConvert.ToString(SubMenu.Text) & _
+                                ",""key"":" & JsonConvert.ToString(SubMenu.Key) & "}"
                         Case Menu.MenuTypeEnum.View
-                            json_data = json_data & "{""type"":""view"",""name"":""" & SubMenu.Text & """" & _
-                                ",""url"":""" & SubMenu.Url & """}"
+                            json_data = json_data & "{""type"":""view"",""name"":" & JsonConvert.ToString(SubMenu.Text) & _
+                                ",""url"":" & JsonConvert.ToString(SubMenu.Url) & "}"
                     End Select
 
 
@@ -142,12 +142,12 @@ Module ModUtil
                 Select Case Menu.Type
 
                     Case Menu.MenuTypeEnum.Click
-                        json_data = json_data & "{""type"":""click"",""name"":""" & Menu.Text & """" & _
-                            ",""key"":""" & Menu.Key & """}"
+                        json_data = json_data & "{""type"":""click"",""name"":" & JsonConvert.ToString(Menu.Text) & _
+                            ",""key"":" & JsonConvert.ToString(Menu.Key) & "}"
 
                     Case Menu.MenuTypeEnum.View
-                        json_data = json_data & "{""type"":""view"",""name"":""" & Menu.Text & """" & _
-                            ",""url"":""" & Menu.Url & """}"
+                        json_data = json_data & "{""type"":""view"",""name"":" & JsonConvert.ToString(Menu.Text) & _
+                            ",""url"":" & JsonConvert.ToString(Menu.Url) & "}"
 
                 End Select
 
@@ -428,7 +428,7 @@ Module ModUtil
 
         ' parentid and order are written as quoted strings, while ChangeGroupName sends id as a
         ' number.
-        Dim Postdata As String = "{""name"":""" & GroupName & """,""parentid"":""" & ParentID & """" & _
+        Dim Postdata As String = "{""name"":" & JsonConvert.ToString(GroupName) & ",""parentid"":""" & ParentID & """" & _
             ",""order"":""" & Order & """}"
 
         Dim Result As String = PostJsonData(Url, Postdata)
@@ -460,7 +460,7 @@ Module ModUtil
 
         Dim Url As String = "https://qyapi.weixin.qq.com/cgi-bin/department/update?access_token=" & AccessToken
 
-        Dim Postdata As String = "{""id"":" & GroupID & ",""name"":""" & NewName & """,""parentid"":""" & ParentID & """" & _
+        Dim Postdata As String = "{""id"":" & GroupID & ",""name"":" & JsonConvert.ToString(NewName) & ",""parentid"":""" & ParentID & """" & _
             ",""order"":""" & Order & """}"
 
         Dim Result As String = PostJsonData(Url, Postdata)
