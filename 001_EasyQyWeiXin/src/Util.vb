@@ -59,14 +59,14 @@ Public Class Util
                     ' with FType=1 are read.
                     Dim dtrTmp As DataRow = ModWeiXin.m_Connection.GetSingleRow("Select * from t_weixin where FType=1 And FAppID='" & Replace(ModWeiXin.m_AppId, "'", "''") & "'")
                     If Not dtrTmp Is Nothing Then
-                        ' A null column makes CStr or CInt throw. The empty Catch then keeps the
-                        ' fields already assigned and skips the rest.
+                        ' A null column gives "" or 0. Should a read fail, the empty Catch keeps
+                        ' the fields already assigned and skips the rest.
                         Try
-                            ModWeiXin.AccessToken = CStr(dtrTmp.Item("FAccessToken"))
-                            ModWeiXin.m_AppSecret = CStr(dtrTmp.Item("FAppSecret"))
-                            ModWeiXin.ExpiresIn = CInt(dtrTmp.Item("FExpiresIn"))
+                            ModWeiXin.AccessToken = CStr(EasyFC.IsNull(dtrTmp.Item("FAccessToken"), ""))
+                            ModWeiXin.m_AppSecret = CStr(EasyFC.IsNull(dtrTmp.Item("FAppSecret"), ""))
+                            ModWeiXin.ExpiresIn = CInt(EasyFC.IsNull(dtrTmp.Item("FExpiresIn"), 0))
                             ModWeiXin.AccessToken_Time = EasyFC.IsNull(dtrTmp.Item("FAccessToken_Time"), Nothing, "", False)
-                            ModWeiXin.SenderAgent = CStr(dtrTmp.Item("FSenderAgent"))
+                            ModWeiXin.SenderAgent = CStr(EasyFC.IsNull(dtrTmp.Item("FSenderAgent"), ""))
                         Catch ex As Exception
 
                         End Try
@@ -98,21 +98,21 @@ Public Class Util
                         ' agent values override the app's token, secret, expiry and token time.
                         Dim dtrTmp As DataRow = ModWeiXin.m_Connection.GetSingleRow("Select * from t_weixin where FType=1 And FAppID='" & Replace(ModWeiXin.m_AppId, "'", "''") & "'")
                         If Not dtrTmp Is Nothing Then
-                            ModWeiXin.AccessToken = CStr(dtrTmp.Item("FAccessToken"))
-                            ModWeiXin.m_AppSecret = CStr(dtrTmp.Item("FAppSecret"))
-                            ModWeiXin.ExpiresIn = CInt(dtrTmp.Item("FExpiresIn"))
+                            ModWeiXin.AccessToken = CStr(EasyFC.IsNull(dtrTmp.Item("FAccessToken"), ""))
+                            ModWeiXin.m_AppSecret = CStr(EasyFC.IsNull(dtrTmp.Item("FAppSecret"), ""))
+                            ModWeiXin.ExpiresIn = CInt(EasyFC.IsNull(dtrTmp.Item("FExpiresIn"), 0))
                             ModWeiXin.AccessToken_Time = EasyFC.IsNull(dtrTmp.Item("FAccessToken_Time"), Nothing, "", False)
-                            ModWeiXin.SenderAgent = CStr(dtrTmp.Item("FSenderAgent"))
+                            ModWeiXin.SenderAgent = CStr(EasyFC.IsNull(dtrTmp.Item("FSenderAgent"), ""))
                         End If
                         ' The agent ID is an Integer, so it is concatenated without quotes.
                         dtrTmp = ModWeiXin.m_Connection.GetSingleRow("Select * from t_weixin_agent where FAppID='" & Replace(ModWeiXin.m_AppId, "'", "''") & "' And FAgentID=" & ModWeiXin.m_AgentID)
                         If Not dtrTmp Is Nothing Then
-                            ModWeiXin.AccessToken = CStr(dtrTmp.Item("FAccessToken"))
-                            ModWeiXin.m_AppSecret = CStr(dtrTmp.Item("FAppSecret"))
-                            ModWeiXin.ExpiresIn = CInt(dtrTmp.Item("FExpiresIn"))
+                            ModWeiXin.AccessToken = CStr(EasyFC.IsNull(dtrTmp.Item("FAccessToken"), ""))
+                            ModWeiXin.m_AppSecret = CStr(EasyFC.IsNull(dtrTmp.Item("FAppSecret"), ""))
+                            ModWeiXin.ExpiresIn = CInt(EasyFC.IsNull(dtrTmp.Item("FExpiresIn"), 0))
                             ModWeiXin.AccessToken_Time = EasyFC.IsNull(dtrTmp.Item("FAccessToken_Time"), Nothing, "", False)
-                            ModWeiXin.jsapi_ticket = CStr(dtrTmp.Item("Fjsapi_ticket"))
-                            ModWeiXin.jsapi_ticket_ExpiresIn = CInt(dtrTmp.Item("Fjsapi_ExpiresIn"))
+                            ModWeiXin.jsapi_ticket = CStr(EasyFC.IsNull(dtrTmp.Item("Fjsapi_ticket"), ""))
+                            ModWeiXin.jsapi_ticket_ExpiresIn = CInt(EasyFC.IsNull(dtrTmp.Item("Fjsapi_ExpiresIn"), 0))
                             ModWeiXin.jsapi_ticket_Time = EasyFC.IsNull(dtrTmp.Item("Fjsapi_Time"), Nothing, "", False)
                         End If
 
@@ -155,24 +155,24 @@ Public Class Util
                     ' The agent query below then uses that ID.
                     Dim dtrTmp As DataRow = ModWeiXin.m_Connection.GetSingleRow("Select top 1 * from t_weixin where FType=1" & IIf(ModWeiXin.m_AppId = "", "", " And FAppID='" & Replace(ModWeiXin.m_AppId, "'", "''") & "'"))
                     If Not dtrTmp Is Nothing Then
-                        ModWeiXin.AccessToken = CStr(dtrTmp.Item("FAccessToken"))
+                        ModWeiXin.AccessToken = CStr(EasyFC.IsNull(dtrTmp.Item("FAccessToken"), ""))
                         ModWeiXin.m_AppId = CStr(dtrTmp.Item("FAppId"))
-                        ModWeiXin.m_AppSecret = CStr(dtrTmp.Item("FAppSecret"))
+                        ModWeiXin.m_AppSecret = CStr(EasyFC.IsNull(dtrTmp.Item("FAppSecret"), ""))
                         ModWeiXin.AccessToken_Time = EasyFC.IsNull(dtrTmp.Item("FAccessToken_Time"), Nothing, "", False)
-                        ModWeiXin.ExpiresIn = CInt(dtrTmp.Item("FExpiresIn"))
-                        ModWeiXin.SenderAgent = CStr(dtrTmp.Item("FSenderAgent"))
+                        ModWeiXin.ExpiresIn = CInt(EasyFC.IsNull(dtrTmp.Item("FExpiresIn"), 0))
+                        ModWeiXin.SenderAgent = CStr(EasyFC.IsNull(dtrTmp.Item("FSenderAgent"), ""))
                     End If
                     ' Agent values apply only for a positive agent ID. The default of 0 keeps the
                     ' app-level values.
                     If ModWeiXin.m_AgentID > 0 Then
                         dtrTmp = ModWeiXin.m_Connection.GetSingleRow("Select * from t_weixin_agent where FAppID='" & Replace(ModWeiXin.m_AppId, "'", "''") & "' And FAgentID=" & ModWeiXin.m_AgentID)
                         If Not dtrTmp Is Nothing Then
-                            ModWeiXin.AccessToken = CStr(dtrTmp.Item("FAccessToken"))
-                            ModWeiXin.m_AppSecret = CStr(dtrTmp.Item("FAppSecret"))
-                            ModWeiXin.ExpiresIn = CInt(dtrTmp.Item("FExpiresIn"))
+                            ModWeiXin.AccessToken = CStr(EasyFC.IsNull(dtrTmp.Item("FAccessToken"), ""))
+                            ModWeiXin.m_AppSecret = CStr(EasyFC.IsNull(dtrTmp.Item("FAppSecret"), ""))
+                            ModWeiXin.ExpiresIn = CInt(EasyFC.IsNull(dtrTmp.Item("FExpiresIn"), 0))
                             ModWeiXin.AccessToken_Time = EasyFC.IsNull(dtrTmp.Item("FAccessToken_Time"), Nothing, "", False)
-                            ModWeiXin.jsapi_ticket = CStr(dtrTmp.Item("Fjsapi_ticket"))
-                            ModWeiXin.jsapi_ticket_ExpiresIn = CInt(dtrTmp.Item("Fjsapi_ExpiresIn"))
+                            ModWeiXin.jsapi_ticket = CStr(EasyFC.IsNull(dtrTmp.Item("Fjsapi_ticket"), ""))
+                            ModWeiXin.jsapi_ticket_ExpiresIn = CInt(EasyFC.IsNull(dtrTmp.Item("Fjsapi_ExpiresIn"), 0))
                             ModWeiXin.jsapi_ticket_Time = EasyFC.IsNull(dtrTmp.Item("Fjsapi_Time"), Nothing, "", False)
                         End If
                     End If
