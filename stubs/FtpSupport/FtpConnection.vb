@@ -1,5 +1,5 @@
 ' Stand-in for the outside library Easy.FtpSupport (FtpSupport.dll, shipped beside Start.exe):
-' only the members 006_Start/src/ModMain.vb calls, doing real FTP work through FluentFTP.
+' only the members Start/ModMain.vb calls, doing real FTP work through FluentFTP.
 ' FindFiles reports LastWriteTime 8 hours ahead of local time, as ModMain's AddHours(-8) expects of the
 ' original library, so that downloaded files get the server's times.
 Imports System.IO

@@ -12,7 +12,7 @@ Public Class Db
     Public Sub New()
         Directory.CreateDirectory(Dir)
         Environment.SetEnvironmentVariable("EASY_SQLSERVER_DIR", Dir & "/srv")
-        Dim Script As String = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(GetType(Db).Assembly.Location), "../../../005_part/src/Data/EasyRsGz"))
+        Dim Script As String = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(GetType(Db).Assembly.Location), "../../../通用人事工资管理系统/Data/EasyRsGz"))
         Using M As New EasyDBConnection("data source=.;initial catalog=master;integrated security=SSPI")
             M.Open()
             Dim Files As DataTable = M.GetDataTable("RESTORE FILELISTONLY FROM DISK='" & Script & "'")
