@@ -1,10 +1,10 @@
 ' 签到: the signed-in operator's employee clocks in: one chk_Emp_WorkCard_Data row (card, employee, department,
-' server date and time), as 005's auto sign-in writes it. 启动程序时自动签到 switches that auto sign-in on or off
-' (local value AutoSignIn-<emp>, which 005's ModMain.Main reads).
+' server date and time), as the main program's auto sign-in writes it. 启动程序时自动签到 switches that auto sign-in on or off
+' (local value AutoSignIn-<emp>, which the main program's ModMain.Main reads).
 Public Class frmSignIn
     Private EmpID As Integer
 
-    ' One punch of employee EmpID at the server's time; the day is kept as SignIn-<emp>, the value 005's
+    ' One punch of employee EmpID at the server's time; the day is kept as SignIn-<emp>, the value the main program's
     ' auto sign-in keeps, so that it signs in once a day in all. Returns the punch time.
     Friend Shared Function Punch(ByVal EmpID As Integer) As String
         Dim ServerNow As Date = EasyUser.GetServerDate

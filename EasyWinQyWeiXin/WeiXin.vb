@@ -1,4 +1,4 @@
-' The public front of this library for the other parts: 002's pay screen sends each employee's pay notice through
+' The public front of this library for the other parts: EasyRSGZ's pay screen sends each employee's pay notice through
 ' SendWeiXinText with its own connection (the module's send code queues it or sends it at once), and hands on its
 ' connection and signed-in user, which the module's bill and OA event handlers use (setting them also joins them).
 Public Class WeiXin

@@ -1,5 +1,5 @@
 ' Stand-in for ComponentOne's C1.Win.C1Command commands: C1Command, C1CommandControl, C1CommandMenu,
-' C1ContextMenu, C1CommandLink and their event args, written from the callers in 002 and 005.
+' C1ContextMenu, C1CommandLink and their event args, written from the callers in EasyRSGZ and the main program.
 ' A command is shown where its links are placed; each link becomes one ToolStrip item (menu item,
 ' toolbar button, split button, drop-down or control host) that follows the command's state.
 Imports System.Collections.ObjectModel

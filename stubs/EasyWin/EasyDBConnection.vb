@@ -288,7 +288,7 @@ Namespace Easy.Win
             End Get
         End Property
 
-        ' For callers that run stored procedures through ADO.NET (001): the open database's connection, and commands
+        ' For callers that run stored procedures through ADO.NET (Easy.QyWeiXin): the open database's connection, and commands
         ' and adapters over the database's stored procedures (CREATE PROCEDURE, kept in sysprocedures).
         Public ReadOnly Property Connection() As DbConnection
             Get

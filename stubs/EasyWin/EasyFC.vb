@@ -5,7 +5,7 @@ Namespace Easy.Win
 
         Public Enum FieldType
             Text = 0
-            fvString = 0 ' the name 004 uses
+            fvString = 0 ' the name Easy.Win.QyWeiXin uses
             Number = 1
         End Enum
 

@@ -1,5 +1,5 @@
 ' Stand-in for the maker's framework control Easy.Win.EasyGrid (not available): a data grid written from its
-' callers (002 frmPayMgr/frmReadSumData/frmReadAllData/EasyRSGZ, 004 ModWeiXin, 005 frmAlarm).
+' callers (EasyRSGZ frmPayMgr/frmReadSumData/frmReadAllData/EasyRSGZ, Easy.Win.QyWeiXin ModWeiXin, the main program's frmAlarm).
 ' It keeps its rows in a DataTable and shows them in a DataGridView:
 ' - Retrieve(extra, order) runs SourceString through Connection; SourceString's first "@" takes the extra
 '   condition and the second "@" the order (an empty order drops the "order by" before it);

@@ -1,4 +1,4 @@
-' Stand-in for the maker's framework Easy.Win (not available): the small pieces 002/004/005 call --
+' Stand-in for the maker's framework Easy.Win (not available): the small pieces EasyRSGZ, Easy.Win.QyWeiXin and the main program call --
 ' Easy.Win.OA (approval flow: t_OA_DocInfo, t_oa_files, t_OA_Examine rows; its events come from bill windows only), Easy.Win.ICDevice (attendance card devices),
 ' Easy.Win.Input (bill input controls), Easy.Win.SMSC (short messages: queued in t_SMS_Send).
 Namespace Easy.Win.OA

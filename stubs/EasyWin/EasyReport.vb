@@ -20,7 +20,7 @@ Namespace Easy.Win.EasyReport
         Public UserID As Integer
         Public StatusBarStatePanel As Object
         Public StatusBarHelpPanel As Object
-        ' One event hub for the copy: a report opened through any EasyReport (002's too) reaches the program's handlers.
+        ' One event hub for the copy: a report opened through any EasyReport (EasyRSGZ's too) reaches the program's handlers.
         Private Shared m_Event As New EventHandler
         Public ReadOnly Property EventHandler As EventHandler
             Get

@@ -1,6 +1,6 @@
 ' Stand-in for the maker's framework Easy.Win (not available): Easy.Win.EasyUser -- sign-in and trial licence,
 ' operators and rights, local and public values, application scripts, database install/backup and the user
-' screens, with the members 002, 004 and 005 call. Operators are rows of t_User, rights rows of t_UserRight,
+' screens, with the members EasyRSGZ, Easy.Win.QyWeiXin and the main program call. Operators are rows of t_User, rights rows of t_UserRight,
 ' public values rows of t_r_syspara, scripts rows of t_Script, the operation log t_OperateLog (Data\EasyRsGz).
 ' The trial's first start is a local value; once it is there, a value that is not a date, or a date after today,
 ' counts as a trial that is over.
@@ -26,7 +26,7 @@ Namespace Easy.Win.EasyUser
         Public StandAloneBySN As Boolean
         Public ScriptEnable As Boolean
         Public PowerClass2Text As String = ""
-        ' The edition key of a registered copy. Register() never succeeds, so it stays empty unless a test sets it. (The copy's registration, so the same for every EasyUser of the process: 005's, 002's.)
+        ' The edition key of a registered copy. Register() never succeeds, so it stays empty unless a test sets it. (The copy's registration, so the same for every EasyUser of the process: the main program's, EasyRSGZ's.)
         Public Shared RegisterAttachKey As String = ""
         ' A registered copy's holder; none here.
         Public ClientName As String = ""
@@ -38,7 +38,7 @@ Namespace Easy.Win.EasyUser
         Public BuyOnLine As String = ""
         Public ReadOnly Skin As New Skin
 
-        ' The signed-in session is the process's: every EasyUser (005's, 002's, 004's) sees the same connection and operator.
+        ' The signed-in session is the process's: every EasyUser (the main program's, EasyRSGZ's, Easy.Win.QyWeiXin's) sees the same connection and operator.
         Private Shared m_Connection As Easy.Win.EasyDBConnection
         Private Shared m_LoginUserID As Integer
         Private m_Event As New EventHandler

@@ -1,9 +1,9 @@
 ' Stand-in for the enterprise-WeChat API server (https://qyapi.weixin.qq.com/cgi-bin/...), which can't be had here,
 ' and for the message relay whose address t_weixin.FSenderAgent holds (path /relay).
 ' A small HTTP server on 127.0.0.1 that keeps corps (corp id and secrets), tokens, jsapi tickets, users, departments,
-' tags, menus, media and messages in memory and answers the endpoints that Easy.QyWeiXin.dll (001) calls, in their
+' tags, menus, media and messages in memory and answers the endpoints that Easy.QyWeiXin.dll calls, in their
 ' documented JSON shapes, with errcode/errmsg for bad secrets, bad or expired tokens and unknown ids.
-' Point 001 at it with the setting QyWeiXinApiBase=http://127.0.0.1:<port>.
+' Point Easy.QyWeiXin at it with the setting QyWeiXinApiBase=http://127.0.0.1:<port>.
 ' What the real service's administrator and users do is asked on the paths /admin/tag?corpid=&name= (makes a tag)
 ' and /admin/code?corpid=&userid= (the OAuth code of a user's sign-in).
 Imports System.IO
@@ -36,7 +36,7 @@ Namespace WeiXinServer
             Departments(1) = New JObject From {{"id", 1}, {"name", CorpID}, {"parentid", 0}, {"order", 1}}
         End Sub
 
-        ''' <summary>Adds a tag (tags are made in the WeChat console; 001 only lists them).</summary>
+        ''' <summary>Adds a tag (tags are made in the WeChat console; Easy.QyWeiXin only lists them).</summary>
         Public Function AddTag(ByVal Name As String) As Integer
             Dim id As Integer = If(Tags.Count = 0, 1, Tags.Keys.Max() + 1)
             Tags(id) = Name

@@ -3,7 +3,7 @@ Imports Easy.ClientDBMgr
 Imports Easy.Win
 Imports Xunit
 
-' The jobs of 数据库维护及配置工具 (003), run through ModMain.main and its forms as a user runs them, on a server
+' The jobs of 数据库维护及配置工具 (EasyClientDBMgr), run through ModMain.main and its forms as a user runs them, on a server
 ' folder of its own (EASY_SQLSERVER_DIR); results are read back through a second connection.
 Public Class DBMgrTests
     Implements IDisposable

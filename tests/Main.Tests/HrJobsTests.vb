@@ -325,7 +325,7 @@ Public Class HrJobsTests
         Sql("Insert Into gz_column(FProjID,FColumnName,FColumnDesc,FColumnCaption,FDataType,FVisible,FAllowEdit,FProtect,FIndex,FColumnExpression) Values(1,'gz_01','基本工资','',2,1,1,0,1,'')")
         Sql("Insert Into gz_pay(FYear,FMonth,FProjID,FEmpID,FDeptID,gz_01) Values(2024,5,1,1,1,6000)")
         Sql("Insert Into t_OA_DocInfo(FSrcType,FSrcID) Values(4,'Sys-PayProject-1')")
-        ' 004's OA-event notice of the month's submission reads a bill window, which a pay month has not: nothing is sent.
+        ' Easy.Win.QyWeiXin's OA-event notice of the month's submission reads a bill window, which a pay month has not: nothing is sent.
         Sql("Insert Into t_WeiXin_Scheme(FSchemeID,FModule,FDataID,FCreateWhen,FCommandName,FActive,FIndex,FContent) Values('s1',0,'Sys-PayProject-1','OASubmit','1',1,1,'text:text:待审')")
         Dim Main As Form = StartToMainWindow()
         Click(Main, "cmdPayMgr")

@@ -6,8 +6,8 @@ Imports Easy.QyWeiXin
 Imports Easy.Win
 
 ''' <summary>
-''' The WeiXinServer stand-in on a free loopback port, with 001 pointed at it (QyWeiXinApiBase), and a test
-''' database (EasyDBConnection over a temporary server folder) holding the tables 001 reads and writes.
+''' The WeiXinServer stand-in on a free loopback port, with Easy.QyWeiXin pointed at it (QyWeiXinApiBase), and a test
+''' database (EasyDBConnection over a temporary server folder) holding the tables Easy.QyWeiXin reads and writes.
 ''' </summary>
 Public Module Harness
     Public ReadOnly Server As WeiXinServer.Server = StartServer()

@@ -27,7 +27,7 @@ Public Class TokenTests
         Assert.NotEqual(T1, T2)
         Assert.Equal(2, Corp.TokenRequests)
         Assert.Equal(T2, CStr(Row("t_weixin", "wxTok")("FAccessToken")))
-        ' An agent with its own secret, as 004 makes it: its token goes to t_weixin_agent.
+        ' An agent with its own secret, as Easy.Win.QyWeiXin makes it: its token goes to t_weixin_agent.
         Cnn.Execute("Insert into t_weixin_agent (FAppID, FAgentID, FAppSecret) values (@p1, 5, @p2)", "wxTok", "sAgent5")
         Dim a As New Util("wxTok", 5)
         a.Connection = Cnn

@@ -68,7 +68,7 @@ Public Class AttendanceTests
                 Assert.Equal(Format(Today, "yyyy-MM-dd") & "|C100|1|1", Format(CDate(r("FDate")), "yyyy-MM-dd") & "|" & r("FCardID") & "|" & r("FEmpID") & "|" & r("FDeptID"))
                 Assert.InRange(CDate(r("FDateTime")), Before, Now.AddSeconds(1))
             Next
-            ' 005's auto sign-in is switched on for this employee and takes today as signed in.
+            ' The main program's auto sign-in is switched on for this employee and takes today as signed in.
             Dim U As New Easy.Win.EasyUser.EasyUser
             Assert.Equal("1", U.ReadLocalValue("AutoSignIn-1", ""))
             Assert.Equal(Format(Today, "yyyy-MM-dd"), U.ReadLocalValue("SignIn-1", ""))

@@ -1,6 +1,6 @@
 Imports Xunit
 
-' 004 (Easy.Win.QyWeiXin), joined as the program joins it (EasyRSGZ's Connection and UserID): a bill saved, checked
+' Easy.Win.QyWeiXin, joined as the program joins it (EasyRSGZ's Connection and UserID): a bill saved, checked
 ' or taken through its approval flow in the bill window sends its active t_WeiXin_Scheme texts to the receivers the
 ' scheme names, through the WeChat API stand-in.
 Public Class WeiXinEventTests
