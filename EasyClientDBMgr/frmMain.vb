@@ -24,7 +24,7 @@ Public Class frmMain
             Try
                 ' The current timeout is saved so it can be put back after this long-running
                 ' statement.
-                Dim nTimer As Integer = CnnMaster.CommandTimeout
+                Dim nTimeout As Integer = CnnMaster.CommandTimeout
                 CnnMaster.CommandTimeout = 0
                 ' INIT overwrites any backup sets already in the target file. The name is
                 ' bracket-quoted with ] doubled, and the path is a literal with ' doubled, so
@@ -32,7 +32,7 @@ Public Class frmMain
                 Try
                     CnnMaster.Execute("BACKUP DATABASE [" & cmbDBName.Text.Replace("]", "]]") & "] TO DISK ='" & (dlg.txtPath.Text & dlg.txtFile.Text).Replace("'", "''") & "' WITH INIT")
                 Finally
-                    CnnMaster.CommandTimeout = nTimer
+                    CnnMaster.CommandTimeout = nTimeout
                 End Try
                 dlgSplash.Close()
                 dlgSplash = Nothing
@@ -115,12 +115,12 @@ Public Class frmMain
                 dlgSplash.Show()
                 dlgSplash.Refresh()
                 Try
-                    Dim nTimer As Integer = CnnMaster.CommandTimeout
+                    Dim nTimeout As Integer = CnnMaster.CommandTimeout
                     CnnMaster.CommandTimeout = 0
                     Try
                         CnnMaster.Execute(strSQL)
                     Finally
-                        CnnMaster.CommandTimeout = nTimer
+                        CnnMaster.CommandTimeout = nTimeout
                     End Try
                     dlgSplash.Close()
                     dlgSplash = Nothing
@@ -155,14 +155,14 @@ Public Class frmMain
         dlgSplash.Show()
         dlgSplash.Refresh()
         Try
-            Dim nTimer As Integer = CnnMaster.CommandTimeout
+            Dim nTimeout As Integer = CnnMaster.CommandTimeout
             CnnMaster.CommandTimeout = 0
             ' The 'true' second argument skips the statistics update that sp_detach_db would
             ' otherwise run before detaching.
             Try
                 CnnMaster.Execute("sp_detach_db '" & cmbDBName.Text.Replace("'", "''") & "', 'true'")
             Finally
-                CnnMaster.CommandTimeout = nTimer
+                CnnMaster.CommandTimeout = nTimeout
             End Try
             dlgSplash.Close()
             dlgSplash.Dispose()
