@@ -163,22 +163,22 @@ Module ModMain
                 f.Attributes = FileAttributes.Normal
 
                 Using sr As New StreamReader(FileName, System.Text.Encoding.Default)
-                    Dim tmp As String = sr.ReadLine
-                    While (Not (tmp Is Nothing))
-                        Dim p As Integer = InStr(tmp, "=")
-                        Select Case LCase(Left(tmp, Max(p - 1, 0)))
+                    Dim strLine As String = sr.ReadLine
+                    While (Not (strLine Is Nothing))
+                        Dim p As Integer = InStr(strLine, "=")
+                        Select Case LCase(Left(strLine, Max(p - 1, 0)))
                             Case "dbserver"
-                                m_DBServer = Mid(tmp, p + 1)
+                                m_DBServer = Mid(strLine, p + 1)
                             Case "dbuser"
-                                m_DBUser = Mid(tmp, p + 1)
+                                m_DBUser = Mid(strLine, p + 1)
                             Case "dbpwd"
-                                m_DBPWD = Cryptogram(Mid(tmp, p + 1))
+                                m_DBPWD = Cryptogram(Mid(strLine, p + 1))
                             Case "dbconnecttype"
-                                m_ConnectType = Val(Mid(tmp, p + 1))
+                                m_ConnectType = Val(Mid(strLine, p + 1))
                             Case "dbname"
-                                m_DBName = Mid(tmp, p + 1)
+                                m_DBName = Mid(strLine, p + 1)
                         End Select
-                        tmp = sr.ReadLine
+                        strLine = sr.ReadLine
                     End While
                 End Using
             End If
