@@ -49,10 +49,8 @@ Public Class frmAttachDB
         End If
 
 
-        Dim objValue As Object
         ''已经存在的数据库名
-        objValue = CnnMaster.GetSingleValue("Select Count(*) From sysdatabases Where name='" + Replace(Trim(Me.txtDBName.Text), "'", "''") + "'")
-        If objValue > 0 Then ''判断 数据库名是否已存在
+        If CnnMaster.GetSingleValue("Select Count(*) From sysdatabases Where name='" + Replace(Trim(Me.txtDBName.Text), "'", "''") + "'") > 0 Then ''判断 数据库名是否已存在
             MsgBox("指定的数据库名称已经存在！", MsgBoxStyle.Exclamation)
             Me.txtDBName.Focus()
             Exit Sub
