@@ -1,6 +1,5 @@
 Option Strict Off
 Option Explicit On
-Imports Easy.DB
 
 Public Class frmDBRestore
     Inherits System.Windows.Forms.Form
