@@ -221,7 +221,7 @@ Module ModWeiXin
         End If
     End Sub
     '微信消息接收人，集合或SQL
-    Private Sub SendWeiXin_Set2(ByVal SchemeID As String, ByVal ReplyProc As Boolean, ByVal ProcItemID As Integer, ByVal ProcUserID As String, ByVal ReplyKeys As String, _
+    Private Sub SendWeiXin_SetNameCorp(ByVal SchemeID As String, ByVal ReplyProc As Boolean, ByVal ProcItemID As Integer, ByVal ProcUserID As String, ByVal ReplyKeys As String, _
    ByVal SrcModule As String, ByVal AppID As String, ByVal AgentID As Integer, ByVal ToWXUserID As String, ByVal ToNameSet As String, ByVal ToCorpSet As String, ByVal Content As String, Optional ByVal Prompt As Boolean = False)
         Dim ToName, ToCorp As String
         If LCase(Microsoft.VisualBasic.Left(Trim(ToNameSet), 7)) <> "select " Then
@@ -245,12 +245,12 @@ Module ModWeiXin
         Dim ToName, ToCorp As String
         Dim TmpDataRow As DataRow
         If Microsoft.VisualBasic.LCase(Microsoft.VisualBasic.Left(Trim(ToWXUserIDSet), 7)) <> "select " Then
-            SendWeiXin_Set2(SchemeID, ReplyProc, ProcItemID, ProcUserID, ReplyKeys, SrcModule, AppID, AgentID, ToWXUserIDSet, ToNameSet, ToCorpSet, Content, Prompt)
+            SendWeiXin_SetNameCorp(SchemeID, ReplyProc, ProcItemID, ProcUserID, ReplyKeys, SrcModule, AppID, AgentID, ToWXUserIDSet, ToNameSet, ToCorpSet, Content, Prompt)
         Else
             TmpDataTable = Cnn.GetDataTable(ToWXUserIDSet) '单据接收
             If TmpDataTable.Columns.Count = 1 Then
                 For Each TmpDataRow In TmpDataTable.Rows
-                    SendWeiXin_Set2(SchemeID, ReplyProc, ProcItemID, ProcUserID, ReplyKeys, SrcModule, AppID, AgentID, TmpDataRow(0), ToNameSet, ToCorpSet, Content, Prompt)
+                    SendWeiXin_SetNameCorp(SchemeID, ReplyProc, ProcItemID, ProcUserID, ReplyKeys, SrcModule, AppID, AgentID, TmpDataRow(0), ToNameSet, ToCorpSet, Content, Prompt)
                 Next
             Else
                 If Microsoft.VisualBasic.LCase(Microsoft.VisualBasic.Left(Trim(ToNameSet), 7)) = "select " Then
