@@ -336,7 +336,7 @@ Module ModWeiXin
         Dim FieldName As String
         Dim ItemValue As String
         Dim TmpStr As String
-        Dim c As Object
+        Dim Editor As Object
         Dim g As Easy.Win.EasyGrid
         Dim Row As Integer
         Dim CommaN As Integer
@@ -357,9 +357,9 @@ Module ModWeiXin
                     TmpStr = EasyWhere.GetSysVariableValue(FieldName, True, EasyFC.FieldType.fvString)
                 Else
                     If FieldName <> "" Then
-                        c = dw.BaseItemEditor(FieldName)
-                        If Not c Is Nothing Then
-                            ItemValue = c.Value
+                        Editor = dw.BaseItemEditor(FieldName)
+                        If Not Editor Is Nothing Then
+                            ItemValue = Editor.Value
                             TmpStr = FieldText(ItemValue, SqlText, Quoted)
                         Else
                             Comma = InStr(FieldName, ".", CompareMethod.Binary)
