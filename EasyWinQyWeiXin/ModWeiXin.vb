@@ -166,7 +166,7 @@ Module ModWeiXin
     Private Sub SendWeiXin(ByVal SchemeID As String, ByVal ReplyProc As Boolean, ByVal ProcItemID As Integer, ByVal ProcUserID As String, ByVal ReplyKeys As String, _
     ByVal SrcModule As String, ByVal AppID As String, ByVal AgentID As Integer, ByVal ToWXUserID As String, ByVal ToName As String, ByVal ToCorp As String, ByVal Content As String, Optional ByVal Prompt As Boolean = False)
         Dim J, D As Integer
-        Dim S(), T() As String
+        Dim ReplyReceivers(), Receivers() As String
         If ToWXUserID = "" Then Exit Sub
         If Content = "" Then Exit Sub
         If ReplyProc Then
@@ -188,33 +188,33 @@ Module ModWeiXin
                     MsgBox("该微信已在待发送缓冲区！[如果微信长时间处于待发送缓冲区则请检查微信发送模块是否正常。]", MsgBoxStyle.Information, "提示")
                 End If
             Else
-                S = Split(ToWXUserID, ",", , CompareMethod.Binary)
-                For J = 0 To S.Length - 1
-                    If Microsoft.VisualBasic.Left(LCase(S(J)), 6) = "party:" Then
-                        SendWeiXinMsg(AppID, AgentID, 1, Microsoft.VisualBasic.Mid(S(J), 7), ToName, ToCorp, Content)
-                    ElseIf Microsoft.VisualBasic.Left(LCase(S(J)), 4) = "tag:" Then
-                        SendWeiXinMsg(AppID, AgentID, 2, Microsoft.VisualBasic.Mid(S(J), 5), ToName, ToCorp, Content)
+                ReplyReceivers = Split(ToWXUserID, ",", , CompareMethod.Binary)
+                For J = 0 To ReplyReceivers.Length - 1
+                    If Microsoft.VisualBasic.Left(LCase(ReplyReceivers(J)), 6) = "party:" Then
+                        SendWeiXinMsg(AppID, AgentID, 1, Microsoft.VisualBasic.Mid(ReplyReceivers(J), 7), ToName, ToCorp, Content)
+                    ElseIf Microsoft.VisualBasic.Left(LCase(ReplyReceivers(J)), 4) = "tag:" Then
+                        SendWeiXinMsg(AppID, AgentID, 2, Microsoft.VisualBasic.Mid(ReplyReceivers(J), 5), ToName, ToCorp, Content)
                     Else
-                        If LCase(S(J)) = "@all" Then
-                            SendWeiXinMsg(AppID, AgentID, 3, S(J), ToName, ToCorp, Content)
+                        If LCase(ReplyReceivers(J)) = "@all" Then
+                            SendWeiXinMsg(AppID, AgentID, 3, ReplyReceivers(J), ToName, ToCorp, Content)
                         Else
-                            SendWeiXinMsg(AppID, AgentID, S(J), ToName, ToCorp, Content)
+                            SendWeiXinMsg(AppID, AgentID, ReplyReceivers(J), ToName, ToCorp, Content)
                         End If
                     End If
                 Next
             End If
         Else
-            T = Split(ToWXUserID, ",", , CompareMethod.Binary)
-            For D = 0 To T.Length - 1 ''需要发送微信
-                If Microsoft.VisualBasic.Left(LCase(T(D)), 6) = "party:" Then
-                    SendWeiXinMsg(AppID, AgentID, 1, Mid(T(D), 7), ToName, ToCorp, Content)
-                ElseIf Microsoft.VisualBasic.Left(LCase(T(D)), 4) = "tag:" Then
-                    SendWeiXinMsg(AppID, AgentID, 2, Mid(T(D), 5), ToName, ToCorp, Content)
+            Receivers = Split(ToWXUserID, ",", , CompareMethod.Binary)
+            For D = 0 To Receivers.Length - 1 ''需要发送微信
+                If Microsoft.VisualBasic.Left(LCase(Receivers(D)), 6) = "party:" Then
+                    SendWeiXinMsg(AppID, AgentID, 1, Mid(Receivers(D), 7), ToName, ToCorp, Content)
+                ElseIf Microsoft.VisualBasic.Left(LCase(Receivers(D)), 4) = "tag:" Then
+                    SendWeiXinMsg(AppID, AgentID, 2, Mid(Receivers(D), 5), ToName, ToCorp, Content)
                 Else
-                    If LCase(T(D)) = "@all" Then
-                        SendWeiXinMsg(AppID, AgentID, 3, T(D), ToName, ToCorp, Content)
+                    If LCase(Receivers(D)) = "@all" Then
+                        SendWeiXinMsg(AppID, AgentID, 3, Receivers(D), ToName, ToCorp, Content)
                     Else
-                        SendWeiXinMsg(AppID, AgentID, T(D), ToName, ToCorp, Content)
+                        SendWeiXinMsg(AppID, AgentID, Receivers(D), ToName, ToCorp, Content)
                     End If
                 End If
             Next
