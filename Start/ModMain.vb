@@ -17,8 +17,7 @@ Module ModMain
         Dim FtpFailureStart As Boolean
         Dim UpdateFailureStart As Boolean
         Dim ConfigFile As FileInfo, UpdateFilePath As String
-        Dim Delete As Boolean = (arg.Length = 1 AndAlso arg(0) = "Delete")
-        If Delete Then
+        If arg.Length = 1 AndAlso arg(0) = "Delete" Then
             UpdateFilePath = Application.StartupPath + "\Version.ini"
             ConfigFile = New FileInfo(UpdateFilePath)
             If ConfigFile.Exists Then ConfigFile.Delete()
