@@ -87,7 +87,7 @@ Module ModMain
             If ConfigFile.Exists Then
                 ConfigFile.Attributes = FileAttributes.Normal
                 Dim ConfigStream As New StreamReader(UpdateFilePath, System.Text.Encoding.Default)
-                Version = CType(ConfigStream.ReadLine, String)
+                Version = ConfigStream.ReadLine
                 ConfigStream.Close()
                 ConfigStream = Nothing
             End If
@@ -363,7 +363,7 @@ Module ModMain
                 If ConfigFile.Exists Then
                     ConfigFile.Attributes = FileAttributes.Normal
                     Dim ConfigStream As New StreamReader(UpdateFilePath, System.Text.Encoding.Default)
-                    Dim parameter As String = CType(ConfigStream.ReadLine, String)
+                    Dim parameter As String = ConfigStream.ReadLine
                     Dim j As Integer = InStr(parameter, "=")
                     If j > 0 Then
                         Select Case LCase(Left$(parameter, j - 1))
