@@ -460,34 +460,34 @@ Module ModMain
     End Sub
 
     Private Sub GetServerUpdateFiles(ByVal ftp As Easy.FtpSupport.FtpConnection, ByVal FtpDir As String, ByVal Path As String)
-        Dim TargetFtpFinfObj As Easy.FtpSupport.Win32FindData
+        Dim ServerFile As Easy.FtpSupport.Win32FindData
         Try ' 设置ftp文件夹为当前文件夹
             ftp.SetCurrentDirectory("/" + FtpDir + Path)
             Dim ServerFiles() As Easy.FtpSupport.Win32FindData = ftp.FindFiles()
             For i As Integer = 0 To ServerFiles.Length - 1
-                TargetFtpFinfObj = ServerFiles(i)
-                If Left(TargetFtpFinfObj.FileName, 1) <> "." Then
-                    If TargetFtpFinfObj.FileAttributes = IO.FileAttributes.Directory Then
-                        GetServerUpdateFiles(ftp, FtpDir, IIf(Path = "/", "", Path) & "/" & TargetFtpFinfObj.FileName)
+                ServerFile = ServerFiles(i)
+                If Left(ServerFile.FileName, 1) <> "." Then
+                    If ServerFile.FileAttributes = IO.FileAttributes.Directory Then
+                        GetServerUpdateFiles(ftp, FtpDir, IIf(Path = "/", "", Path) & "/" & ServerFile.FileName)
                         ftp.SetCurrentDirectory("/" + FtpDir + Path)
                     Else
-                        If LCase(TargetFtpFinfObj.FileName) <> "start.exe" And _
-                        LCase(TargetFtpFinfObj.FileName) <> "ftpsupport.dll" And _
-                        LCase(TargetFtpFinfObj.FileName) <> "version.ini" And _
-                        LCase(TargetFtpFinfObj.FileName) <> "update.ini" And _
-                        LCase(TargetFtpFinfObj.FileName) <> "start.ini" And _
-                        LCase(TargetFtpFinfObj.FileName) <> "loginfo.ini" And _
-                        LCase(TargetFtpFinfObj.FileName) <> "user.ini" And _
-                        LCase(TargetFtpFinfObj.FileName) <> "easyconfig.inf" Then
+                        If LCase(ServerFile.FileName) <> "start.exe" And _
+                        LCase(ServerFile.FileName) <> "ftpsupport.dll" And _
+                        LCase(ServerFile.FileName) <> "version.ini" And _
+                        LCase(ServerFile.FileName) <> "update.ini" And _
+                        LCase(ServerFile.FileName) <> "start.ini" And _
+                        LCase(ServerFile.FileName) <> "loginfo.ini" And _
+                        LCase(ServerFile.FileName) <> "user.ini" And _
+                        LCase(ServerFile.FileName) <> "easyconfig.inf" Then
                             If ServerUpdateFiles Is Nothing Then
                                 ReDim Preserve ServerUpdateFiles(0)
                             Else
                                 ReDim Preserve ServerUpdateFiles(ServerUpdateFiles.Length)
                             End If
                             Dim NewNodeIndex As Integer = ServerUpdateFiles.Length - 1
-                            ServerUpdateFiles(NewNodeIndex).FileName = TargetFtpFinfObj.FileName
+                            ServerUpdateFiles(NewNodeIndex).FileName = ServerFile.FileName
                             ServerUpdateFiles(NewNodeIndex).Path = Path
-                            ServerUpdateFiles(NewNodeIndex).LastWriteTime = TargetFtpFinfObj.LastWriteTime.AddHours(-8)
+                            ServerUpdateFiles(NewNodeIndex).LastWriteTime = ServerFile.LastWriteTime.AddHours(-8)
                         End If
                     End If
                 End If
