@@ -272,15 +272,15 @@ Module ModMain
                             GetServerUpdateFiles(Ftp, FtpDir, "/")
                             If Not ServerUpdateFiles Is Nothing Then
                                 ProgressDlg.ProgressBar1.Maximum = ServerUpdateFiles.Length
-                                For i As Integer = 0 To ServerUpdateFiles.Length - 1 : Dim ConfigFileStream As FileInfo
+                                For i As Integer = 0 To ServerUpdateFiles.Length - 1 : Dim LocalFile As FileInfo
                                     If ServerUpdateFiles(i).Path <> "/" Then
                                         Dim TmpPath As New DirectoryInfo(UpdateFilePathTemp + ServerUpdateFiles(i).Path)
                                         If Not TmpPath.Exists Then TmpPath.Create()
                                         TmpPath = Nothing
                                     End If
                                     UpdateFilePath = UpdateFilePathTemp & IIf(ServerUpdateFiles(i).Path = "/", "", ServerUpdateFiles(i).Path) & "\" & ServerUpdateFiles(i).FileName
-                                    ConfigFileStream = New FileInfo(UpdateFilePath)
-                                    If ConfigFileStream.Exists AndAlso (Not ConfigFileStream.Exists OrElse Format$(ConfigFileStream.LastWriteTime, "yyyy-MM-dd HH:mm") = Format$(ServerUpdateFiles(i).LastWriteTime, "yyyy-MM-dd HH:mm")) Then
+                                    LocalFile = New FileInfo(UpdateFilePath)
+                                    If LocalFile.Exists AndAlso (Not LocalFile.Exists OrElse Format$(LocalFile.LastWriteTime, "yyyy-MM-dd HH:mm") = Format$(ServerUpdateFiles(i).LastWriteTime, "yyyy-MM-dd HH:mm")) Then
                                     Else
                                         Dim DownNewFile As Boolean = False
                                         Select Case LCase(ServerUpdateFiles(i).FileName)
@@ -299,10 +299,10 @@ Module ModMain
                                             ProgressDlg.lblCopyMsg.Text = "正在下载" & IIf(ServerUpdateFiles(i).Path = "/", "", ServerUpdateFiles(i).Path + "/") & ServerUpdateFiles(i).FileName & "..."
                                             ProgressDlg.Refresh()
                                             Ftp.GetFile("/" + FtpDir + ServerUpdateFiles(i).Path + "/" + ServerUpdateFiles(i).FileName, UpdateFilePath, False, FileAttributes.Normal, Easy.FtpSupport.FtpTransferType.ftBinary)
-                                            ConfigFileStream.LastWriteTime = ServerUpdateFiles(i).LastWriteTime
+                                            LocalFile.LastWriteTime = ServerUpdateFiles(i).LastWriteTime
                                         End If
                                     End If
-                                    ConfigFileStream = Nothing
+                                    LocalFile = Nothing
                                     ProgressDlg.ProgressBar1.Value += 1
                                 Next : ProgressDlg.Dispose()
                             End If
@@ -389,7 +389,7 @@ Module ModMain
                         Dim DirFile As New DirectoryInfo(Application.StartupPath + "\UpdateTemp")
                         Dim dirFiles As FileInfo() = DirFile.GetFiles("*.*", SearchOption.AllDirectories)
                         UpgradeDlg.ProgressBar1.Maximum = dirFiles.Length
-                        For i As Integer = 0 To dirFiles.Length - 1 : Dim ConfigFileStream As FileInfo
+                        For i As Integer = 0 To dirFiles.Length - 1 : Dim LocalFile As FileInfo
                             If LCase(dirFiles(i).Name) <> "start.exe" And _
                                 LCase(dirFiles(i).Name) <> "ftpsupport.dll" And _
                                 LCase(dirFiles(i).Name) <> "version.ini" And _
@@ -407,8 +407,8 @@ Module ModMain
                                     TmpPath = Nothing
                                 End If
                                 UpdateFilePath = Application.StartupPath + Mid$(dirFiles(i).FullName, Len(Application.StartupPath + "UpdateTemp\") + 1)
-                                ConfigFileStream = New FileInfo(UpdateFilePath)
-                                If ConfigFileStream.Exists AndAlso (Not ConfigFileStream.Exists OrElse ConfigFileStream.LastWriteTime = dirFiles(i).LastWriteTime) Then
+                                LocalFile = New FileInfo(UpdateFilePath)
+                                If LocalFile.Exists AndAlso (Not LocalFile.Exists OrElse LocalFile.LastWriteTime = dirFiles(i).LastWriteTime) Then
                                 Else
                                     Dim DownNewFile As Boolean = False
                                     Select Case LCase(dirFiles(i).Name)
@@ -427,10 +427,10 @@ Module ModMain
                                         UpgradeDlg.lblCopyMsg.Text = "正在更新" + UpdateFilePath + "..."
                                         UpgradeDlg.Refresh()
                                         dirFiles(i).CopyTo(UpdateFilePath, True)
-                                        ConfigFileStream.LastWriteTime = dirFiles(i).LastWriteTime
+                                        LocalFile.LastWriteTime = dirFiles(i).LastWriteTime
                                     End If
                                 End If
-                                ConfigFileStream = Nothing
+                                LocalFile = Nothing
                             End If
                             UpgradeDlg.ProgressBar1.Value += 1
                         Next
