@@ -171,10 +171,10 @@ Module ModWeiXin
     Public Function BuildSendMsg(ByVal SendMsg As String, ByVal UserID As String, ByVal Para As String) As SendBaseMessage
         BuildSendMsg = Nothing
 
-        Dim n As Integer = SendMsg.IndexOf(":")
-        Select Case SendMsg.Substring(0, n)
+        Dim colon As Integer = SendMsg.IndexOf(":")
+        Select Case SendMsg.Substring(0, colon)
             Case "message"
-                Dim MsgRow As DataRow = m_Connection.GetSingleRow("Select FMsgID,FMediaID,FMsgContent,FUploadDate from t_weixin_messages where FMsgID='" & SQLEncode(SendMsg.Substring(n + 1)) & "'")
+                Dim MsgRow As DataRow = m_Connection.GetSingleRow("Select FMsgID,FMediaID,FMsgContent,FUploadDate from t_weixin_messages where FMsgID='" & SQLEncode(SendMsg.Substring(colon + 1)) & "'")
                 If Not MsgRow Is Nothing Then
                     If IsDBNull(MsgRow("FUploadDate")) Then
                         If MsgRow("FMediaID") = "" Then
@@ -203,13 +203,13 @@ Module ModWeiXin
                 End If
             Case "text"
                 BuildSendMsg = New SendTextMessage
-                SendMsg = SendMsg.Substring(n + 1)
-                n = SendMsg.IndexOf(":")
-                Select Case SendMsg.Substring(0, n)
+                SendMsg = SendMsg.Substring(colon + 1)
+                colon = SendMsg.IndexOf(":")
+                Select Case SendMsg.Substring(0, colon)
                     Case "text"
-                        DirectCast(BuildSendMsg, SendTextMessage).text.content = SetContent(SendMsg.Substring(n + 1), UserID, Para)
+                        DirectCast(BuildSendMsg, SendTextMessage).text.content = SetContent(SendMsg.Substring(colon + 1), UserID, Para)
                     Case "fc"
-                        Dim FuncName As String = SendMsg.Substring(n + 1)
+                        Dim FuncName As String = SendMsg.Substring(colon + 1)
                         If FuncName.IndexOf(".") = -1 Then
                             FuncName = "dbo." & FuncName
                         End If
@@ -221,21 +221,21 @@ Module ModWeiXin
                         End Try
                         DirectCast(BuildSendMsg, SendTextMessage).text.content = m_Return
                     Case "sp"
-                        Dim ProcName As String = SendMsg.Substring(n + 1)
+                        Dim ProcName As String = SendMsg.Substring(colon + 1)
                         Try
                             Dim sCmd As Common.DbCommand = m_Connection.NewCommand(ProcName)
                             sCmd.Connection = m_Connection.Connection
                             sCmd.CommandType = CommandType.StoredProcedure
                             m_Connection.DeriveParameters(sCmd)
-                            Dim n1 As Integer = 0
-                            For n2 As Integer = 0 To sCmd.Parameters.Count - 1
-                                If sCmd.Parameters(n2).Direction = ParameterDirection.Input Or sCmd.Parameters(n2).Direction = ParameterDirection.InputOutput Then
-                                    If n1 = 0 Then
-                                        sCmd.Parameters(n2).Value = UserID
+                            Dim inputCount As Integer = 0
+                            For i As Integer = 0 To sCmd.Parameters.Count - 1
+                                If sCmd.Parameters(i).Direction = ParameterDirection.Input Or sCmd.Parameters(i).Direction = ParameterDirection.InputOutput Then
+                                    If inputCount = 0 Then
+                                        sCmd.Parameters(i).Value = UserID
                                     Else
-                                        sCmd.Parameters(n2).Value = Para
+                                        sCmd.Parameters(i).Value = Para
                                     End If
-                                    n1 = n1 + 1
+                                    inputCount = inputCount + 1
                                 End If
                             Next
                             Dim m_DataTable As New DataTable
@@ -255,7 +255,7 @@ Module ModWeiXin
             Case "image"
                 Dim m_MediaID As String
                 If Cur_MediaID = "" Then
-                    m_MediaID = UploadMedia(SendMsg.Substring(n + 1), "image")
+                    m_MediaID = UploadMedia(SendMsg.Substring(colon + 1), "image")
                     If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(m_MediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
                 Else
                     m_MediaID = Cur_MediaID
@@ -265,11 +265,11 @@ Module ModWeiXin
                     DirectCast(BuildSendMsg, SendImageMessage).image.media_id = m_MediaID
                 End If
             Case "news"
-                SendMsg = SendMsg.Substring(n + 1)
+                SendMsg = SendMsg.Substring(colon + 1)
                 Dim _nCount As Integer = GetSubStringN(SendMsg, vbTab & " " & vbTab)
                 Dim _newsList(_nCount - 1) As News
-                For n1 As Integer = 1 To _nCount
-                    Dim m_Row As String = GetSubString(SendMsg, vbTab & " " & vbTab, n1)
+                For i As Integer = 1 To _nCount
+                    Dim m_Row As String = GetSubString(SendMsg, vbTab & " " & vbTab, i)
                     Dim r As String() = Split(m_Row, vbTab)
                     Dim m_News As New News
                     With m_News
@@ -278,12 +278,12 @@ Module ModWeiXin
                         .picurl = SetContent(r(2), UserID, Para)
                         .url = SetContent(r(3), UserID, Para)
                     End With
-                    _newsList(n1 - 1) = m_News
+                    _newsList(i - 1) = m_News
                 Next
                 BuildSendMsg = New SendNewsMessage
                 DirectCast(BuildSendMsg, SendNewsMessage).news.articles = _newsList
             Case "voice"
-                Dim m_FileName As String = SendMsg.Substring(n + 1)
+                Dim m_FileName As String = SendMsg.Substring(colon + 1)
                 If m_FileName <> "" AndAlso System.IO.File.Exists(m_FileName) Then
                     Dim m_MediaID As String
                     If Cur_MediaID = "" Then
@@ -298,7 +298,7 @@ Module ModWeiXin
                     End If
                 End If
             Case "video"
-                SendMsg = SendMsg.Substring(n + 1)
+                SendMsg = SendMsg.Substring(colon + 1)
                 Dim m_FileName As String = GetSubString(SendMsg, vbTab, 3)
                 If m_FileName <> "" AndAlso System.IO.File.Exists(m_FileName) Then
                     Dim m_MediaID As String
@@ -318,7 +318,7 @@ Module ModWeiXin
                     End If
                 End If
             Case "file"
-                Dim m_FileName As String = SendMsg.Substring(n + 1)
+                Dim m_FileName As String = SendMsg.Substring(colon + 1)
                 If m_FileName <> "" AndAlso System.IO.File.Exists(m_FileName) Then
                     Dim m_MediaID As String = ""
                     If Cur_MediaID = "" Then
@@ -334,19 +334,19 @@ Module ModWeiXin
                 End If
             Case "mpnews"
                 BuildSendMsg = New SendMpNewsMessage
-                SendMsg = SendMsg.Substring(n + 1)
+                SendMsg = SendMsg.Substring(colon + 1)
                 Dim _nCount As Integer = GetSubStringN(SendMsg, vbTab & " " & vbTab)
                 Dim _mpnewsList(_nCount - 1) As mpNews
-                For n1 As Integer = 1 To _nCount
-                    Dim m_Row As String = GetSubString(SendMsg, vbTab & " " & vbTab, n1)
+                For i As Integer = 1 To _nCount
+                    Dim m_Row As String = GetSubString(SendMsg, vbTab & " " & vbTab, i)
                     Dim r As String() = Split(m_Row, vbTab)
                     Dim m_mpNews As New mpNews
                     With m_mpNews
                         .title = SetContent(r(0), UserID, Para)
                         Dim m_MediaID As String = ""
-                        If Cur_MediaID = "" OrElse n1 > 1 Then '消息行只存第一篇的封面
+                        If Cur_MediaID = "" OrElse i > 1 Then '消息行只存第一篇的封面
                             m_MediaID = UploadMedia(r(1), "image")
-                            If Cur_MessageID <> "" AndAlso m_MediaID <> "" AndAlso n1 = 1 Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(m_MediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
+                            If Cur_MessageID <> "" AndAlso m_MediaID <> "" AndAlso i = 1 Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(m_MediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
                         Else
                             m_MediaID = Cur_MediaID
                         End If
@@ -357,7 +357,7 @@ Module ModWeiXin
                         .content_source_url = SetContent(r(5), UserID, Para)
                         .content = r(6)
                     End With
-                    _mpnewsList(n1 - 1) = m_mpNews
+                    _mpnewsList(i - 1) = m_mpNews
                 Next
                 With DirectCast(BuildSendMsg, SendMpNewsMessage).mpnews
                     .articles = _mpnewsList
@@ -369,10 +369,10 @@ Module ModWeiXin
     Public Function BuildRespMsg(ByVal RespMsg As String, ByVal UserID As String, ByVal Para As String) As ResponseBaseMessage
         BuildRespMsg = Nothing
 
-        Dim n As Integer = RespMsg.IndexOf(":")
-        Select Case RespMsg.Substring(0, n)
+        Dim colon As Integer = RespMsg.IndexOf(":")
+        Select Case RespMsg.Substring(0, colon)
             Case "message"
-                Dim MsgRow As DataRow = m_Connection.GetSingleRow("Select FMsgID,FMediaID,FMsgContent,FUploadDate from t_weixin_messages where FMsgID='" & SQLEncode(RespMsg.Substring(n + 1)) & "'")
+                Dim MsgRow As DataRow = m_Connection.GetSingleRow("Select FMsgID,FMediaID,FMsgContent,FUploadDate from t_weixin_messages where FMsgID='" & SQLEncode(RespMsg.Substring(colon + 1)) & "'")
                 If Not MsgRow Is Nothing Then
                     If IsDBNull(MsgRow("FUploadDate")) Then
                         If MsgRow("FMediaID") = "" Then
@@ -401,13 +401,13 @@ Module ModWeiXin
                 End If
             Case "text"
                 BuildRespMsg = New ResponseTextMessage
-                RespMsg = RespMsg.Substring(n + 1)
-                n = RespMsg.IndexOf(":")
-                Select Case RespMsg.Substring(0, n)
+                RespMsg = RespMsg.Substring(colon + 1)
+                colon = RespMsg.IndexOf(":")
+                Select Case RespMsg.Substring(0, colon)
                     Case "text"
-                        DirectCast(BuildRespMsg, ResponseTextMessage).Content = SetContent(RespMsg.Substring(n + 1), UserID, Para)
+                        DirectCast(BuildRespMsg, ResponseTextMessage).Content = SetContent(RespMsg.Substring(colon + 1), UserID, Para)
                     Case "fc"
-                        Dim FuncName As String = RespMsg.Substring(n + 1)
+                        Dim FuncName As String = RespMsg.Substring(colon + 1)
                         If FuncName.IndexOf(".") = -1 Then
                             FuncName = "dbo." & FuncName
                         End If
@@ -419,21 +419,21 @@ Module ModWeiXin
                         End Try
                         DirectCast(BuildRespMsg, ResponseTextMessage).Content = m_Return
                     Case "sp"
-                        Dim ProcName As String = RespMsg.Substring(n + 1)
+                        Dim ProcName As String = RespMsg.Substring(colon + 1)
                         Try
                             Dim sCmd As Common.DbCommand = m_Connection.NewCommand(ProcName)
                             sCmd.Connection = m_Connection.Connection
                             sCmd.CommandType = CommandType.StoredProcedure
                             m_Connection.DeriveParameters(sCmd)
-                            Dim n1 As Integer = 0
-                            For n2 As Integer = 0 To sCmd.Parameters.Count - 1
-                                If sCmd.Parameters(n2).Direction = ParameterDirection.Input Or sCmd.Parameters(n2).Direction = ParameterDirection.InputOutput Then
-                                    If n1 = 0 Then
-                                        sCmd.Parameters(n2).Value = UserID
+                            Dim inputCount As Integer = 0
+                            For i As Integer = 0 To sCmd.Parameters.Count - 1
+                                If sCmd.Parameters(i).Direction = ParameterDirection.Input Or sCmd.Parameters(i).Direction = ParameterDirection.InputOutput Then
+                                    If inputCount = 0 Then
+                                        sCmd.Parameters(i).Value = UserID
                                     Else
-                                        sCmd.Parameters(n2).Value = Para
+                                        sCmd.Parameters(i).Value = Para
                                     End If
-                                    n1 = n1 + 1
+                                    inputCount = inputCount + 1
                                 End If
                             Next
                             Dim m_DataTable As New DataTable
@@ -453,7 +453,7 @@ Module ModWeiXin
             Case "image"
                 Dim m_MediaID As String
                 If Cur_MediaID = "" Then
-                    m_MediaID = UploadMedia(RespMsg.Substring(n + 1), "image")
+                    m_MediaID = UploadMedia(RespMsg.Substring(colon + 1), "image")
                     If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(m_MediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
                 Else
                     m_MediaID = Cur_MediaID
@@ -463,22 +463,22 @@ Module ModWeiXin
                     DirectCast(BuildRespMsg, ResponseImageMessage).MediaId = m_MediaID
                 End If
             Case "news"
-                RespMsg = RespMsg.Substring(n + 1)
+                RespMsg = RespMsg.Substring(colon + 1)
                 Dim _nCount As Integer = GetSubStringN(RespMsg, vbTab & " " & vbTab)
                 Dim _newsList(_nCount - 1) As News
-                For n1 As Integer = 0 To _nCount - 1
-                    Dim m_Row As String = GetSubString(RespMsg, vbTab & " " & vbTab, n1 + 1)
+                For i As Integer = 0 To _nCount - 1
+                    Dim m_Row As String = GetSubString(RespMsg, vbTab & " " & vbTab, i + 1)
                     Dim r As String() = Split(m_Row, vbTab)
-                    _newsList(n1) = New News
-                    _newsList(n1).title = SetContent(r(0), UserID, Para)
-                    _newsList(n1).description = SetContent(r(1), UserID, Para)
-                    _newsList(n1).picurl = SetContent(r(2), UserID, Para)
-                    _newsList(n1).url = SetContent(r(3), UserID, Para)
+                    _newsList(i) = New News
+                    _newsList(i).title = SetContent(r(0), UserID, Para)
+                    _newsList(i).description = SetContent(r(1), UserID, Para)
+                    _newsList(i).picurl = SetContent(r(2), UserID, Para)
+                    _newsList(i).url = SetContent(r(3), UserID, Para)
                 Next
                 BuildRespMsg = New ResponseNewsMessage
                 DirectCast(BuildRespMsg, ResponseNewsMessage).articles = _newsList
             Case "voice"
-                Dim m_FileName As String = RespMsg.Substring(n + 1)
+                Dim m_FileName As String = RespMsg.Substring(colon + 1)
                 If m_FileName <> "" AndAlso System.IO.File.Exists(m_FileName) Then
                     Dim m_MediaID As String
                     If Cur_MediaID = "" Then
@@ -493,7 +493,7 @@ Module ModWeiXin
                     End If
                 End If
             Case "video"
-                RespMsg = RespMsg.Substring(n + 1)
+                RespMsg = RespMsg.Substring(colon + 1)
                 Dim m_FileName As String = GetSubString(RespMsg, vbTab, 3)
                 If m_FileName <> "" AndAlso System.IO.File.Exists(m_FileName) Then
                     Dim m_MediaID As String
@@ -518,19 +518,19 @@ Module ModWeiXin
                 End If
             Case "mpnews"
                 BuildRespMsg = New ResponseMpNewsMessage
-                RespMsg = RespMsg.Substring(n + 1)
+                RespMsg = RespMsg.Substring(colon + 1)
                 Dim _nCount As Integer = GetSubStringN(RespMsg, vbTab & " " & vbTab)
                 Dim _mpnewsList(_nCount - 1) As mpNews
-                For n1 As Integer = 1 To _nCount
-                    Dim m_Row As String = GetSubString(RespMsg, vbTab & " " & vbTab, n1)
+                For i As Integer = 1 To _nCount
+                    Dim m_Row As String = GetSubString(RespMsg, vbTab & " " & vbTab, i)
                     Dim r As String() = Split(m_Row, vbTab)
                     Dim m_mpNews As New mpNews
                     With m_mpNews
                         .title = SetContent(r(0), UserID, Para)
                         Dim m_MediaID As String = ""
-                        If Cur_MediaID = "" OrElse n1 > 1 Then '消息行只存第一篇的封面
+                        If Cur_MediaID = "" OrElse i > 1 Then '消息行只存第一篇的封面
                             m_MediaID = UploadMedia(r(1), "image")
-                            If Cur_MessageID <> "" AndAlso m_MediaID <> "" AndAlso n1 = 1 Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(m_MediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
+                            If Cur_MessageID <> "" AndAlso m_MediaID <> "" AndAlso i = 1 Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(m_MediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
                         Else
                             m_MediaID = Cur_MediaID
                         End If
@@ -541,7 +541,7 @@ Module ModWeiXin
                         .content_source_url = SetContent(r(5), UserID, Para)
                         .content = r(6)
                     End With
-                    _mpnewsList(n1 - 1) = m_mpNews
+                    _mpnewsList(i - 1) = m_mpNews
                 Next
                 With DirectCast(BuildRespMsg, ResponseMpNewsMessage).mpnews
                     .articles = _mpnewsList
@@ -550,23 +550,23 @@ Module ModWeiXin
     End Function
 
     Private Function SetContent(ByVal Content As String, ByVal UserID As String, ByVal Para As String) As String
-        Dim n As Integer = Content.IndexOf("[")
-        Do While n >= 0
-            Dim n1 As Integer = Content.IndexOf("]", n + 1)
+        Dim openPos As Integer = Content.IndexOf("[")
+        Do While openPos >= 0
+            Dim closePos As Integer = Content.IndexOf("]", openPos + 1)
             Dim m_Value As String = ""
-            If n1 > n Then
-                Dim m_Name As String = Content.Substring(n + 1, n1 - n - 1)
+            If closePos > openPos Then
+                Dim m_Name As String = Content.Substring(openPos + 1, closePos - openPos - 1)
                 Select Case LCase(m_Name)
                     Case "userid"
                         m_Value = UserID
                     Case "para"
                         m_Value = Para
                 End Select
-                Content = Content.Substring(0, n) & m_Value & Content.Substring(n1 + 1)
+                Content = Content.Substring(0, openPos) & m_Value & Content.Substring(closePos + 1)
             Else
                 Exit Do
             End If
-            n = Content.IndexOf("[", n + Len(m_Value))
+            openPos = Content.IndexOf("[", openPos + Len(m_Value))
         Loop
         Return Content
     End Function
