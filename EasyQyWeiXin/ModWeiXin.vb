@@ -266,22 +266,22 @@ Module ModWeiXin
                 End If
             Case "news"
                 SendMsg = SendMsg.Substring(colon + 1)
-                Dim _nCount As Integer = GetSubStringN(SendMsg, vbTab & " " & vbTab)
-                Dim _newsList(_nCount - 1) As News
-                For i As Integer = 1 To _nCount
-                    Dim m_Row As String = GetSubString(SendMsg, vbTab & " " & vbTab, i)
-                    Dim r As String() = Split(m_Row, vbTab)
-                    Dim m_News As New News
-                    With m_News
-                        .title = SetContent(r(0), UserID, Para)
-                        .description = SetContent(r(1), UserID, Para)
-                        .picurl = SetContent(r(2), UserID, Para)
-                        .url = SetContent(r(3), UserID, Para)
+                Dim articleCount As Integer = GetSubStringN(SendMsg, vbTab & " " & vbTab)
+                Dim articles(articleCount - 1) As News
+                For i As Integer = 1 To articleCount
+                    Dim row As String = GetSubString(SendMsg, vbTab & " " & vbTab, i)
+                    Dim fields As String() = Split(row, vbTab)
+                    Dim article As New News
+                    With article
+                        .title = SetContent(fields(0), UserID, Para)
+                        .description = SetContent(fields(1), UserID, Para)
+                        .picurl = SetContent(fields(2), UserID, Para)
+                        .url = SetContent(fields(3), UserID, Para)
                     End With
-                    _newsList(i - 1) = m_News
+                    articles(i - 1) = article
                 Next
                 BuildSendMsg = New SendNewsMessage
-                DirectCast(BuildSendMsg, SendNewsMessage).news.articles = _newsList
+                DirectCast(BuildSendMsg, SendNewsMessage).news.articles = articles
             Case "voice"
                 Dim m_FileName As String = SendMsg.Substring(colon + 1)
                 If m_FileName <> "" AndAlso System.IO.File.Exists(m_FileName) Then
@@ -335,32 +335,32 @@ Module ModWeiXin
             Case "mpnews"
                 BuildSendMsg = New SendMpNewsMessage
                 SendMsg = SendMsg.Substring(colon + 1)
-                Dim _nCount As Integer = GetSubStringN(SendMsg, vbTab & " " & vbTab)
-                Dim _mpnewsList(_nCount - 1) As mpNews
-                For i As Integer = 1 To _nCount
-                    Dim m_Row As String = GetSubString(SendMsg, vbTab & " " & vbTab, i)
-                    Dim r As String() = Split(m_Row, vbTab)
-                    Dim m_mpNews As New mpNews
-                    With m_mpNews
-                        .title = SetContent(r(0), UserID, Para)
+                Dim articleCount As Integer = GetSubStringN(SendMsg, vbTab & " " & vbTab)
+                Dim articles(articleCount - 1) As mpNews
+                For i As Integer = 1 To articleCount
+                    Dim row As String = GetSubString(SendMsg, vbTab & " " & vbTab, i)
+                    Dim fields As String() = Split(row, vbTab)
+                    Dim article As New mpNews
+                    With article
+                        .title = SetContent(fields(0), UserID, Para)
                         Dim m_MediaID As String = ""
                         If Cur_MediaID = "" OrElse i > 1 Then '消息行只存第一篇的封面
-                            m_MediaID = UploadMedia(r(1), "image")
+                            m_MediaID = UploadMedia(fields(1), "image")
                             If Cur_MessageID <> "" AndAlso m_MediaID <> "" AndAlso i = 1 Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(m_MediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
                         Else
                             m_MediaID = Cur_MediaID
                         End If
                         .thumb_media_id = m_MediaID
-                        .show_cover_pic = r(2)
-                        .digest = r(3)
-                        .author = r(4)
-                        .content_source_url = SetContent(r(5), UserID, Para)
-                        .content = r(6)
+                        .show_cover_pic = fields(2)
+                        .digest = fields(3)
+                        .author = fields(4)
+                        .content_source_url = SetContent(fields(5), UserID, Para)
+                        .content = fields(6)
                     End With
-                    _mpnewsList(i - 1) = m_mpNews
+                    articles(i - 1) = article
                 Next
                 With DirectCast(BuildSendMsg, SendMpNewsMessage).mpnews
-                    .articles = _mpnewsList
+                    .articles = articles
                 End With
         End Select
     End Function
@@ -464,19 +464,19 @@ Module ModWeiXin
                 End If
             Case "news"
                 RespMsg = RespMsg.Substring(colon + 1)
-                Dim _nCount As Integer = GetSubStringN(RespMsg, vbTab & " " & vbTab)
-                Dim _newsList(_nCount - 1) As News
-                For i As Integer = 0 To _nCount - 1
-                    Dim m_Row As String = GetSubString(RespMsg, vbTab & " " & vbTab, i + 1)
-                    Dim r As String() = Split(m_Row, vbTab)
-                    _newsList(i) = New News
-                    _newsList(i).title = SetContent(r(0), UserID, Para)
-                    _newsList(i).description = SetContent(r(1), UserID, Para)
-                    _newsList(i).picurl = SetContent(r(2), UserID, Para)
-                    _newsList(i).url = SetContent(r(3), UserID, Para)
+                Dim articleCount As Integer = GetSubStringN(RespMsg, vbTab & " " & vbTab)
+                Dim articles(articleCount - 1) As News
+                For i As Integer = 0 To articleCount - 1
+                    Dim row As String = GetSubString(RespMsg, vbTab & " " & vbTab, i + 1)
+                    Dim fields As String() = Split(row, vbTab)
+                    articles(i) = New News
+                    articles(i).title = SetContent(fields(0), UserID, Para)
+                    articles(i).description = SetContent(fields(1), UserID, Para)
+                    articles(i).picurl = SetContent(fields(2), UserID, Para)
+                    articles(i).url = SetContent(fields(3), UserID, Para)
                 Next
                 BuildRespMsg = New ResponseNewsMessage
-                DirectCast(BuildRespMsg, ResponseNewsMessage).articles = _newsList
+                DirectCast(BuildRespMsg, ResponseNewsMessage).articles = articles
             Case "voice"
                 Dim m_FileName As String = RespMsg.Substring(colon + 1)
                 If m_FileName <> "" AndAlso System.IO.File.Exists(m_FileName) Then
@@ -519,32 +519,32 @@ Module ModWeiXin
             Case "mpnews"
                 BuildRespMsg = New ResponseMpNewsMessage
                 RespMsg = RespMsg.Substring(colon + 1)
-                Dim _nCount As Integer = GetSubStringN(RespMsg, vbTab & " " & vbTab)
-                Dim _mpnewsList(_nCount - 1) As mpNews
-                For i As Integer = 1 To _nCount
-                    Dim m_Row As String = GetSubString(RespMsg, vbTab & " " & vbTab, i)
-                    Dim r As String() = Split(m_Row, vbTab)
-                    Dim m_mpNews As New mpNews
-                    With m_mpNews
-                        .title = SetContent(r(0), UserID, Para)
+                Dim articleCount As Integer = GetSubStringN(RespMsg, vbTab & " " & vbTab)
+                Dim articles(articleCount - 1) As mpNews
+                For i As Integer = 1 To articleCount
+                    Dim row As String = GetSubString(RespMsg, vbTab & " " & vbTab, i)
+                    Dim fields As String() = Split(row, vbTab)
+                    Dim article As New mpNews
+                    With article
+                        .title = SetContent(fields(0), UserID, Para)
                         Dim m_MediaID As String = ""
                         If Cur_MediaID = "" OrElse i > 1 Then '消息行只存第一篇的封面
-                            m_MediaID = UploadMedia(r(1), "image")
+                            m_MediaID = UploadMedia(fields(1), "image")
                             If Cur_MessageID <> "" AndAlso m_MediaID <> "" AndAlso i = 1 Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(m_MediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
                         Else
                             m_MediaID = Cur_MediaID
                         End If
                         .thumb_media_id = m_MediaID
-                        .show_cover_pic = r(2)
-                        .digest = r(3)
-                        .author = r(4)
-                        .content_source_url = SetContent(r(5), UserID, Para)
-                        .content = r(6)
+                        .show_cover_pic = fields(2)
+                        .digest = fields(3)
+                        .author = fields(4)
+                        .content_source_url = SetContent(fields(5), UserID, Para)
+                        .content = fields(6)
                     End With
-                    _mpnewsList(i - 1) = m_mpNews
+                    articles(i - 1) = article
                 Next
                 With DirectCast(BuildRespMsg, ResponseMpNewsMessage).mpnews
-                    .articles = _mpnewsList
+                    .articles = articles
                 End With
         End Select
     End Function
