@@ -55,11 +55,11 @@ Module ModWeiXin
             reader.Close() : reader = Nothing
 
             '反序列化
-            Dim m_Json As Tocken = JsonConvert.DeserializeObject(result, GetType(Tocken))
-            If m_Json.errcode = 0 Then
-                AccessToken = m_Json.access_token
+            Dim token As Tocken = JsonConvert.DeserializeObject(result, GetType(Tocken))
+            If token.errcode = 0 Then
+                AccessToken = token.access_token
                 AccessToken_Time = Now()
-                ExpiresIn = m_Json.expires_in
+                ExpiresIn = token.expires_in
                 If Not m_Connection Is Nothing Then
                     If m_AgentID = 0 Then
                         m_Connection.Execute("Update t_weixin set FAccessToken='" & SQLEncode(AccessToken) _
@@ -72,7 +72,7 @@ Module ModWeiXin
                     End If
                 End If
             End If
-            m_Json = Nothing
+            token = Nothing
         End If
     End Sub
     Public Function GetJsSdkSign(ByVal url As String) As String
@@ -94,10 +94,10 @@ Module ModWeiXin
             tReader.Close() : tReader = Nothing
 
             '反序列化
-            Dim m_Json As jsapi_ticket = JsonConvert.DeserializeObject(tResult, GetType(jsapi_ticket))
-            If m_Json.errcode = 0 Then
-                jsapi_ticket = m_Json.ticket
-                jsapi_ticket_ExpiresIn = m_Json.expires_in
+            Dim ticket As jsapi_ticket = JsonConvert.DeserializeObject(tResult, GetType(jsapi_ticket))
+            If ticket.errcode = 0 Then
+                jsapi_ticket = ticket.ticket
+                jsapi_ticket_ExpiresIn = ticket.expires_in
                 jsapi_ticket_Time = Now()
                 If Not m_Connection Is Nothing Then
                     m_Connection.Execute("Update t_weixin_agent set Fjsapi_ticket='" & SQLEncode(jsapi_ticket) _
@@ -139,8 +139,8 @@ Module ModWeiXin
         Dim url As String = ApiBase & "/cgi-bin/media/upload?access_token=" & AccessToken & "&type=" & Type
         Try
             Dim ReturnData() As Byte = Cli.UploadFile(url, FileName)
-            Dim str As String = System.Text.Encoding.Default.GetString(ReturnData)
-            UploadMedia = Linq.JObject.Parse(str).Value(Of String)("media_id") '出错的返回没有 media_id，得 Nothing
+            Dim reply As String = System.Text.Encoding.Default.GetString(ReturnData)
+            UploadMedia = Linq.JObject.Parse(reply).Value(Of String)("media_id") '出错的返回没有 media_id，得 Nothing
         Finally
             Cli.Dispose() : Cli = Nothing
             If MyFile <> "" Then System.IO.File.Delete(MyFile)
@@ -553,20 +553,20 @@ Module ModWeiXin
         Dim openPos As Integer = Content.IndexOf("[")
         Do While openPos >= 0
             Dim closePos As Integer = Content.IndexOf("]", openPos + 1)
-            Dim m_Value As String = ""
+            Dim value As String = ""
             If closePos > openPos Then
-                Dim m_Name As String = Content.Substring(openPos + 1, closePos - openPos - 1)
-                Select Case LCase(m_Name)
+                Dim name As String = Content.Substring(openPos + 1, closePos - openPos - 1)
+                Select Case LCase(name)
                     Case "userid"
-                        m_Value = UserID
+                        value = UserID
                     Case "para"
-                        m_Value = Para
+                        value = Para
                 End Select
-                Content = Content.Substring(0, openPos) & m_Value & Content.Substring(closePos + 1)
+                Content = Content.Substring(0, openPos) & value & Content.Substring(closePos + 1)
             Else
                 Exit Do
             End If
-            openPos = Content.IndexOf("[", openPos + Len(m_Value))
+            openPos = Content.IndexOf("[", openPos + Len(value))
         Loop
         Return Content
     End Function
