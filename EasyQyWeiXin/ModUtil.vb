@@ -44,7 +44,6 @@ Module ModUtil
         request.ContentLength = byteValue.Length
         Dim writer As Stream = request.GetRequestStream()
         writer.Write(byteValue, 0, byteValue.Length)
-        Dim httpwebresponse = CType(request.GetResponse(), HttpWebResponse)
         response = request.GetResponse()
         Dim readstream As StreamReader
         readstream = New StreamReader(response.GetResponseStream(), Encoding.UTF8)
