@@ -36,7 +36,7 @@ Module ModUtil
     ''' Chinese characters are 6 bytes. The returned reply text is trimmed.
     ''' </summary>
     Public Function PostJsonData(ByVal url As String, ByVal json_data As String) As String
-        Dim sp As String
+        Dim reply As String
         Dim request As HttpWebRequest, response As WebResponse
         request = WebRequest.Create(url)
         request.Method = "post"
@@ -47,27 +47,27 @@ Module ModUtil
         response = request.GetResponse()
         Dim readstream As StreamReader
         readstream = New StreamReader(response.GetResponseStream(), Encoding.UTF8)
-        sp = readstream.ReadToEnd().Trim()
+        reply = readstream.ReadToEnd().Trim()
         readstream.Close()
         writer.Close()
         request = Nothing
-        Return sp
+        Return reply
     End Function
     ''' <summary>
     ''' Unlike PostJsonData, the reply text is returned untrimmed.
     ''' </summary>
     Public Function GetJsonData(ByVal url As String) As String
-        Dim sp As String
+        Dim reply As String
         Dim request As HttpWebRequest
         request = WebRequest.Create(url)
         request.Method = "get"
         Dim httpwebresponse = CType(request.GetResponse(), HttpWebResponse)
         Dim readstream As StreamReader
         readstream = New StreamReader(httpwebresponse.GetResponseStream(), Encoding.UTF8)
-        sp = readstream.ReadToEnd()
+        reply = readstream.ReadToEnd()
         readstream.Close()
         readstream = Nothing
-        Return sp
+        Return reply
     End Function
 
 
