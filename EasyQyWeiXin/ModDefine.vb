@@ -100,11 +100,11 @@ Public Enum ResponseMsgTypeEnum
     ''' </summary>
     video
     ''' <summary>
-    '''  图文消息（也叫单图文消息，350和58在一个接口下，为了便于区分和考虑以后的发展，我们这里将56命名为单图文）
+    '''  图文消息（news）
     ''' </summary>
     [news] = 5
     ''' <summary>
-    '''  图文消息（也叫单图文消息，350和58在一个接口下，为了便于区分和考虑以后的发展，我们这里将56命名为单图文）
+    '''  图文消息（mpnews）
     ''' </summary>
     mpnews
 End Enum
