@@ -115,22 +115,22 @@ Module ModWeiXin
     Public Function UploadMedia(ByVal FileName As String, ByVal Type As String) As String
         GetAccessToken()
         Dim Cli As New System.Net.WebClient
-        Dim MyFile As String = "" '不释放，则为远程网址（正端的媒体文件） 
+        Dim TempFile As String = "" '远程网址的媒体文件下载到的临时文件，用后删除
         '上传媒体文件
         If Left(FileName, 7).ToLower = "http://" OrElse Left(FileName, 8).ToLower = "https://" Then
             '--远程网址
             If System.Web.HttpContext.Current Is Nothing Then
-                MyFile = Environment.CurrentDirectory & "\" & System.Guid.NewGuid.ToString & ".jpg"
+                TempFile = Environment.CurrentDirectory & "\" & System.Guid.NewGuid.ToString & ".jpg"
             Else
-                MyFile = System.Web.HttpContext.Current.Server.MapPath(".") & "\" & System.Guid.NewGuid.ToString & ".jpg"
+                TempFile = System.Web.HttpContext.Current.Server.MapPath(".") & "\" & System.Guid.NewGuid.ToString & ".jpg"
             End If
             Try
-                Cli.DownloadFile(FileName, MyFile)
+                Cli.DownloadFile(FileName, TempFile)
             Catch ex As Exception
-                Cli.Dispose() : System.IO.File.Delete(MyFile)
+                Cli.Dispose() : System.IO.File.Delete(TempFile)
                 Throw New Exception("上传的远程媒体文件" & FileName & "不存在！")
             End Try
-            FileName = MyFile
+            FileName = TempFile
         Else
             '--本地文件
             If Not System.IO.File.Exists(FileName) Then Throw New Exception("上传的本地媒体文件" & FileName & "不存在！")
@@ -143,7 +143,7 @@ Module ModWeiXin
             UploadMedia = Linq.JObject.Parse(reply).Value(Of String)("media_id") '出错的返回没有 media_id，得 Nothing
         Finally
             Cli.Dispose() : Cli = Nothing
-            If MyFile <> "" Then System.IO.File.Delete(MyFile)
+            If TempFile <> "" Then System.IO.File.Delete(TempFile)
         End Try
     End Function
     ''' <summary>下载保存媒体资源</summary>
