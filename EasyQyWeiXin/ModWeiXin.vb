@@ -163,11 +163,11 @@ Module ModWeiXin
         Cli.Dispose() : Cli = Nothing
     End Function
 
-    ''' <summary>生成需要发送的消息</summary>
     Public DirectSend As Boolean = False
     Public SenderAgent As String
     <ThreadStatic()> Public Cur_MessageID As String '每个线程各自一份
     <ThreadStatic()> Public Cur_MediaID As String
+    ''' <summary>生成需要发送的消息</summary>
     Public Function BuildSendMsg(ByVal SendMsg As String, ByVal UserID As String, ByVal Para As String) As SendBaseMessage
         BuildSendMsg = Nothing
 
@@ -365,7 +365,7 @@ Module ModWeiXin
         End Select
     End Function
 
-    ''' <summary>生成需要发送的消息集合</summary>
+    ''' <summary>生成需要回复的消息</summary>
     Public Function BuildRespMsg(ByVal RespMsg As String, ByVal UserID As String, ByVal Para As String) As ResponseBaseMessage
         BuildRespMsg = Nothing
 
