@@ -1,5 +1,5 @@
 ' The form's designer part: the commands, menus, toolbar, tree, grid and status bar that the
-' code of frmPayMgr.vb … frmPayMgr.8.vb uses, and each of its handlers joined to its event.
+' code of frmPayMgr.vb and the other partial files frmPayMgr.*.vb uses, and each of its handlers joined to its event.
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmPayMgr
     Inherits System.Windows.Forms.Form
