@@ -53,7 +53,7 @@ Friend Class frmReadAllData
     Private Sub btnRead_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRead.Click
         ' Tag stays "sys" for the whole read and is set back to "" only just before Update.
         Me.Grid.Tag = "sys"
-        Dim strskin As String, row As DataRow
+        Dim ColumnName As String, row As DataRow
         Dim tb As DataTable
 
 
@@ -65,8 +65,8 @@ Friend Class frmReadAllData
         ' skips the read. A failure shows a message and the next read still runs. Employees absent
         ' from a result keep whatever their cell already held; nothing is cleared.
         If EasyUser.ReadPublicValue(Me.ProjID & "-0-Visible", "1") = "1" Then
-            strskin = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-0-Column'")
-            If strskin <> "" Then
+            ColumnName = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-0-Column'")
+            If ColumnName <> "" Then
                 ' Piece-rate and hourly reads use the picked date range, not Year and Month. They
                 ' count only bills with FCheck1=1 and sum them per employee.
                 sql = "Select b.FEmpID,sum(b.FMoney) as FValue " & _
@@ -86,7 +86,7 @@ Friend Class frmReadAllData
                         ' skipped but still counted in the progress text.
                         row2 = Me.Grid.FindRow(row("FEmpID"), 0, "FEmpID", False, True, True)
                         If row2 >= 0 Then
-                            Me.Grid.Item(row2, strskin, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
+                            Me.Grid.Item(row2, ColumnName, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
                             i += 1
                         End If
                         frmsp.Label1.Text = "正在读入第" & j & "/" & tb.Rows.Count & "位员工的计件工资数据，请稍等..."
@@ -104,8 +104,8 @@ Friend Class frmReadAllData
             End If
         End If
         If EasyUser.ReadPublicValue(Me.ProjID & "-1-Visible", "1") = "1" Then
-            strskin = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-1-Column'")
-            If strskin <> "" Then
+            ColumnName = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-1-Column'")
+            If ColumnName <> "" Then
                 sql = "Select b.FEmpID,sum(b.FMoney) as FValue " & _
                         "from Bill_EmpTimeDayReport_Base a inner join Bill_EmpTimeDayReport_Detail b on a.FBillID=b.FBillID " & _
                         "Where a.FDate between '" & Format(Me.DateTimePicker1.Value, "yyyy-MM-dd") & "' And '" & Format(Me.DateTimePicker2.Value, "yyyy-MM-dd") & "' And a.FCheck1=1 Group by b.FEmpID"
@@ -121,7 +121,7 @@ Friend Class frmReadAllData
                         j += 1
                         row2 = Me.Grid.FindRow(row("FEmpID"), 0, "FEmpID", False, True, True)
                         If row2 >= 0 Then
-                            Me.Grid.Item(row2, strskin, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
+                            Me.Grid.Item(row2, ColumnName, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
                             i += 1
                         End If
                         frmsp.Label1.Text = "正在读入第" & j & "/" & tb.Rows.Count & "位员工的计时工资数据，请稍等..."
@@ -139,8 +139,8 @@ Friend Class frmReadAllData
             End If
         End If
         If EasyUser.ReadPublicValue(Me.ProjID & "-2-Visible", "1") = "1" Then
-            strskin = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-2-Column'")
-            If strskin <> "" Then
+            ColumnName = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-2-Column'")
+            If ColumnName <> "" Then
                 ' Rewards and penalties come from the same bill tables and differ only in FKind:
                 ' '奖励' here and '惩处' in the next read.
                 sql = "Select b.FEmpID,sum(isnull(b.FMoney,0)) as FValue " & _
@@ -158,7 +158,7 @@ Friend Class frmReadAllData
                         j += 1
                         row2 = Me.Grid.FindRow(row("FEmpID"), 0, "FEmpID", False, True, True)
                         If row2 >= 0 Then
-                            Me.Grid.Item(row2, strskin, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
+                            Me.Grid.Item(row2, ColumnName, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
                             i += 1
                         End If
                         frmsp.Label1.Text = "正在读入第" & j & "/" & tb.Rows.Count & "位员工的奖励数据，请稍等..."
@@ -176,8 +176,8 @@ Friend Class frmReadAllData
             End If
         End If
         If EasyUser.ReadPublicValue(Me.ProjID & "-3-Visible", "1") = "1" Then
-            strskin = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-3-Column'")
-            If strskin <> "" Then
+            ColumnName = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-3-Column'")
+            If ColumnName <> "" Then
                 sql = "Select b.FEmpID,sum(isnull(b.FMoney,0)) as FValue " & _
                         "from Bill_EmpRewardsAndPunishment_Base a inner join Bill_EmpRewardsAndPunishment_Detail b on a.FBillID=b.FBillID " & _
                         "Where a.FDate between '" & Format(Me.DateTimePicker1.Value, "yyyy-MM-dd") & "' And '" & Format(Me.DateTimePicker2.Value, "yyyy-MM-dd") & "' And a.FCheck1=1 And a.FKind='惩处' Group by b.FEmpID"
@@ -193,7 +193,7 @@ Friend Class frmReadAllData
                         j += 1
                         row2 = Me.Grid.FindRow(row("FEmpID"), 0, "FEmpID", False, True, True)
                         If row2 >= 0 Then
-                            Me.Grid.Item(row2, strskin, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
+                            Me.Grid.Item(row2, ColumnName, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
                             i += 1
                         End If
                         frmsp.Label1.Text = "正在读入第" & j & "/" & tb.Rows.Count & "位员工的惩处数据，请稍等..."
@@ -211,8 +211,8 @@ Friend Class frmReadAllData
             End If
         End If
         If EasyUser.ReadPublicValue(Me.ProjID & "-4-Visible", "1") = "1" Then
-            strskin = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-4-Column'")
-            If strskin <> "" Then
+            ColumnName = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-4-Column'")
+            If ColumnName <> "" Then
                 ' From here on the attendance reads filter by Year and Month, not by the pickers.
                 ' They return rows only when the chk_Emp_Work_Month row for that month has
                 ' FCheck=1.
@@ -231,7 +231,7 @@ Friend Class frmReadAllData
                         j += 1
                         row2 = Me.Grid.FindRow(row("FEmpID"), 0, "FEmpID", False, True, True)
                         If row2 >= 0 Then
-                            Me.Grid.Item(row2, strskin, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
+                            Me.Grid.Item(row2, ColumnName, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
                             i += 1
                         End If
                         frmsp.Label1.Text = "正在读入第" & j & "/" & tb.Rows.Count & "位员工的出勤数据，请稍等..."
@@ -249,8 +249,8 @@ Friend Class frmReadAllData
             End If
         End If
         If EasyUser.ReadPublicValue(Me.ProjID & "-5-Visible", "1") = "1" Then
-            strskin = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-5-Column'")
-            If strskin <> "" Then
+            ColumnName = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-5-Column'")
+            If ColumnName <> "" Then
                 ' A DataStyle of "0" gives hours, and it is also the result when the key is unset
                 ' because the default is 0. Multiplying by 1.00 keeps the division from
                 ' truncating, so 90 minutes gives 1.5 instead of 1. Any other DataStyle reads the
@@ -270,7 +270,7 @@ Friend Class frmReadAllData
                         j += 1
                         row2 = Me.Grid.FindRow(row("FEmpID"), 0, "FEmpID", False, True, True)
                         If row2 >= 0 Then
-                            Me.Grid.Item(row2, strskin, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
+                            Me.Grid.Item(row2, ColumnName, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
                             i += 1
                         End If
                         frmsp.Label1.Text = "正在读入第" & j & "/" & tb.Rows.Count & "位员工的工作日加班数据，请稍等..."
@@ -288,8 +288,8 @@ Friend Class frmReadAllData
             End If
         End If
         If EasyUser.ReadPublicValue(Me.ProjID & "-6-Visible", "1") = "1" Then
-            strskin = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-6-Column'")
-            If strskin <> "" Then
+            ColumnName = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-6-Column'")
+            If ColumnName <> "" Then
                 sql = "Select b.FEmpID," & IIf(EasyUser.ReadPublicValue(Me.ProjID & "-6-DataStyle", 0) = "0", "1.00*b.FOverMinutes2/60", "b.FOverDays2") & " as FValue " & _
                     "from chk_Emp_Work_Month a inner join chk_Emp_Work_Total b on a.FYear=b.FYear And a.FMonth=b.FMonth " & _
                     "Where a.FYear=" & Me.Year & " And a.FMonth=" & Me.Month & " And a.FCheck=1"
@@ -305,7 +305,7 @@ Friend Class frmReadAllData
                         j += 1
                         row2 = Me.Grid.FindRow(row("FEmpID"), 0, "FEmpID", False, True, True)
                         If row2 >= 0 Then
-                            Me.Grid.Item(row2, strskin, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
+                            Me.Grid.Item(row2, ColumnName, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
                             i += 1
                         End If
                         frmsp.Label1.Text = "正在读入第" & j & "/" & tb.Rows.Count & "位员工的休息日加班数据，请稍等..."
@@ -323,8 +323,8 @@ Friend Class frmReadAllData
             End If
         End If
         If EasyUser.ReadPublicValue(Me.ProjID & "-7-Visible", "1") = "1" Then
-            strskin = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-7-Column'")
-            If strskin <> "" Then
+            ColumnName = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-7-Column'")
+            If ColumnName <> "" Then
                 sql = "Select b.FEmpID," & IIf(EasyUser.ReadPublicValue(Me.ProjID & "-7-DataStyle", 0) = "0", "1.00*b.FOverMinutes3/60", "b.FOverDays3") & " as FValue " & _
                     "from chk_Emp_Work_Month a inner join chk_Emp_Work_Total b on a.FYear=b.FYear And a.FMonth=b.FMonth " & _
                     "Where a.FYear=" & Me.Year & " And a.FMonth=" & Me.Month & " And a.FCheck=1"
@@ -340,7 +340,7 @@ Friend Class frmReadAllData
                         j += 1
                         row2 = Me.Grid.FindRow(row("FEmpID"), 0, "FEmpID", False, True, True)
                         If row2 >= 0 Then
-                            Me.Grid.Item(row2, strskin, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
+                            Me.Grid.Item(row2, ColumnName, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
                             i += 1
                         End If
                         frmsp.Label1.Text = "正在读入第" & j & "/" & tb.Rows.Count & "位员工的节假日加班数据，请稍等..."
@@ -358,8 +358,8 @@ Friend Class frmReadAllData
             End If
         End If
         If EasyUser.ReadPublicValue(Me.ProjID & "-8-Visible", "1") = "1" Then
-            strskin = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-8-Column'")
-            If strskin <> "" Then
+            ColumnName = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-8-Column'")
+            If ColumnName <> "" Then
                 sql = "Select b.FEmpID,b.FLeaveDays1 as FValue " & _
                     "from chk_Emp_Work_Month a inner join chk_Emp_Work_Total b on a.FYear=b.FYear And a.FMonth=b.FMonth " & _
                     "Where a.FYear=" & Me.Year & " And a.FMonth=" & Me.Month & " And a.FCheck=1"
@@ -375,7 +375,7 @@ Friend Class frmReadAllData
                         j += 1
                         row2 = Me.Grid.FindRow(row("FEmpID"), 0, "FEmpID", False, True, True)
                         If row2 >= 0 Then
-                            Me.Grid.Item(row2, strskin, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
+                            Me.Grid.Item(row2, ColumnName, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
                             i += 1
                         End If
                         frmsp.Label1.Text = "正在读入第" & j & "/" & tb.Rows.Count & "位员工的病假天数，请稍等..."
@@ -393,8 +393,8 @@ Friend Class frmReadAllData
             End If
         End If
         If EasyUser.ReadPublicValue(Me.ProjID & "-9-Visible", "1") = "1" Then
-            strskin = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-9-Column'")
-            If strskin <> "" Then
+            ColumnName = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-9-Column'")
+            If ColumnName <> "" Then
                 sql = "Select b.FEmpID,b.FLeaveDays2 as FValue " & _
                     "from chk_Emp_Work_Month a inner join chk_Emp_Work_Total b on a.FYear=b.FYear And a.FMonth=b.FMonth " & _
                     "Where a.FYear=" & Me.Year & " And a.FMonth=" & Me.Month & " And a.FCheck=1"
@@ -410,7 +410,7 @@ Friend Class frmReadAllData
                         j += 1
                         row2 = Me.Grid.FindRow(row("FEmpID"), 0, "FEmpID", False, True, True)
                         If row2 >= 0 Then
-                            Me.Grid.Item(row2, strskin, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
+                            Me.Grid.Item(row2, ColumnName, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
                             i += 1
                         End If
                         frmsp.Label1.Text = "正在读入第" & j & "/" & tb.Rows.Count & "位员工的事假天数，请稍等..."
@@ -428,8 +428,8 @@ Friend Class frmReadAllData
             End If
         End If
         If EasyUser.ReadPublicValue(Me.ProjID & "-10-Visible", "1") = "1" Then
-            strskin = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-10-Column'")
-            If strskin <> "" Then
+            ColumnName = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-10-Column'")
+            If ColumnName <> "" Then
                 sql = "Select b.FEmpID,b.FLeaveDays3 as FValue " & _
                     "from chk_Emp_Work_Month a inner join chk_Emp_Work_Total b on a.FYear=b.FYear And a.FMonth=b.FMonth " & _
                     "Where a.FYear=" & Me.Year & " And a.FMonth=" & Me.Month & " And a.FCheck=1"
@@ -445,7 +445,7 @@ Friend Class frmReadAllData
                         j += 1
                         row2 = Me.Grid.FindRow(row("FEmpID"), 0, "FEmpID", False, True, True)
                         If row2 >= 0 Then
-                            Me.Grid.Item(row2, strskin, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
+                            Me.Grid.Item(row2, ColumnName, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
                             i += 1
                         End If
                         frmsp.Label1.Text = "正在读入第" & j & "/" & tb.Rows.Count & "位员工的年休假天数，请稍等..."
@@ -463,8 +463,8 @@ Friend Class frmReadAllData
             End If
         End If
         If EasyUser.ReadPublicValue(Me.ProjID & "-11-Visible", "1") = "1" Then
-            strskin = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-11-Column'")
-            If strskin <> "" Then
+            ColumnName = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-11-Column'")
+            If ColumnName <> "" Then
                 Dim strCaption As String
                 ' The caption from CommandText is reused in the progress text and in the error
                 ' message, so a renamed command shows its own name in both.
@@ -484,7 +484,7 @@ Friend Class frmReadAllData
                         j += 1
                         row2 = Me.Grid.FindRow(row("FEmpID"), 0, "FEmpID", False, True, True)
                         If row2 >= 0 Then
-                            Me.Grid.Item(row2, strskin, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
+                            Me.Grid.Item(row2, ColumnName, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
                             i += 1
                         End If
                         frmsp.Label1.Text = "正在" & strCaption & "，请稍等" & j & "/" & tb.Rows.Count & "..."
@@ -504,8 +504,8 @@ Friend Class frmReadAllData
         ' Commands 12 to 16 default to Nothing rather than "1", so they run only when their
         ' Visible key has been set to "1". Commands 0 to 11 run unless switched off.
         If EasyUser.ReadPublicValue(Me.ProjID & "-12-Visible", Nothing) = "1" Then
-            strskin = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-12-Column'")
-            If strskin <> "" Then
+            ColumnName = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-12-Column'")
+            If ColumnName <> "" Then
                 Dim strCaption As String
                 strCaption = EasyUser.ReadPublicValue(Me.ProjID & "-12-CommandText", "读入其它假天数")
                 sql = "Select b.FEmpID,b.FLeaveDays5 as FValue " & _
@@ -523,7 +523,7 @@ Friend Class frmReadAllData
                         j += 1
                         row2 = Me.Grid.FindRow(row("FEmpID"), 0, "FEmpID", False, True, True)
                         If row2 >= 0 Then
-                            Me.Grid.Item(row2, strskin, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
+                            Me.Grid.Item(row2, ColumnName, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
                             i += 1
                         End If
                         frmsp.Label1.Text = "正在" & strCaption & "，请稍等" & j & "/" & tb.Rows.Count & "..."
@@ -541,8 +541,8 @@ Friend Class frmReadAllData
             End If
         End If
         If EasyUser.ReadPublicValue(Me.ProjID & "-13-Visible", Nothing) = "1" Then
-            strskin = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-13-Column'")
-            If Not strskin = "" Then
+            ColumnName = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-13-Column'")
+            If Not ColumnName = "" Then
                 sql = "Select b.FEmpID,b.FOnWorkLateDays as FValue " & _
                     "from chk_Emp_Work_Month a inner join chk_Emp_Work_Total b on a.FYear=b.FYear And a.FMonth=b.FMonth " & _
                     "Where a.FYear=" & Me.Year & " And a.FMonth=" & Me.Month & " And a.FCheck=1"
@@ -558,7 +558,7 @@ Friend Class frmReadAllData
                         j += 1
                         row2 = Me.Grid.FindRow(row("FEmpID"), 0, "FEmpID", False, True, True)
                         If row2 >= 0 Then
-                            Me.Grid.Item(row2, strskin, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
+                            Me.Grid.Item(row2, ColumnName, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
                             i += 1
                         End If
                         frmsp.Label1.Text = "正在读入第" & j & "/" & tb.Rows.Count & "位员工的迟到数据，请稍等..."
@@ -576,8 +576,8 @@ Friend Class frmReadAllData
             End If
         End If
         If EasyUser.ReadPublicValue(Me.ProjID & "-14-Visible", Nothing) = "1" Then
-            strskin = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-14-Column'")
-            If Not strskin = "" Then
+            ColumnName = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-14-Column'")
+            If Not ColumnName = "" Then
                 sql = "Select b.FEmpID,b.FOffWorkEarlyDays as FValue " & _
                     "from chk_Emp_Work_Month a inner join chk_Emp_Work_Total b on a.FYear=b.FYear And a.FMonth=b.FMonth " & _
                     "Where a.FYear=" & Me.Year & " And a.FMonth=" & Me.Month & " And a.FCheck=1"
@@ -593,7 +593,7 @@ Friend Class frmReadAllData
                         j += 1
                         row2 = Me.Grid.FindRow(row("FEmpID"), 0, "FEmpID", False, True, True)
                         If row2 >= 0 Then
-                            Me.Grid.Item(row2, strskin, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
+                            Me.Grid.Item(row2, ColumnName, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
                             i += 1
                         End If
                         frmsp.Label1.Text = "正在读入第" & j & "/" & tb.Rows.Count & "位员工的早退数据，请稍等..."
@@ -611,8 +611,8 @@ Friend Class frmReadAllData
             End If
         End If
         If EasyUser.ReadPublicValue(Me.ProjID & "-15-Visible", Nothing) = "1" Then
-            strskin = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-15-Column'")
-            If Not strskin = "" Then
+            ColumnName = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-15-Column'")
+            If Not ColumnName = "" Then
                 sql = "Select b.FEmpID,b.FAbsentDays as FValue " & _
                     "from chk_Emp_Work_Month a inner join chk_Emp_Work_Total b on a.FYear=b.FYear And a.FMonth=b.FMonth " & _
                     "Where a.FYear=" & Me.Year & " And a.FMonth=" & Me.Month & " And a.FCheck=1"
@@ -628,7 +628,7 @@ Friend Class frmReadAllData
                         j += 1
                         row2 = Me.Grid.FindRow(row("FEmpID"), 0, "FEmpID", False, True, True)
                         If row2 >= 0 Then
-                            Me.Grid.Item(row2, strskin, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
+                            Me.Grid.Item(row2, ColumnName, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
                             i += 1
                         End If
                         frmsp.Label1.Text = "正在读入第" & j & "/" & tb.Rows.Count & "位员工的旷工数据，请稍等..."
@@ -646,8 +646,8 @@ Friend Class frmReadAllData
             End If
         End If
         If EasyUser.ReadPublicValue(Me.ProjID & "-16-Visible", Nothing) = "1" Then
-            strskin = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-16-Column'")
-            If Not strskin = "" Then
+            ColumnName = CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='" & Me.ProjID & "-16-Column'")
+            If Not ColumnName = "" Then
                 sql = "Select b.FEmpID,b.FOffDays as FValue " & _
                     "from chk_Emp_Work_Month a inner join chk_Emp_Work_Total b on a.FYear=b.FYear And a.FMonth=b.FMonth " & _
                     "Where a.FYear=" & Me.Year & " And a.FMonth=" & Me.Month & " And a.FCheck=1"
@@ -663,7 +663,7 @@ Friend Class frmReadAllData
                         j += 1
                         row2 = Me.Grid.FindRow(row("FEmpID"), 0, "FEmpID", False, True, True)
                         If row2 >= 0 Then
-                            Me.Grid.Item(row2, strskin, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
+                            Me.Grid.Item(row2, ColumnName, EasyGrid.BufferNameEnum.Primary, True) = row("FValue")
                             i += 1
                         End If
                         frmsp.Label1.Text = "正在读入第" & j & "/" & tb.Rows.Count & "位员工的出差数据，请稍等..."
