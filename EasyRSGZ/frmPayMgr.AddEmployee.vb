@@ -149,32 +149,32 @@ Partial Friend Class frmPayMgr
                     Dim p As Integer
                     DestCol = Mid(drCol("FColumnExpression"), InStrRev(drCol("FColumnExpression"), "[") + 1, Len(drCol("FColumnExpression")) - InStrRev(drCol("FColumnExpression"), "[") - 1)
                     DestColumn = CnnMain.GetSingleValue("Select FExpress from t_ItemPropDesc Where FItemClassID='" & ModMain.Employee_ItemClassID & "' And FSQLColumnName='" & DestCol & "'")
-                    Dim FSrcTable As String
-                    FSrcTable = ""
+                    Dim ItemID As String
+                    ItemID = ""
                     p = InStr(LCase(DestColumn), "sql:")
                     If p > 0 Then
                         Dim i As Integer
                         i = InStr(LCase(DestColumn), "local:")
 
                         If p > i Or i = 0 Then
-                            FSrcTable = Mid(DestColumn, p + 4)
+                            ItemID = Mid(DestColumn, p + 4)
                         Else
-                            FSrcTable = Mid(DestColumn, p + 4, i - p - 4)
+                            ItemID = Mid(DestColumn, p + 4, i - p - 4)
                         End If
                     End If
-                    Dim TypeName As String = ""
-                    If FSrcTable = "" Then
-                        TypeName = CnnMain.GetSingleValue("Select FSrcTable from t_ItemPropDesc Where FItemClassID='" & ModMain.Employee_ItemClassID & "' And FSQLColumnName='" & DestCol & "' And FSrcTable<>'' And FSrcField='FID'")
+                    Dim SrcTable As String = ""
+                    If ItemID = "" Then
+                        SrcTable = CnnMain.GetSingleValue("Select FSrcTable from t_ItemPropDesc Where FItemClassID='" & ModMain.Employee_ItemClassID & "' And FSQLColumnName='" & DestCol & "' And FSrcTable<>'' And FSrcField='FID'")
                     End If
                     Dim Str_EmpValue As String
-                    If TypeName = "" Then
-                        If FSrcTable = "" Then
+                    If SrcTable = "" Then
+                        If ItemID = "" Then
                             Str_EmpValue = IsNull(CnnMain.GetSingleValue("Select " & DestCol & " from t_Employee Where FID=" & drEmp("FID")), "")
                         Else
                             Str_EmpValue = IsNull(CnnMain.GetSingleValue("Select " & DestCol & " from (" & strEmpBase & " Where t_Employee.FID=" & drEmp("FID") & ") a"), "")
                         End If
                     Else
-                        Str_EmpValue = CnnMain.GetSingleValue("Select IsNull(b.FName,'') from t_Employee a left outer join " & TypeName & " b on a." & DestCol & "=b.FID Where a.FID=" & drEmp("FID"))
+                        Str_EmpValue = CnnMain.GetSingleValue("Select IsNull(b.FName,'') from t_Employee a left outer join " & SrcTable & " b on a." & DestCol & "=b.FID Where a.FID=" & drEmp("FID"))
                     End If
                     If drCol("FDataType") = 1 Then
                         CnnMain.Execute("Update gz_pay set " & drCol("FColumnName") & "='" & SQLEncode(Str_EmpValue) & "' Where FProjID=" & ProjID & " And FYear=" & Year & " And FMonth=" & Month & " And FEmpID=" & drEmp("FID"))

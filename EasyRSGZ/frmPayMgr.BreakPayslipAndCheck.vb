@@ -277,13 +277,13 @@ Partial Friend Class frmPayMgr
                         Exit Sub
                     End If
 
-                    Dim yr, mh As Short
+                    Dim nextYear, nextMonth As Short
                     ' Finds the nearest later month that already has pay data, because its rows
                     ' also hold an opening balance that must be restated.
                     dtrSource = CnnAccount.GetSingleRow("Select top 1 FYear,FMonth from gz_projects_pay Where FProjID=" & ProjID & " And (FYear>" & Year & " or FYear=" & Year & " And FMonth>" & Month & ") Order by FYear,FMonth")
                     If Not dtrSource Is Nothing Then
-                        yr = dtrSource("FYear")
-                        mh = dtrSource("FMonth")
+                        nextYear = dtrSource("FYear")
+                        nextMonth = dtrSource("FMonth")
                     End If
 
                     Dim DT As DataTable = CnnAccount.GetDataTable("Select FEmpID,isnull(gz_Less,0) as gz_Less from gz_pay Where FYear=" & Year & " And FMonth=" & Month & " And FProjID=" & ProjID)
@@ -296,10 +296,10 @@ Partial Friend Class frmPayMgr
                         ' 50, this month's Less 120, FactPay 900 gives ShouldPay 1070, Less 170
                         ' and Init 120.
                         CnnAccount.Execute("Update gz_pay_standard set gz_Init=" & RR("gz_Less") & ",gz_Less=isnull(gz_ShouldPay,0)-isnull(gz_Init,0)+(" & RR("gz_Less") & ")-isnull(gz_FactPay,0),gz_ShouldPay=isnull(gz_ShouldPay,0)-isnull(gz_Init,0)+(" & RR("gz_Less") & ") Where FProjID=" & ProjID & " And FEmpID=" & RR("FEmpID"))
-                        ' mh stays 0 when no later month exists, so only the standard table
+                        ' nextMonth stays 0 when no later month exists, so only the standard table
                         ' receives the carried balance.
-                        If mh > 0 Then
-                            CnnAccount.Execute("Update gz_pay set gz_Init=" & RR("gz_Less") & ",gz_Less=isnull(gz_ShouldPay,0)-isnull(gz_Init,0)+(" & RR("gz_Less") & ")-isnull(gz_FactPay,0),gz_ShouldPay=isnull(gz_ShouldPay,0)-isnull(gz_Init,0)+(" & RR("gz_Less") & ") Where FYear=" & yr & " And FMonth=" & mh & " And FProjID=" & ProjID & " And FEmpID=" & RR("FEmpID"))
+                        If nextMonth > 0 Then
+                            CnnAccount.Execute("Update gz_pay set gz_Init=" & RR("gz_Less") & ",gz_Less=isnull(gz_ShouldPay,0)-isnull(gz_Init,0)+(" & RR("gz_Less") & ")-isnull(gz_FactPay,0),gz_ShouldPay=isnull(gz_ShouldPay,0)-isnull(gz_Init,0)+(" & RR("gz_Less") & ") Where FYear=" & nextYear & " And FMonth=" & nextMonth & " And FProjID=" & ProjID & " And FEmpID=" & RR("FEmpID"))
                         End If
                     Next RR
                 Else

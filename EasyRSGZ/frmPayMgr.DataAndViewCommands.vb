@@ -111,7 +111,7 @@ Partial Friend Class frmPayMgr
         Dim EmpID As Integer = EasyBase.BaseSelectSingle("t_Employee", "t_Employee.FDisabled=0", "", 0, Nothing, True, "Name:FID;Visible:False" & vbTab & "Name:FCode" & vbTab & "Name:FName" & vbTab & "Name:FName_Spell;Visible:False")
         If EmpID > 0 Then
             '先定位到相应的方案
-            Dim ID As Integer = CnnAccount.GetSingleValue("Select FProjID from gz_pay Where FEmpID=" & EmpID & " And FYear=" & Year & " And FMonth=" & Month)
+            Dim EmpProjID As Integer = CnnAccount.GetSingleValue("Select FProjID from gz_pay Where FEmpID=" & EmpID & " And FYear=" & Year & " And FMonth=" & Month)
             ' The grid is searched first so that the tree selection is left alone when the
             ' employee is already shown.
             Dim Row As Integer = EasyGrid1.FindRow(EmpID, 0, "FEmpID", False, True, True)
@@ -123,7 +123,7 @@ Partial Friend Class frmPayMgr
                 ' from the root node. The loop does not stop at a match, so the last matching node
                 ' stays selected.
                 For Each node In BasicNodeTreeView1.Nodes
-                    If Val(node.StateImageKey) = ID Then
+                    If Val(node.StateImageKey) = EmpProjID Then
                         BasicNodeTreeView1.SelectedNode = node
                     End If
                 Next node

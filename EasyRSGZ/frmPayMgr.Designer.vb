@@ -1078,8 +1078,8 @@ Partial Class frmPayMgr
         'Event handlers
         '
         AddHandler MyBase.Load, AddressOf frmPayMgr_Load
-        AddHandler MyBase.Closed, AddressOf frmPayMgrInput_Closed
-        AddHandler Me.BasicNodeTreeView1.AfterSelect, AddressOf BasicTreeView1_AfterSelect
+        AddHandler MyBase.Closed, AddressOf frmPayMgr_Closed
+        AddHandler Me.BasicNodeTreeView1.AfterSelect, AddressOf BasicNodeTreeView1_AfterSelect
         AddHandler Me.EasyGrid1.ItemChanged, AddressOf EasyGrid1_ItemChanged
         AddHandler Me.EasyGrid1.RetrieveStart, AddressOf EasyGrid1_RetrieveStart
         AddHandler Me.EasyGrid1.RetrieveEnd, AddressOf EasyGrid1_RetrieveEnd

@@ -76,10 +76,10 @@ Partial Friend Class frmPayMgr
                     .Redraw = True
                 End With
             Case "扣缴个人所得税报告表"
-                Dim tt As New frmSplash
-                tt.Label1.Text = "正在生成打印数据..."
-                tt.Show()
-                tt.Refresh()
+                Dim Splash As New frmSplash
+                Splash.Label1.Text = "正在生成打印数据..."
+                Splash.Show()
+                Splash.Refresh()
                 Dim DW As Easy.Win.EasyBill.DataWindow = ModMain.EasyBill.GetCustomPrintDataWindow("扣缴个人所得税报告表")
                 With DW.Grid
                     Dim SY1 As String = ModMain.CnnMain.GetSingleValue("Select FValue from t_r_syspara Where FKey='个税绑定字段-" & CStr(ProjID) & "-不计入工薪收入的补贴、津贴'")
@@ -129,8 +129,8 @@ Partial Friend Class frmPayMgr
                     ' have been written, so they use those values.
                     .ReCalculate()
                 End With
-                tt.Dispose()
-                tt = Nothing
+                Splash.Dispose()
+                Splash = Nothing
 
                 If Preview Then
                     ModMain.EasyPrint.Preview(Easy.Win.EasyPrint.PrintTemplateClassEnum.HR_档案变动, "", "扣缴个人所得税报告表", "", DW)
@@ -140,14 +140,14 @@ Partial Friend Class frmPayMgr
                 DW.Dispose()
                 DW = Nothing
             Case "折行工资条"
-                Dim ss As New frmSplash
-                ss.Label1.Text = "正在生成打印数据..."
-                ss.Show()
-                ss.Refresh()
+                Dim Splash As New frmSplash
+                Splash.Label1.Text = "正在生成打印数据..."
+                Splash.Show()
+                Splash.Refresh()
                 Dim DW As Easy.Win.EasyBill.DataWindow = ModMain.EasyBill.GetCustomPrintDataWindow("折行工资条")
                 SetBreakGztGrid(DW.Grid)
-                ss.Dispose()
-                ss = Nothing
+                Splash.Dispose()
+                Splash = Nothing
 
                 ModMain.EasyPrint.SingleRowPrint = True
                 If Preview Then
@@ -183,9 +183,9 @@ Partial Friend Class frmPayMgr
                                 MSG.Dispose()
                                 MSG = Nothing
                             Else
-                                Dim dd As New frmBatchPrint
-                                dd.Grid = EasyGrid1
-                                If dd.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                                Dim BatchDlg As New frmBatchPrint
+                                BatchDlg.Grid = EasyGrid1
+                                If BatchDlg.ShowDialog() = Windows.Forms.DialogResult.OK Then
                                     Dim MyRow As Integer = EasyGrid1.Row
                                     Dim MSG As New frmSplash
                                     MSG.Label1.Text = "正在生成打印数据..."
@@ -197,7 +197,7 @@ Partial Friend Class frmPayMgr
                                     ' 0-based. For example, entering 1 to 3 prints rows 0, 1 and
                                     ' 2. If the first number is larger than the second, nothing is
                                     ' printed.
-                                    For i As Integer = dd.NumericUpDown1.Value - 1 To dd.NumericUpDown2.Value - 1
+                                    For i As Integer = BatchDlg.NumericUpDown1.Value - 1 To BatchDlg.NumericUpDown2.Value - 1
                                         SetPayBillPrintData(DW, i)
                                         ModMain.EasyBill.SetFormatPrintData(DW)
                                         ' Preview2 is True only for the first payslip in the range
@@ -211,7 +211,7 @@ Partial Friend Class frmPayMgr
                                     MSG.Dispose()
                                     MSG = Nothing
                                 End If
-                                dd.Dispose()
+                                BatchDlg.Dispose()
                             End If
                         Else
                             MsgBox("没有可打印的数据！", MsgBoxStyle.Information, "提示")

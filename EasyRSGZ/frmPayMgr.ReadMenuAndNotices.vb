@@ -29,7 +29,7 @@ Partial Friend Class frmPayMgr
         Dim strSrcTable As String
         Dim ItemID As String
         Dim p As Integer
-        Dim obj As Object
+        Dim EmpValue As Object
         For Each ItemDRow In dt.Rows
             ' Takes the text after the last "[" and drops the final character, so "员工资料[FDept]"
             ' gives "FDept". The expression must end with "]" right after the column name.
@@ -60,16 +60,16 @@ Partial Friend Class frmPayMgr
             For i = 0 To EasyGrid1.Rows.Count - 1
                 If strSrcTable = "" Then
                     If ItemID = "" Then
-                        obj = IsNull(CnnMain.GetSingleValue("Select " & strColumn & " from t_Employee Where FID=" & EasyGrid1(i, "FEmpID")), "", "", False)
+                        EmpValue = IsNull(CnnMain.GetSingleValue("Select " & strColumn & " from t_Employee Where FID=" & EasyGrid1(i, "FEmpID")), "", "", False)
                     Else
-                        obj = IsNull(CnnMain.GetSingleValue("Select " & strColumn & " from (" & strBasicSQL & " Where t_Employee.FID=" & EasyGrid1(i, "FEmpID") & ") a"), "", "", False)
+                        EmpValue = IsNull(CnnMain.GetSingleValue("Select " & strColumn & " from (" & strBasicSQL & " Where t_Employee.FID=" & EasyGrid1(i, "FEmpID") & ") a"), "", "", False)
                     End If
                 Else
                     ' The left join with IsNull yields an empty string when the employee's value
                     ' matches no row in the source table.
-                    obj = CnnMain.GetSingleValue("Select IsNull(b.FName,'') from t_Employee a left outer join " & strSrcTable & " b on a." & strColumn & "=b.FID Where a.FID=" & EasyGrid1(i, "FEmpID"))
+                    EmpValue = CnnMain.GetSingleValue("Select IsNull(b.FName,'') from t_Employee a left outer join " & strSrcTable & " b on a." & strColumn & "=b.FID Where a.FID=" & EasyGrid1(i, "FEmpID"))
                 End If
-                EasyGrid1(i, ItemDRow("FColumnName")) = obj
+                EasyGrid1(i, ItemDRow("FColumnName")) = EmpValue
             Next
         Next
         dt.Dispose()
@@ -235,12 +235,12 @@ Partial Friend Class frmPayMgr
     End Sub
     '发送微信通知
     Private Sub cmdSendWeiXin_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs)
-        Dim SMSSch As DataRow
-        SMSSch = CnnMain.GetSingleRow("Select * from t_WeiXin_Scheme where FSchemeID='gz_pay_notify_" & SQLEncode(ProjName) & "'")
-        If SMSSch Is Nothing Then
-            SMSSch = CnnMain.GetSingleRow("Select * from t_WeiXin_Scheme where FSchemeID='gz_pay_notify'")
+        Dim WeiXinSch As DataRow
+        WeiXinSch = CnnMain.GetSingleRow("Select * from t_WeiXin_Scheme where FSchemeID='gz_pay_notify_" & SQLEncode(ProjName) & "'")
+        If WeiXinSch Is Nothing Then
+            WeiXinSch = CnnMain.GetSingleRow("Select * from t_WeiXin_Scheme where FSchemeID='gz_pay_notify'")
         End If
-        If Not SMSSch Is Nothing Then
+        If Not WeiXinSch Is Nothing Then
             If MsgBox("确定发送当前工资表内所有员工的通知微信？", vbYesNo + vbQuestion, "提示") = vbNo Then Exit Sub
         
             Dim i As Integer
@@ -250,10 +250,10 @@ Partial Friend Class frmPayMgr
             For i = 0 To EasyGrid1.Rows.Count - 1
                 ' Only employees bound to a chat user of the scheme's app get a message. SendCount
                 ' counts only those.
-                UserID = CnnMain.GetSingleValue("Select FUserID from t_weixin_qyusers where FAppID='" & SQLEncode(SMSSch("FAppID")) & "' And FBoundERPItemID=" & EasyGrid1.Item(i, "FEmpID"))
+                UserID = CnnMain.GetSingleValue("Select FUserID from t_weixin_qyusers where FAppID='" & SQLEncode(WeiXinSch("FAppID")) & "' And FBoundERPItemID=" & EasyGrid1.Item(i, "FEmpID"))
                 If UserID <> "" Then
                     ' The first ten characters of FContent are never sent.
-                    Easy.Win.QyWeiXin.WeiXin.SendWeiXinText(CnnMain, SMSSch("FAppID"), SMSSch("FAgentID"), UserID, SetText(Mid(SMSSch("FContent"), 11), i))
+                    Easy.Win.QyWeiXin.WeiXin.SendWeiXinText(CnnMain, WeiXinSch("FAppID"), WeiXinSch("FAgentID"), UserID, SetText(Mid(WeiXinSch("FContent"), 11), i))
                     SendCount = SendCount + 1
                 End If
             Next

@@ -120,28 +120,28 @@ Partial Friend Class frmPayMgr
     End Sub
     Private Sub frmPayMgr_Load(ByVal sender As Object, ByVal e As System.EventArgs)
         EasyUser.SetSkin(Me)
-        Dim s As String = ""
-        strOrderBy = GetOrderBy("gz_data_filter", 2, s)
+        Dim OrderByDescription As String = ""
+        strOrderBy = GetOrderBy("gz_data_filter", 2, OrderByDescription)
         If strOrderBy <> "" Then
-            stbOrderBy.Text = "排序:" + s
+            stbOrderBy.Text = "排序:" + OrderByDescription
         End If
         ' This has to be set before the tree loads, because selecting a node builds the grid and
         ' retrieves its data.
         EasyGrid1.Connection = CnnAccount
 
-        BasicTreeView1_AfterLoadRoot(BasicNodeTreeView1, e)
+        BasicNodeTreeView1_AfterLoadRoot(BasicNodeTreeView1, e)
 
-        Dim ph As New EventHandler.ManageFormLoadEventArgs
-        ph.ProjID = ProjID
-        ph.Grid = EasyGrid1
-        IEventHandler.RaiseEventManageFormLoad(Me, ph)
-        ph = Nothing
+        Dim LoadArgs As New EventHandler.ManageFormLoadEventArgs
+        LoadArgs.ProjID = ProjID
+        LoadArgs.Grid = EasyGrid1
+        IEventHandler.RaiseEventManageFormLoad(Me, LoadArgs)
+        LoadArgs = Nothing
 
         ' The report command shows only when exactly one report row with this ID exists.
         cmdShowPayTotalReport.Visible = (CnnMain.GetSingleValue("Select count(*) from t_r_main where FReportID='gz_Month_Total'") = 1)
     End Sub
 
-    Private Sub BasicTreeView1_AfterLoadRoot(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub BasicNodeTreeView1_AfterLoadRoot(ByVal sender As Object, ByVal e As System.EventArgs)
         ' With no year set, the tree stays as it is and no project is loaded.
         If Year <= 0 Then Exit Sub
         Dim dt As DataTable
@@ -166,7 +166,7 @@ Partial Friend Class frmPayMgr
         ' This relies on a node having been selected above through EditProjID.
         BasicNodeTreeView1.SelectedNode.Expand()
     End Sub
-    Private Sub BasicTreeView1_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs)
+    Private Sub BasicNodeTreeView1_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs)
         ' Commit any open cell edit first, while ProjID still names the project that the edit
         ' belongs to. ItemChanged builds its Update from ProjID.
         EasyGrid1.FinishEditing()
@@ -454,7 +454,7 @@ Partial Friend Class frmPayMgr
         End Try
     End Sub
 
-    Private Sub frmPayMgrInput_Closed(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub frmPayMgr_Closed(ByVal sender As Object, ByVal e As System.EventArgs)
         ' An open edit is committed here so it still passes through ItemChanged.
         Me.EasyGrid1.FinishEditing()
     End Sub
