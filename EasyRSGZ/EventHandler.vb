@@ -53,7 +53,7 @@ Public Class EventHandler
 
 
     Public Event OnCheckOnWorkData(ByVal sender As Object, ByVal e As CheckOnWorkDataEventArgs)
-    Friend Sub RaiseEventOnCheckData(ByVal sender As Object, ByVal e As CheckOnWorkDataEventArgs)
+    Friend Sub RaiseEventOnCheckOnWorkData(ByVal sender As Object, ByVal e As CheckOnWorkDataEventArgs)
         RaiseEvent OnCheckOnWorkData(sender, e)
     End Sub
     Public Event OnUnCheckOnWorkData(ByVal sender As Object, ByVal e As CheckOnWorkDataEventArgs)

@@ -264,11 +264,11 @@ Partial Friend Class frmPayMgr
                 col = Nothing
 
                 ' Only columns with a non-empty description are listed, in FIndex order.
-                Dim t As DataTable = CnnAccount.GetDataTable("Select a.*,b.FProtect from gz_column a inner join gz_column b on a.FProjID=b.FProjID and a.FColumnName=b.FColumnName " & _
+                Dim dtColumns As DataTable = CnnAccount.GetDataTable("Select a.*,b.FProtect from gz_column a inner join gz_column b on a.FProjID=b.FProjID and a.FColumnName=b.FColumnName " & _
                                                            "Where a.FProjID=" & ProjID & " And a.FColumnDesc<>'' Order by a.FIndex")
                 Dim row As DataRow
                 Dim Visible As Boolean
-                For Each row In t.Rows
+                For Each row In dtColumns.Rows
                     col = .Cols.Add
                     col.FieldName = row("FColumnName")
                     col.FieldType = row("FDataType")

@@ -139,8 +139,8 @@ Friend Class frmReadSumData
         Dim dt As DataTable
         ' The event arguments carry the period, the dates and the type, so an external handler can
         ' build matching data.
-        Dim e1 As New EventHandler.OnReadDataEventArgs
-        With e1
+        Dim ReadArgs As New EventHandler.OnReadDataEventArgs
+        With ReadArgs
             .ProjID = ProjID
             .Year = Year
             .Month = Month
@@ -148,11 +148,11 @@ Friend Class frmReadSumData
             .EndDate = Me.DateTimePicker2.Value
             .DataType = DataType
         End With
-        IEventHandler.RaiseEventOnReadData(Me, e1)
+        IEventHandler.RaiseEventOnReadData(Me, ReadArgs)
 
         ' A handler of the OnReadData event may supply its own table. When it does, the built-in
         ' queries are skipped entirely.
-        If e1.SrcDataTable Is Nothing Then
+        If ReadArgs.SrcDataTable Is Nothing Then
 
             Select Case DataType
                 Case 0
@@ -217,7 +217,7 @@ Friend Class frmReadSumData
                 MsgBox("读取工资数据失败，错误信息：" & ex.Message, MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, ApplicationTitle)
             End Try
         Else
-            dt = e1.SrcDataTable
+            dt = ReadArgs.SrcDataTable
         End If
 
 
@@ -261,7 +261,7 @@ Friend Class frmReadSumData
                 MsgBox("读取工资数据失败，错误信息：" & ex.Message, MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, ApplicationTitle)
             End Try
         End If
-        e1 = Nothing
+        ReadArgs = Nothing
     End Sub
 
 

@@ -5,7 +5,7 @@ Friend Class frmWorkCardTimeRead
     Private Sub btnRead_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnRead.Click
         Dim emp As DataRow
         Dim strCardNo As String
-        Dim s As String
+        Dim strSQL As String
 
         ' The trimmed, encoded value is both matched and stored as FCardID. Blank input records
         ' nothing.
@@ -14,13 +14,13 @@ Friend Class frmWorkCardTimeRead
             txtCardNo.Text = ""
             emp = CnnMain.GetSingleRow("Select FID,FCode,FName,FParentID from t_Employee Where FWorkCardID='" & strCardNo & "'")
             If emp IsNot Nothing Then
-                s = "Insert Into chk_Emp_WorkCard_Data(FDate,FEmpID,FCardID,FDeptID,FDateTime)" & _
+                strSQL = "Insert Into chk_Emp_WorkCard_Data(FDate,FEmpID,FCardID,FDeptID,FDateTime)" & _
                     "Values('" & Format(Now.Date, "yyyy-MM-dd") & "'," & _
                     emp("FID") & ",'" & _
                     strCardNo & "'," & _
                     emp("FParentID") & ",'" & _
                     Format(Now, "yyyy-MM-dd HH:mm:ss") & "')"
-                CnnMain.Execute(s)
+                CnnMain.Execute(strSQL)
                 txtEmpCode.ForeColor = Color.Black
                 txtEmpCode.Text = emp("FCode")
                 txtEmpName.ForeColor = Color.Black
