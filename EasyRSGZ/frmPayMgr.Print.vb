@@ -186,7 +186,6 @@ Partial Friend Class frmPayMgr
                                 Dim BatchDlg As New frmBatchPrint
                                 BatchDlg.Grid = EasyGrid1
                                 If BatchDlg.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                                    Dim MyRow As Integer = EasyGrid1.Row
                                     Dim MSG As New frmSplash
                                     MSG.Label1.Text = "正在生成打印数据..."
                                     MSG.Show()
