@@ -55,7 +55,7 @@ Public Class PayMgrTests
     End Sub
 
     ' 月度工资 as frmMain's "MonthPayMgr" opens it (EasyRSGZ.PayMgr), for month Year/Month and scheme ProjID chosen in
-    ' its month and scheme choice (its own job is issue 7's); the frmPayMgr shown, and the messages of its load.
+    ' its month and scheme choice (PaySetupTests tests that window itself); the frmPayMgr shown, and the messages of its load.
     Friend Shared Function Open(ByVal D As Db, ByVal Year As Integer, ByVal Month As Integer, ByVal ProjID As Integer, Optional ByVal UserID As Integer = 1, Optional ByVal Messages As List(Of String) = Nothing) As Form
         Dim RSGZ As New EasyRSGZ.EasyRSGZ
         RSGZ.Connection = D.Cnn
