@@ -176,7 +176,7 @@ Partial Friend Class frmPayMgr
                     Else
                         Str_EmpValue = CnnMain.GetSingleValue("Select IsNull(b.FName,'') from t_Employee a left outer join " & SrcTable & " b on a." & DestCol & "=b.FID Where a.FID=" & drEmp("FID"))
                     End If
-                    If drCol("FDataType") = 1 Then
+                    If drCol("FDataType") = Easy.Win.EasyGrid.Column.FieldTypeEnum.String Then
                         CnnMain.Execute("Update gz_pay set " & drCol("FColumnName") & "='" & SQLEncode(Str_EmpValue) & "' Where FProjID=" & ProjID & " And FYear=" & Year & " And FMonth=" & Month & " And FEmpID=" & drEmp("FID"))
                     Else
                         CnnMain.Execute("Update gz_pay set " & drCol("FColumnName") & "=" & Val(Str_EmpValue) & " Where FProjID=" & ProjID & " And FYear=" & Year & " And FMonth=" & Month & " And FEmpID=" & drEmp("FID"))

@@ -121,7 +121,7 @@ Partial Friend Class frmPayMgr
     Private Sub frmPayMgr_Load(ByVal sender As Object, ByVal e As System.EventArgs)
         EasyUser.SetSkin(Me)
         Dim OrderByDescription As String = ""
-        strOrderBy = GetOrderBy("gz_data_filter", 2, OrderByDescription)
+        strOrderBy = GetOrderBy("gz_data_filter", Easy.Win.EasyWhere.QueryTypeEnum.表间查询, OrderByDescription)
         If strOrderBy <> "" Then
             stbOrderBy.Text = "排序:" + OrderByDescription
         End If
@@ -310,7 +310,7 @@ Partial Friend Class frmPayMgr
                     End If
                     ' Type 2 columns get a sum footer and two decimals. For example, 1234.5 shows
                     ' as 1,234.50.
-                    If row("FDataType") = 2 Then
+                    If row("FDataType") = Easy.Win.EasyGrid.Column.FieldTypeEnum.Money Then
                         col.Footer1 = "sum"
                         col.TextAlign = Easy.Win.EasyGrid.Column.AlignEnum.RightCenter
                         col.Format = "#,##0.00"
