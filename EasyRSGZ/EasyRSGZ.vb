@@ -38,17 +38,17 @@ Public Class EasyRSGZ
         ' key. Any other key shows the not-purchased message.
         If EasyUser.RegisterAttachKey = "" Or EasyUser.RegisterAttachKey = "人事工资" Then
 
-            Dim Form As New frmGzColumn()
+            Dim frm As New frmGzColumn()
 
             ' With no host window, or a host that is a Form or Panel, the form runs modally and is
             ' disposed right after it closes. Otherwise it becomes a tab of the host and is not
             ' disposed here.
             If EasyBill.MdiParent Is Nothing OrElse TypeOf EasyBill.MdiParent Is Form OrElse TypeOf EasyBill.MdiParent Is Panel Then
-                Form.ShowDialog()
-                Form.Dispose()
-                Form = Nothing
+                frm.ShowDialog()
+                frm.Dispose()
+                frm = Nothing
             Else
-                EasyBill.MdiParent.TabPages.Add(Form)
+                EasyBill.MdiParent.TabPages.Add(frm)
             End If
         Else
             MsgBox("对不起，您没有购买此模块！", MsgBoxStyle.Exclamation, ApplicationTitle)
@@ -63,14 +63,14 @@ Public Class EasyRSGZ
         End If
 
         If EasyUser.RegisterAttachKey = "" Or EasyUser.RegisterAttachKey = "人事工资" Then
-            Dim Form As New frmDistributeProj()
+            Dim frm As New frmDistributeProj()
 
             If EasyBill.MdiParent Is Nothing OrElse TypeOf EasyBill.MdiParent Is Form OrElse TypeOf EasyBill.MdiParent Is Panel Then
-                Form.ShowDialog()
-                Form.Dispose()
-                Form = Nothing
+                frm.ShowDialog()
+                frm.Dispose()
+                frm = Nothing
             Else
-                EasyBill.MdiParent.TabPages.Add(Form)
+                EasyBill.MdiParent.TabPages.Add(frm)
             End If
         Else
             MsgBox("对不起，您没有购买此模块！", MsgBoxStyle.Exclamation, ApplicationTitle)
@@ -82,12 +82,12 @@ Public Class EasyRSGZ
             ' Standard pay entry needs at least one scheme in gz_Projects. The form is modeless,
             ' so it is not disposed here.
             If CnnMain.GetSingleValue("Select count(*) from gz_Projects") > 0 Then
-                Dim Form As New frmStandardPayInput()
+                Dim frm As New frmStandardPayInput()
 
                 If EasyBill.MdiParent Is Nothing OrElse TypeOf EasyBill.MdiParent Is Form OrElse TypeOf EasyBill.MdiParent Is Panel Then
-                    Form.Show()
+                    frm.Show()
                 Else
-                    EasyBill.MdiParent.TabPages.Add(Form)
+                    EasyBill.MdiParent.TabPages.Add(frm)
                 End If
             Else
                 MsgBox("没有定义工资方案！", MsgBoxStyle.Exclamation, ApplicationTitle)
@@ -101,17 +101,17 @@ Public Class EasyRSGZ
         If EasyUser.RegisterAttachKey = "" Or EasyUser.RegisterAttachKey = "人事工资" Then
             Dim frmSel As New frmMonthPayProjSel()
             If frmSel.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                Dim Form As New frmPayMgr()
+                Dim frm As New frmPayMgr()
                 ' Year and month come from the selected row of the selection grid. Val turns
                 ' non-numeric text into 0.
-                Form.Year = Val(frmSel.EasyGrid1.Item(frmSel.EasyGrid1.Row, "FYear"))
-                Form.Month = Val(frmSel.EasyGrid1.Item(frmSel.EasyGrid1.Row, "FMonth"))
-                Form.EditProjID = CShort(frmSel.cmbProj.SelectedValue)
+                frm.Year = Val(frmSel.EasyGrid1.Item(frmSel.EasyGrid1.Row, "FYear"))
+                frm.Month = Val(frmSel.EasyGrid1.Item(frmSel.EasyGrid1.Row, "FMonth"))
+                frm.EditProjID = CShort(frmSel.cmbProj.SelectedValue)
 
                 If EasyBill.MdiParent Is Nothing OrElse TypeOf EasyBill.MdiParent Is Form OrElse TypeOf EasyBill.MdiParent Is Panel Then
-                    Form.Show()
+                    frm.Show()
                 Else
-                    EasyBill.MdiParent.TabPages.Add(Form)
+                    EasyBill.MdiParent.TabPages.Add(frm)
                 End If
             End If
             ' The selection dialog is disposed whether or not OK was chosen, once its values have
@@ -243,10 +243,10 @@ Public Class EasyRSGZ
         ' Sign-in needs the logged-in user to be linked to an employee record, which means an ID
         ' greater than 0.
         If EasyUser.GetLoginEmployeeID() > 0 Then
-            Dim Form As New frmSignIn
-            Form.ShowDialog()
-            Form.Dispose()
-            Form = Nothing
+            Dim frm As New frmSignIn
+            frm.ShowDialog()
+            frm.Dispose()
+            frm = Nothing
         Else
             MsgBox("当前操作用户没有关联员工档案，不能进行本操作！", MsgBoxStyle.Exclamation, ApplicationTitle)
         End If
@@ -254,10 +254,10 @@ Public Class EasyRSGZ
 
     Public Sub WorkSignOut()
         If EasyUser.GetLoginEmployeeID() > 0 Then
-            Dim Form As New frmSignOut
-            Form.ShowDialog()
-            Form.Dispose()
-            Form = Nothing
+            Dim frm As New frmSignOut
+            frm.ShowDialog()
+            frm.Dispose()
+            frm = Nothing
         Else
             MsgBox("当前操作用户没有关联员工档案，不能进行本操作！", MsgBoxStyle.Exclamation, ApplicationTitle)
         End If
@@ -265,10 +265,10 @@ Public Class EasyRSGZ
 
     Public Sub WorkDataClearUp()
         If EasyUser.CheckEnabledExtend("EmpCheck14", True, 0) Then
-            Dim Form As New frmWorkDataClearUp
-            Form.ShowDialog()
-            Form.Dispose()
-            Form = Nothing
+            Dim frm As New frmWorkDataClearUp
+            frm.ShowDialog()
+            frm.Dispose()
+            frm = Nothing
         End If
     End Sub
 
