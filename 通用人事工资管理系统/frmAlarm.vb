@@ -10,7 +10,7 @@ Public Class frmAlarm
 
     End Sub
 
-    Private Sub frmMessage_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmAlarm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         EasyUser.SetSkin(Me)
         Me.SkinEvent = EasyUser.EventHandler
         Me.GridDetail.Connection = Cnn
@@ -91,7 +91,7 @@ Public Class frmAlarm
         Me.chkAutoShowAfterStart.Checked = IIf(EasyUser.ReadLocalValue("AutoShowAfterStart", "0") = "1", True, False)
     End Sub
 
-    Private Sub EasyGrid1_AfterRowColChange(ByVal sender As Object, ByVal e As Easy.Win.EasyGrid.AfterRowColChangeEventArgs) Handles GridItem.AfterRowColChange
+    Private Sub GridItem_AfterRowColChange(ByVal sender As Object, ByVal e As Easy.Win.EasyGrid.AfterRowColChangeEventArgs) Handles GridItem.AfterRowColChange
         ' A change of column alone does not reload the details.
         If Me.Tag = "" AndAlso e.NewRow <> e.OldRow Then
             EasyBill.ContructGrid(Me.GridItem(e.NewRow, "FReportID"), Me.GridDetail, Easy.Win.EasyWhere.QueryTypeEnum.自定义查询, 0)
@@ -138,7 +138,7 @@ Public Class frmAlarm
 
     End Sub
 
-    Private Sub EasyGrid2_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles GridDetail.DoubleClick
+    Private Sub GridDetail_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles GridDetail.DoubleClick
         btnOpen_Click(btnOpen, e)
     End Sub
 
@@ -152,7 +152,7 @@ Public Class frmAlarm
         EasyUser.SetSkin(Me)
     End Sub
 
-    Private Sub EasyGrid1_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles GridItem.DoubleClick
+    Private Sub GridItem_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles GridItem.DoubleClick
         Dim s As String
         Dim AlarmLimitDays As Integer
         Dim day As String
@@ -211,7 +211,7 @@ Public Class frmAlarm
     End Sub
 
 
-    Private Sub EasyGrid1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles GridItem.MouseMove
+    Private Sub GridItem_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles GridItem.MouseMove
         Dim sToolTip As String
         Try
             ' The tooltip is only recomputed when the pointer position has changed.

@@ -228,7 +228,7 @@ Public Class frmMain
         End If
     End Sub
 
-    Private Sub cmdDBMgr_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdDBBackup.Click
+    Private Sub cmdDBBackup_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdDBBackup.Click
         EasyUser.DBBackup()
     End Sub
 

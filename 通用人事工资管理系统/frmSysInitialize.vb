@@ -81,7 +81,7 @@ Public Class frmSysInitialize
         End If
     End Sub
 
-    Private Sub CheckBox1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) _
+    Private Sub chkConfirm_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) _
         Handles chkConfirm.CheckedChanged
         ' OK starts disabled and stays so until the confirm box is ticked.
         btnOK.Enabled = chkConfirm.Checked
