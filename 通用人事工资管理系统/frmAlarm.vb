@@ -129,7 +129,7 @@ Public Class frmAlarm
 
     Private Sub btnPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPrint.Click
         ' Yes previews, No prints, and Cancel does nothing.
-        Select Case MsgBox("是否进行预览？", CType(MsgBoxStyle.YesNoCancel + MsgBoxStyle.Question, MsgBoxStyle))
+        Select Case MsgBox("是否进行预览？", MsgBoxStyle.YesNoCancel + MsgBoxStyle.Question)
             Case MsgBoxResult.Yes
                 EasyPrint.Preview(Me.GridItem(Me.GridItem.Row, "FReportID"), Me.GridDetail, Me.GridItem(Me.GridItem.Row, "FReportName"))
             Case MsgBoxResult.No
@@ -204,7 +204,7 @@ Public Class frmAlarm
                         Me.GridDetail.SourceString = Me.GridItem(Nothing, "FSourceString")
                         Me.GridDetail.Retrieve("")
                     Else
-                        MsgBox("报警提前天数必须大于零！", CType(MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, MsgBoxStyle), "提示")
+                        MsgBox("报警提前天数必须大于零！", MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, "提示")
                     End If
                 End If
         End Select

@@ -32,7 +32,7 @@ Public Class frmNvg
         ' With bRevert False this returns the window's own menu copy, so removing SC_CLOSE from it
         ' also greys out the title-bar close button.
         Try ' User32 is a Windows library; where it is missing (Mono) the close box simply stays.
-        hMenu = GetSystemMenu(CStr(hWnd.ToInt32), False)
+        hMenu = GetSystemMenu(hWnd.ToInt32, False)
         '   Remove   "Close"   menuItem.
         RemoveMenu(hMenu, SC_CLOSE, MF_REMOVE)
         Catch ex As EntryPointNotFoundException
