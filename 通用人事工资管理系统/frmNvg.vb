@@ -38,12 +38,12 @@ Public Class frmNvg
         Catch ex As EntryPointNotFoundException
         Catch ex As DllNotFoundException
         End Try
-        Dim s As String
+        Dim LayerID As String
         ' The layer ID is saved in Dispose; an empty result means none was saved, and the designer
         ' default layer stays.
-        s = EasyUser.ReadLocalValue("EasyRsGz-Layer", "")
-        If s <> "" Then
-            Me.NavigationPanel1.ShowLayer(s)
+        LayerID = EasyUser.ReadLocalValue("EasyRsGz-Layer", "")
+        If LayerID <> "" Then
+            Me.NavigationPanel1.ShowLayer(LayerID)
         End If
 
         ' Edition key: empty shows all screens, "人事工资" hides attendance, "人事" hides payroll and
