@@ -65,7 +65,7 @@ Public Class DBMgrTests
         Return UI.At(Of frmMain)(Sub(f) f.btnClose.PerformClick())
     End Function
 
-    ' ---- job 1: sign-in ----
+    ' ---- Sign-in ----
     <Fact>
     Public Sub Login_WrongOperatorPassword_StaysThenRightOneOpensMain_AndCreatesEasyDBMgr()
         Dim Opened As Boolean
@@ -89,7 +89,7 @@ Public Class DBMgrTests
         Assert.StartsWith("数据库服务器连接失败！原因：", U.Messages(0))
     End Sub
 
-    ' ---- job 2: the list of user databases and the selected one's files ----
+    ' ---- The list of user databases and the selected one's files ----
     <Fact>
     Public Sub Main_ListsUserDatabases_AndShowsTheSelectedFiles()
         MakeDB(Dir, "Beta")
@@ -109,7 +109,7 @@ Public Class DBMgrTests
         Assert.Equal(Path.Combine(Dir, "Beta.ldf"), Ldf)
     End Sub
 
-    ' ---- job 3: backup, again into the same file (WITH INIT), and into a folder that is not there ----
+    ' ---- Backup, again into the same file (WITH INIT), and into a folder that is not there ----
     <Fact>
     Public Sub Backup_WritesTheFile_SecondBackupReplacesIt_MissingFolderFails()
         MakeDB(Dir, "Sales")
@@ -143,7 +143,7 @@ Public Class DBMgrTests
         Assert.Equal(3L, Value("Check", "Select FID from t_Emp Where FName='王五'"))
     End Sub
 
-    ' ---- job 4: restore under a new name into a chosen folder (the backup picked from the server folder's files), then
+    ' ---- Restore under a new name into a chosen folder (the backup picked from the server folder's files), then
     ' over an existing database ----
     <Fact>
     Public Sub Restore_NewNameIntoChosenFolder_AndOverExistingAfterAsking()
@@ -213,7 +213,7 @@ Public Class DBMgrTests
         Assert.Equal(2L, Value("New1", "Select count(*) from t_Emp"))
     End Sub
 
-    ' ---- job 5: detach, attach back under a new name (an existing name is refused) ----
+    ' ---- Detach, attach back under a new name (an existing name is refused) ----
     <Fact>
     Public Sub Detach_LeavesTheFile_AttachBringsItBack_ExistingNameRefused()
         MakeDB(Dir, "A")
@@ -276,7 +276,7 @@ Public Class DBMgrTests
         Assert.Equal(2L, Value("Sales", "Select count(*) from t_Emp"))
     End Sub
 
-    ' ---- job 6: the operator password ----
+    ' ---- The operator password ----
     <Fact>
     Public Sub ChangePassword_TheNewOneIsNeededNextTime()
         Dim ChgPwd = Function(Old As String, New1 As String, New2 As String) UI.At(Of FrmChgPWD)(Sub(f)
@@ -294,7 +294,7 @@ Public Class DBMgrTests
         Assert.Equal({"操作员密码不正确！"}, U.Messages.ToArray())
     End Sub
 
-    ' ---- job 7: installmsde with the server running; and when no server is there ----
+    ' ---- installmsde with the server running; and when no server is there ----
     <Fact>
     Public Sub InstallMSDE_EndsQuietlyWhenTheServerRuns_OffersSetupWhenNot()
         Dim U As UI = UI.Run(Sub() ModMain.main(New String() {"installmsde"}))

@@ -1,7 +1,7 @@
 Imports System.Reflection
 Imports Xunit
 
-' The main program's own jobs on top of the framework (issue 6): 人事提醒, 系统初始化, auto sign-in, ModMain's
+' The main program's own jobs on top of the framework: 人事提醒, 系统初始化, auto sign-in, ModMain's
 ' answers to the framework's base-data and report events, and 月度工资's OA approval, each run from frmMain as a user runs it.
 Public Class HrJobsTests
     Implements IDisposable
