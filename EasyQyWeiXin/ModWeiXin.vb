@@ -213,13 +213,13 @@ Module ModWeiXin
                         If FuncName.IndexOf(".") = -1 Then
                             FuncName = "dbo." & FuncName
                         End If
-                        Dim m_Return As String = ""
+                        Dim result As String = ""
                         Try
-                            m_Return = m_Connection.GetSingleValue("Select " & FuncName & "('" & SQLEncode(UserID) & "','" & SQLEncode(Para) & "')")
+                            result = m_Connection.GetSingleValue("Select " & FuncName & "('" & SQLEncode(UserID) & "','" & SQLEncode(Para) & "')")
                         Catch ex As Exception
-                            m_Return = ex.Message
+                            result = ex.Message
                         End Try
-                        DirectCast(BuildSendMsg, SendTextMessage).text.content = m_Return
+                        DirectCast(BuildSendMsg, SendTextMessage).text.content = result
                     Case "sp"
                         Dim ProcName As String = SendMsg.Substring(colon + 1)
                         Try
@@ -238,31 +238,31 @@ Module ModWeiXin
                                     inputCount = inputCount + 1
                                 End If
                             Next
-                            Dim m_DataTable As New DataTable
-                            Dim m_Adapter As Common.DbDataAdapter = m_Connection.NewDataAdapter(sCmd)
+                            Dim table As New DataTable
+                            Dim adapter As Common.DbDataAdapter = m_Connection.NewDataAdapter(sCmd)
                             sCmd.CommandTimeout = 600
-                            m_Adapter.Fill(m_DataTable)
-                            If m_DataTable.Rows.Count > 0 Then
-                                DirectCast(BuildSendMsg, SendTextMessage).text.content = m_DataTable.Rows(0)(0)
+                            adapter.Fill(table)
+                            If table.Rows.Count > 0 Then
+                                DirectCast(BuildSendMsg, SendTextMessage).text.content = table.Rows(0)(0)
                             End If
                             sCmd.Dispose() : sCmd = Nothing
-                            m_Adapter.Dispose() : m_Adapter = Nothing
-                            m_DataTable.Dispose() : m_DataTable = Nothing
+                            adapter.Dispose() : adapter = Nothing
+                            table.Dispose() : table = Nothing
                         Catch ex As Exception
                             DirectCast(BuildSendMsg, SendTextMessage).text.content = ex.Message
                         End Try
                 End Select
             Case "image"
-                Dim m_MediaID As String
+                Dim mediaID As String
                 If Cur_MediaID = "" Then
-                    m_MediaID = UploadMedia(SendMsg.Substring(colon + 1), "image")
-                    If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(m_MediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
+                    mediaID = UploadMedia(SendMsg.Substring(colon + 1), "image")
+                    If Cur_MessageID <> "" AndAlso mediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(mediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
                 Else
-                    m_MediaID = Cur_MediaID
+                    mediaID = Cur_MediaID
                 End If
-                If m_MediaID <> "" Then
+                If mediaID <> "" Then
                     BuildSendMsg = New SendImageMessage
-                    DirectCast(BuildSendMsg, SendImageMessage).image.media_id = m_MediaID
+                    DirectCast(BuildSendMsg, SendImageMessage).image.media_id = mediaID
                 End If
             Case "news"
                 SendMsg = SendMsg.Substring(colon + 1)
@@ -283,53 +283,53 @@ Module ModWeiXin
                 BuildSendMsg = New SendNewsMessage
                 DirectCast(BuildSendMsg, SendNewsMessage).news.articles = articles
             Case "voice"
-                Dim m_FileName As String = SendMsg.Substring(colon + 1)
-                If m_FileName <> "" AndAlso System.IO.File.Exists(m_FileName) Then
-                    Dim m_MediaID As String
+                Dim fileName As String = SendMsg.Substring(colon + 1)
+                If fileName <> "" AndAlso System.IO.File.Exists(fileName) Then
+                    Dim mediaID As String
                     If Cur_MediaID = "" Then
-                        m_MediaID = UploadMedia(m_FileName, "voice")
-                        If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(m_MediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
+                        mediaID = UploadMedia(fileName, "voice")
+                        If Cur_MessageID <> "" AndAlso mediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(mediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
                     Else
-                        m_MediaID = Cur_MediaID
+                        mediaID = Cur_MediaID
                     End If
-                    If m_MediaID <> "" Then
+                    If mediaID <> "" Then
                         BuildSendMsg = New SendVoiceMessage
-                        DirectCast(BuildSendMsg, SendVoiceMessage).voice.media_id = m_MediaID
+                        DirectCast(BuildSendMsg, SendVoiceMessage).voice.media_id = mediaID
                     End If
                 End If
             Case "video"
                 SendMsg = SendMsg.Substring(colon + 1)
-                Dim m_FileName As String = GetSubString(SendMsg, vbTab, 3)
-                If m_FileName <> "" AndAlso System.IO.File.Exists(m_FileName) Then
-                    Dim m_MediaID As String
+                Dim fileName As String = GetSubString(SendMsg, vbTab, 3)
+                If fileName <> "" AndAlso System.IO.File.Exists(fileName) Then
+                    Dim mediaID As String
                     If Cur_MediaID = "" Then
-                        m_MediaID = UploadMedia(m_FileName, "video")
-                        If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(m_MediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
+                        mediaID = UploadMedia(fileName, "video")
+                        If Cur_MessageID <> "" AndAlso mediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(mediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
                     Else
-                        m_MediaID = Cur_MediaID
+                        mediaID = Cur_MediaID
                     End If
-                    If m_MediaID <> "" Then
+                    If mediaID <> "" Then
                         BuildSendMsg = New SendVideoMessage
                         With DirectCast(BuildSendMsg, SendVideoMessage).video
-                            .media_id = m_MediaID
+                            .media_id = mediaID
                             .title = SetContent(GetSubString(SendMsg, vbTab, 1), UserID, Para)
                             .description = SetContent(GetSubString(SendMsg, vbTab, 2), UserID, Para)
                         End With
                     End If
                 End If
             Case "file"
-                Dim m_FileName As String = SendMsg.Substring(colon + 1)
-                If m_FileName <> "" AndAlso System.IO.File.Exists(m_FileName) Then
-                    Dim m_MediaID As String = ""
+                Dim fileName As String = SendMsg.Substring(colon + 1)
+                If fileName <> "" AndAlso System.IO.File.Exists(fileName) Then
+                    Dim mediaID As String = ""
                     If Cur_MediaID = "" Then
-                        m_MediaID = UploadMedia(m_FileName, "file")
-                        If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(m_MediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
+                        mediaID = UploadMedia(fileName, "file")
+                        If Cur_MessageID <> "" AndAlso mediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(mediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
                     Else
-                        m_MediaID = Cur_MediaID
+                        mediaID = Cur_MediaID
                     End If
-                    If m_MediaID <> "" Then
+                    If mediaID <> "" Then
                         BuildSendMsg = New SendFileMessage
-                        DirectCast(BuildSendMsg, SendFileMessage).file.media_id = m_MediaID
+                        DirectCast(BuildSendMsg, SendFileMessage).file.media_id = mediaID
                     End If
                 End If
             Case "mpnews"
@@ -343,14 +343,14 @@ Module ModWeiXin
                     Dim article As New mpNews
                     With article
                         .title = SetContent(fields(0), UserID, Para)
-                        Dim m_MediaID As String = ""
+                        Dim mediaID As String = ""
                         If Cur_MediaID = "" OrElse i > 1 Then '消息行只存第一篇的封面
-                            m_MediaID = UploadMedia(fields(1), "image")
-                            If Cur_MessageID <> "" AndAlso m_MediaID <> "" AndAlso i = 1 Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(m_MediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
+                            mediaID = UploadMedia(fields(1), "image")
+                            If Cur_MessageID <> "" AndAlso mediaID <> "" AndAlso i = 1 Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(mediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
                         Else
-                            m_MediaID = Cur_MediaID
+                            mediaID = Cur_MediaID
                         End If
-                        .thumb_media_id = m_MediaID
+                        .thumb_media_id = mediaID
                         .show_cover_pic = fields(2)
                         .digest = fields(3)
                         .author = fields(4)
@@ -411,13 +411,13 @@ Module ModWeiXin
                         If FuncName.IndexOf(".") = -1 Then
                             FuncName = "dbo." & FuncName
                         End If
-                        Dim m_Return As String = ""
+                        Dim result As String = ""
                         Try
-                            m_Return = m_Connection.GetSingleValue("Select " & FuncName & "('" & SQLEncode(UserID) & "','" & SQLEncode(Para) & "')")
+                            result = m_Connection.GetSingleValue("Select " & FuncName & "('" & SQLEncode(UserID) & "','" & SQLEncode(Para) & "')")
                         Catch ex As Exception
-                            m_Return = ex.Message
+                            result = ex.Message
                         End Try
-                        DirectCast(BuildRespMsg, ResponseTextMessage).Content = m_Return
+                        DirectCast(BuildRespMsg, ResponseTextMessage).Content = result
                     Case "sp"
                         Dim ProcName As String = RespMsg.Substring(colon + 1)
                         Try
@@ -436,31 +436,31 @@ Module ModWeiXin
                                     inputCount = inputCount + 1
                                 End If
                             Next
-                            Dim m_DataTable As New DataTable
-                            Dim m_Adapter As Common.DbDataAdapter = m_Connection.NewDataAdapter(sCmd)
+                            Dim table As New DataTable
+                            Dim adapter As Common.DbDataAdapter = m_Connection.NewDataAdapter(sCmd)
                             sCmd.CommandTimeout = 600
-                            m_Adapter.Fill(m_DataTable)
-                            If m_DataTable.Rows.Count > 0 Then
-                                DirectCast(BuildRespMsg, ResponseTextMessage).Content = m_DataTable.Rows(0)(0)
+                            adapter.Fill(table)
+                            If table.Rows.Count > 0 Then
+                                DirectCast(BuildRespMsg, ResponseTextMessage).Content = table.Rows(0)(0)
                             End If
                             sCmd.Dispose() : sCmd = Nothing
-                            m_Adapter.Dispose() : m_Adapter = Nothing
-                            m_DataTable.Dispose() : m_DataTable = Nothing
+                            adapter.Dispose() : adapter = Nothing
+                            table.Dispose() : table = Nothing
                         Catch ex As Exception
                             DirectCast(BuildRespMsg, ResponseTextMessage).Content = ex.Message
                         End Try
                 End Select
             Case "image"
-                Dim m_MediaID As String
+                Dim mediaID As String
                 If Cur_MediaID = "" Then
-                    m_MediaID = UploadMedia(RespMsg.Substring(colon + 1), "image")
-                    If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(m_MediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
+                    mediaID = UploadMedia(RespMsg.Substring(colon + 1), "image")
+                    If Cur_MessageID <> "" AndAlso mediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(mediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
                 Else
-                    m_MediaID = Cur_MediaID
+                    mediaID = Cur_MediaID
                 End If
-                If m_MediaID <> "" Then
+                If mediaID <> "" Then
                     BuildRespMsg = New ResponseImageMessage
-                    DirectCast(BuildRespMsg, ResponseImageMessage).MediaId = m_MediaID
+                    DirectCast(BuildRespMsg, ResponseImageMessage).MediaId = mediaID
                 End If
             Case "news"
                 RespMsg = RespMsg.Substring(colon + 1)
@@ -478,40 +478,40 @@ Module ModWeiXin
                 BuildRespMsg = New ResponseNewsMessage
                 DirectCast(BuildRespMsg, ResponseNewsMessage).articles = articles
             Case "voice"
-                Dim m_FileName As String = RespMsg.Substring(colon + 1)
-                If m_FileName <> "" AndAlso System.IO.File.Exists(m_FileName) Then
-                    Dim m_MediaID As String
+                Dim fileName As String = RespMsg.Substring(colon + 1)
+                If fileName <> "" AndAlso System.IO.File.Exists(fileName) Then
+                    Dim mediaID As String
                     If Cur_MediaID = "" Then
-                        m_MediaID = UploadMedia(m_FileName, "voice")
-                        If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(m_MediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
+                        mediaID = UploadMedia(fileName, "voice")
+                        If Cur_MessageID <> "" AndAlso mediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(mediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
                     Else
-                        m_MediaID = Cur_MediaID
+                        mediaID = Cur_MediaID
                     End If
-                    If m_MediaID <> "" Then
+                    If mediaID <> "" Then
                         BuildRespMsg = New ResponseVoiceMessage
-                        DirectCast(BuildRespMsg, ResponseVoiceMessage).MediaId = m_MediaID
+                        DirectCast(BuildRespMsg, ResponseVoiceMessage).MediaId = mediaID
                     End If
                 End If
             Case "video"
                 RespMsg = RespMsg.Substring(colon + 1)
-                Dim m_FileName As String = GetSubString(RespMsg, vbTab, 3)
-                If m_FileName <> "" AndAlso System.IO.File.Exists(m_FileName) Then
-                    Dim m_MediaID As String
+                Dim fileName As String = GetSubString(RespMsg, vbTab, 3)
+                If fileName <> "" AndAlso System.IO.File.Exists(fileName) Then
+                    Dim mediaID As String
                     If Cur_MediaID = "" Then
-                        m_MediaID = UploadMedia(m_FileName, "video")
-                        If Cur_MessageID <> "" AndAlso m_MediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(m_MediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
+                        mediaID = UploadMedia(fileName, "video")
+                        If Cur_MessageID <> "" AndAlso mediaID <> "" Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(mediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
                     Else
-                        m_MediaID = Cur_MediaID
+                        mediaID = Cur_MediaID
                     End If
-                    If m_MediaID <> "" Then
+                    If mediaID <> "" Then
                         BuildRespMsg = New ResponseVideoMessage
                         With DirectCast(BuildRespMsg, ResponseVideoMessage)
-                            .MediaId = m_MediaID
+                            .MediaId = mediaID
                             .Title = SetContent(GetSubString(RespMsg, vbTab, 1), UserID, Para)
                             .Description = SetContent(GetSubString(RespMsg, vbTab, 2), UserID, Para)
-                            m_FileName = GetSubString(RespMsg, vbTab, 4)
-                            If m_FileName <> "" AndAlso System.IO.File.Exists(m_FileName) Then
-                                .ThumbMediaId = UploadMedia(m_FileName, "thumb")
+                            fileName = GetSubString(RespMsg, vbTab, 4)
+                            If fileName <> "" AndAlso System.IO.File.Exists(fileName) Then
+                                .ThumbMediaId = UploadMedia(fileName, "thumb")
                             End If
                         End With
                     End If
@@ -527,14 +527,14 @@ Module ModWeiXin
                     Dim article As New mpNews
                     With article
                         .title = SetContent(fields(0), UserID, Para)
-                        Dim m_MediaID As String = ""
+                        Dim mediaID As String = ""
                         If Cur_MediaID = "" OrElse i > 1 Then '消息行只存第一篇的封面
-                            m_MediaID = UploadMedia(fields(1), "image")
-                            If Cur_MessageID <> "" AndAlso m_MediaID <> "" AndAlso i = 1 Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(m_MediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
+                            mediaID = UploadMedia(fields(1), "image")
+                            If Cur_MessageID <> "" AndAlso mediaID <> "" AndAlso i = 1 Then m_Connection.Execute("Update t_weixin_messages set FMediaID='" & SQLEncode(mediaID) & "',FUploadDate=getdate() where FMsgID='" & SQLEncode(Cur_MessageID) & "'")
                         Else
-                            m_MediaID = Cur_MediaID
+                            mediaID = Cur_MediaID
                         End If
-                        .thumb_media_id = m_MediaID
+                        .thumb_media_id = mediaID
                         .show_cover_pic = fields(2)
                         .digest = fields(3)
                         .author = fields(4)
